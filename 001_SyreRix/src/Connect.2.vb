@@ -204,7 +204,7 @@ Partial Public Class Connect
 
 #End Region
 
-    Private Sub Pelvetor_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
+    Private Sub Pelvetor_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles Pelvetor.Click
         ' This is checked before ERRflag so a manual deactivation shows a message, while other
         ' setup errors exit silently.
         If AddInActive = "0" Then

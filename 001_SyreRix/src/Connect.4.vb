@@ -444,7 +444,7 @@ ProcCleanUp:
 
 #Region "Mail-Funktionen"
 
-    Private Sub SentItemsAdd_ItemAdd(ByVal Item As Object)
+    Private Sub SentItemsAdd_ItemAdd(ByVal Item As Object) Handles SentItemsAdd.ItemAdd
         Trace.WriteLine("SentItemsAdd_ItemAdd")
 
         If ERRflag Then Exit Sub

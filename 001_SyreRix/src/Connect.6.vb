@@ -21,7 +21,7 @@ Partial Public Class Connect
     ''' processed. The handler creates a case, links it to the contact, opens the edit dialog and
     ''' then re-tags the item with the new case number.
     ''' </summary>
-    Private Sub CalItems_ItemAdd(ByVal Item As Object)
+    Private Sub CalItems_ItemAdd(ByVal Item As Object) Handles CalItems.ItemAdd
         Trace.WriteLine("CalItems_ItemAdd")
         If ERRflag Then Exit Sub
 
@@ -186,7 +186,7 @@ ExitHere:
     ''' Handles changed appointments tagged "switch|case". It copies subject, body and start into
     ''' the stored case. Items with another number of fields, or with case 0, are ignored.
     ''' </summary>
-    Private Sub CalItems_ItemChg(ByVal Item As Object)
+    Private Sub CalItems_ItemChg(ByVal Item As Object) Handles CalItems.ItemChange
         Trace.WriteLine("CalItems_ItemChg")
 
         Dim arrData() As String
@@ -263,7 +263,7 @@ exit_here:
     ''' Handles changed tasks tagged "switch|record". It copies date, completion, EntryID, subject
     ''' and body into the follow-up record.
     ''' </summary>
-    Private Sub TaskItems_ItemChange(ByVal Item As Object)
+    Private Sub TaskItems_ItemChange(ByVal Item As Object) Handles TaskItems.ItemChange
         Trace.WriteLine("TaskItems_ItemChg")
         If ERRflag Then Exit Sub
 
@@ -345,7 +345,7 @@ exit_here:
     ''' Handles items moved to Deleted Items. Tagged appointments delete their case, and tagged
     ''' tasks delete their follow-up record. Other item classes and untagged items are ignored.
     ''' </summary>
-    Private Sub Deleteditems_ItemAdd(ByVal Item As Object)
+    Private Sub Deleteditems_ItemAdd(ByVal Item As Object) Handles DeletedItems.ItemAdd
         Trace.WriteLine("DeletedItems_ItemAdd")
 
         If ERRflag Then Exit Sub

@@ -14,7 +14,12 @@ Public Class PictureClass
     ''' </summary>
     Public Shared Function GettIPictureDispFromPicture _
     (ByVal image As Image) As stdole.IPictureDisp
-        Return CType(AxHost.GetIPictureDispFromPicture _
-        (image), stdole.IPictureDisp)
+        Try
+            Return CType(AxHost.GetIPictureDispFromPicture _
+            (image), stdole.IPictureDisp)
+        Catch ex As NotImplementedException
+            ' Mono has no COM pictures: the button is then made without an image.
+            Return Nothing
+        End Try
     End Function
 End Class

@@ -127,15 +127,16 @@ Module BrasaRa
         End Try
 
         Try
-            Dim r As New ER_ELO
-            Dim xFirma As String = ""
-
-            ' Any folder path containing "test", in any case, marks the records as test imports.
-            If xFI.DirectoryName.ToLower.Contains("test") Then r.ELOtest = "J"
-
             Dim xRoot = xDoc.DocumentElement
             ' "//obj" finds obj elements at any depth, not only direct children of the root.
             For Each xObj As XmlNode In xRoot.SelectNodes("//obj")
+                ' Every <obj> starts from a new record, so no value of one invoice carries over to the next.
+                Dim r As New ER_ELO
+                Dim xFirma As String = ""
+
+                ' Any folder path containing "test", in any case, marks the records as test imports.
+                If xFI.DirectoryName.ToLower.Contains("test") Then r.ELOtest = "J"
+
                 ' A missing attribute or node throws here. The outer Catch then renames the file
                 ' with ".error", and records already written from this file stay written.
                 Dim xGuid = xObj.Attributes("guid").Value
@@ -386,10 +387,11 @@ Module BrasaRa
         Try
             File.Move(xXMLfile, xNamProcessed)
         Catch ex As Exception
-            ' This matches both German and English messages for a target that already exists. The
-            ' move is then retried with a time suffix, e.g. "name.xml.Duplikat_143015".
+            ' This matches the German and English Windows messages and Mono's message for a target
+            ' that already exists. The move is then retried with a time suffix, e.g.
+            ' "name.xml.Duplikat_143015".
             If ex.ToString.ToLower.Contains("nicht erstellt") Or
-                    ex.ToString.ToLower.Contains("cannot") Then
+                    ex.ToString.ToLower.Contains("cannot") Or ex.ToString.ToLower.Contains("already exists") Then
                 Try
                     File.Move(xXMLfile, xNamProcessed + ".Duplikat_" + Now.ToString("HHmmss"))
                 Catch ex2 As Exception

@@ -13,11 +13,11 @@ Public Class Mvertrag_SEL_MVKvertragsnr_show
         MyX.Mvertrag_SEL_MVKvertragsnr_show(nAnfang, nSUBE)
         MyF.Controls.Add(MyX)
 
-        VELLENIA.syFunktionen.CalcWindowPos(MyF.Height, MyF.Width)
+        GCON.syFunktionen.CalcWindowPos(MyF.Height, MyF.Width)
         ' Without Manual, ShowDialog ignores the Top and Left set below.
         MyF.StartPosition = FormStartPosition.Manual
-        MyF.Top = VELLENIA.syKonstanten.gMousePosY
-        MyF.Left = VELLENIA.syKonstanten.gMousePosX
+        MyF.Top = GCON.syKonstanten.gMousePosY
+        MyF.Left = GCON.syKonstanten.gMousePosX
 
 
         MyF.Text = "  Mietvertrag auswählen"

@@ -8,7 +8,7 @@ Public Class Wvertrag_SEL_WVprojektnr_show
     ''' Runs the dialog modally, so the results are set when the constructor returns.
     ''' </summary>
     Sub New(ByVal nProjektnr As Long, ByVal nAnfang As String)
-        Dim myForm As New CORE.FormWindow
+        Dim myForm As New FormWindow
         Dim box As New Wvertrag_SEL_WVprojektnr
 
         box.Wvertrag_SEL_WVprojektnr_show(nProjektnr, nAnfang)

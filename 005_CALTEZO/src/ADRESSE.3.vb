@@ -4,9 +4,10 @@ Imports GCON
 Partial Public Class ADRESSE
     ''' <summary>
     ''' Returns a new ADRESSE for nADadnr, or Nothing when no row matches or any error occurs. With
-    ''' nMail23 set, it also fills _Mail2 and _Mail3.
+    ''' nMail23 set, it also fills _Mail2 and _Mail3. Shared, as SyreRix and FenviRo call it on the
+    ''' type; the other callers call it on an instance.
     ''' </summary>
-    Public Function Read_ADRESSE(ByVal nADadnr As Long, Optional nMail23 As Boolean = False) As ADRESSE
+    Public Shared Function Read_ADRESSE(ByVal nADadnr As Long, Optional nMail23 As Boolean = False) As ADRESSE
         Dim oRead_ADRESSE As New ADRESSE
         Dim cmdADRESSE As OleDbCommand
         Dim drADRESSE As OleDbDataReader

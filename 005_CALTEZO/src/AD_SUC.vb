@@ -1,5 +1,5 @@
 Imports System.Data.OleDb
-Imports VELLENIA
+Imports GCON
 
 ''' <summary>
 ''' One entry of a user's address pick list (ADSbenutzer, ADSadnr), plus address detail fields. The

@@ -1,6 +1,6 @@
-Imports CALTEZO.GCON
-Imports CALTEZO.GCON.syKonstanten
-Imports CALTEZO.GCON.syFunktionen
+Imports GCON
+Imports GCON.syKonstanten
+Imports GCON.syFunktionen
 
 
 Partial Public Class A_BO

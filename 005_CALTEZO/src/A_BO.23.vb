@@ -307,7 +307,7 @@ Partial Public Class A_BO
                 If Not String.IsNullOrEmpty(pdfFile) AndAlso IO.File.Exists(pdfFile) Then
                     ' Import mode is what allows these pages to be added to another PdfSharp
                     ' document.
-                    Using pdfDoc = PdfSharp.Pdf.IO.PdfReader.Open(pdfFile, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import, Nothing)
+                    Using pdfDoc = PdfSharp.Pdf.IO.PdfReader.Open(pdfFile, PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
                         For j As Integer = 0 To pdfDoc.PageCount - 1
                             Dim page = pdfDoc.Pages(j)
                             outputPdf.AddPage(page)

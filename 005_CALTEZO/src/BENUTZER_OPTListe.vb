@@ -27,8 +27,8 @@ Public Class BENUTZER_OPTListe
                 itm._USRcontactFolder = GCON.syFunktionen.CheckDBNull(dr.Item("USRcontactFolder"))
                 itm._USRcontactSelect = GCON.syFunktionen.CheckDBNull(dr.Item("USRcontactSelect"))
                 itm._USRemail = GCON.syFunktionen.CheckDBNull(dr.Item("USRemail"))
-                lstBENUTZER_OPT.Add(l, itm)
                 l += 1
+                lstBENUTZER_OPT.Add(l, itm)
             Loop
             dr.Close()
         Catch ex As Exception

@@ -4,23 +4,6 @@ Imports Infragistics.Win.UltraWinGrid
 
 Partial Public Class ER
 
-    Public Property ERwvnr() As Long
-    Public Property ERprojektnr() As Long
-    Public Property ERbaulos() As String
-    Public Property ERgewgruppe() As String
-    Public Property ERgewerknr() As String
-    Public Property ERustproz() As Decimal
-    Public Property ERnetto2() As Decimal
-    Public Property ERbrutto2() As Decimal
-    Public Property ERust4() As Decimal
-    Public Property ERzahlbetrag() As Decimal
-    Public Property EReindat() As Date
-    Public Property ERwcode() As String
-    Public Property ERwkurs() As Decimal
-    Public Property ERrevCharge() As String
-    Public Property ERnavs() As Decimal
-    Public Property ERustfikt() As Double ' fiktiver Steuersatz
-
     Public Sub Summieren_ER_bezahlt(ByVal mER As ER)
 
         'Fremdwährung

@@ -436,6 +436,29 @@ Err_:
     End Function
 
     ''' <summary>
+    ''' Archives the record into SYSTOREdelete, then deletes it from SYSTORE. If the archive copy
+    ''' fails, the record stays.
+    ''' </summary>
+    Public Function Delete_SYSTORE(ByVal mSYSTORE As SYSTORE) As Boolean
+        On Error GoTo Err_
+
+        If Not Insert_SYSTOREdelete(mSYSTORE) Then
+            Return False
+        End If
+
+        Dim myCmd As OleDbCommand
+        myCmd = New OleDbCommand("DELETE FROM SYSTORE WHERE STstoreid = ?", gCnn)
+        AddParam(myCmd, mSYSTORE.STstoreid)
+        If Not OleCommand(myCmd, "SYSTORE") Then
+            Return False
+        End If
+        Return True
+Err_:
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete SYSTORE")
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Returns the first row with this key. It returns Nothing when no row exists and also, after a
     ''' message box, when an error occurs. Callers must check for Nothing before using members.
     ''' </summary>

@@ -1,0 +1,197 @@
+Imports System.Threading
+
+''' <summary>
+''' The rules and error paths the jobs rest on, GCON's rules as CALTEZO uses them, and the
+''' reported slips, each through CALTEZO's own code with the result read from the database.
+''' </summary>
+<Collection("DB")>
+Public Class RegelTests
+
+    <Fact>
+    Public Sub Aenderung_auf_veraltetem_Stand_wird_abgewiesen()
+        Dim xAD = NeueAdresse("Gleichzeitig")
+        Dim xErster = New ADRESSE().Read_ADRESSE(xAD.ADadnr)
+        Dim xZweiter = New ADRESSE().Read_ADRESSE(xAD.ADadnr)
+        Thread.Sleep(1100)
+        xErster.ADort = "Graz"
+        Assert.True(xErster.Update_ADRESSE(xErster))
+        xZweiter.ADort = "Linz"
+        Assert.False(xZweiter.Update_ADRESSE(xZweiter))
+        Assert.Equal("Graz", Wert("SELECT ADort FROM ADRESSE WHERE ADadnr = ?", xAD.ADadnr))
+    End Sub
+
+    <Fact>
+    Public Sub Doppelter_Schluessel_wird_nicht_geschrieben()
+        Dim xAD = NeueAdresse("Erstling")
+        Dim xDoppel As New ADRESSE
+        xDoppel.ADadnr = xAD.ADadnr
+        xDoppel.ADznf1 = "Zweitling"
+        Assert.False(xDoppel.Insert_ADRESSE(xDoppel))
+        Assert.Equal(1L, CLng(Wert("SELECT COUNT(*) FROM ADRESSE WHERE ADadnr = ?", xAD.ADadnr)))
+        Assert.Equal("Erstling", Wert("SELECT ADznf1 FROM ADRESSE WHERE ADadnr = ?", xAD.ADadnr))
+        ' The connection stays usable after the refused insert.
+        Assert.Equal("Erstling", New ADRESSE().Read_ADRESSE(xAD.ADadnr).ADznf1)
+    End Sub
+
+    <Fact>
+    Public Sub Projektsicherheit_zeigt_nur_zugeordnete_Projekte()
+        Dim xErlaubt = NeuesProjekt("Erlaubt")
+        Dim xFremd = NeuesProjekt("Fremd")
+        NeueEinheit(xErlaubt, "S1")
+        NeueEinheit(xFremd, "S1")
+        Dim xName = "S" & A_BO.GetNewRecordID("USR")
+        NeuerBenutzer(xName, "x")
+        Dim xPJU As New PROJEKT_USR
+        xPJU.PJUprojektnr = xErlaubt.PJprojektnr
+        xPJU.PJUbenutzer = xName
+        Assert.True(xPJU.Insert_PROJEKT_USR(xPJU))
+        Dim xWhere = "WHERE TOPprojektnr IN (" & xErlaubt.PJprojektnr & ", " & xFremd.PJprojektnr & ") ORDER BY TOPprojektnr"
+
+        Dim xAltUser = gWinUser, xAltSicherheit = gProjektSicherheit
+        Try
+            gWinUser = xName
+            gProjektSicherheit = "1"
+            Assert.True(A_BO.InitAppUser())
+            Assert.Equal({xErlaubt.PJprojektnr}, gProjektListe.Rows.Cast(Of DataRow).Select(Function(r) CLng(r("Projekt"))).ToArray())
+            Dim xListe As New TOPSListe
+            xListe.Load_TOPS_Liste("", xWhere)
+            Assert.Equal(1L, CLng(xListe.Count_TOPS))
+            Assert.Equal(xErlaubt.PJprojektnr, xListe.Get_TOPS(1).TOPprojektnr)
+
+            ' A technical user ("*...") sees every project.
+            gWinUser = "*TASK"
+            xListe = New TOPSListe
+            xListe.Load_TOPS_Liste("", xWhere)
+            Assert.Equal(2L, CLng(xListe.Count_TOPS))
+        Finally
+            gWinUser = xAltUser
+            gProjektSicherheit = xAltSicherheit
+        End Try
+    End Sub
+
+    <Theory>
+    <InlineData(-1, True)>
+    <InlineData(1, False)>
+    Public Sub Indexanpassung_erst_ab_dem_Stichtag(ByVal nTage As Integer, ByVal nFaellig As Boolean)
+        Dim xPJ = NeuesProjekt()
+        NeueEinheit(xPJ, "I1")
+        Dim xStichtag = Today.AddDays(nTage)
+        Dim xMV = NeuerMietvertrag(xPJ, NeueAdresse("Indexmieter"), "I1", 1000, xStichtag)
+
+        ' The first read after the key date indexes the contract; the second shows what was stored.
+        Call New MVERTRAG().Read_MVERTRAG(xMV.MVKvertragsnr)
+        Dim xGelesen = New MVERTRAG().Read_MVERTRAG(xMV.MVKvertragsnr)
+        Dim xTop = New MVERTRAG_TOP().Read_MVERTRAG_TOP(xMV.MVKvertragsnr, "I1")
+        If nFaellig Then
+            Assert.Equal(1050D, xTop.MVTnetto)
+            Assert.Equal(0D, xTop.MVTnettoA)
+            Assert.Equal(xStichtag, xGelesen.MVKindexanp1)
+            Assert.True(xGelesen.MVKindexanp2 < #1/1/1901#)
+            Assert.Equal(1050D, New TOPS().Read_TOPS(xPJ.PJprojektnr, "I1").TOPmieteN)
+        Else
+            Assert.Equal(1000D, xTop.MVTnetto)
+            Assert.Equal(1050D, xTop.MVTnettoA)
+            Assert.Equal(xStichtag, xGelesen.MVKindexanp2)
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub Belegnummernkreise_zaehlen_je_Jahr_und_Storno_gibt_die_Nummer_des_Rechnungsjahres_zurueck()
+        Dim xKreis = "K"
+        Code("RENRKREIS", xKreis, "R" & xKreis)
+        Code("RENRKREIS", xKreis & "XL", "L" & xKreis)
+        Dim xNr As Long
+        ' One-character ranges keep a counter per year (row range + yy) that starts at 1.
+        Assert.Equal("R" & xKreis & "290001", A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, xKreis, "2029"))
+        Assert.Equal("R" & xKreis & "290002", A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, xKreis, "2029"))
+        Assert.Equal("R" & xKreis & "300001", A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, xKreis, "2030"))
+        ' Longer range codes count on in their base row across years.
+        Assert.Equal("L" & xKreis & "290001", A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, xKreis & "XL", "2029"))
+        Assert.Equal("L" & xKreis & "300002", A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, xKreis & "XL", "2030"))
+
+        ' Cancelling the last invoice of 2029 (numbers with four digits of sequence, VK1 "1") steps back the 2029 counter, whatever year it is now.
+        Parameterwert("VK1", "CTPtxt1", "1")
+        Dim xAR = NeueAusgangsrechnung(NeuesProjekt(), NeueAdresse("Storno"), 100, #6/1/2029#)
+        Assert.True(New AR().Update_AR_beleg(xAR.ARKarechnungsnr, "R" & xKreis & "290002", xKreis))
+        A_BO.Ausgangsrechnung_löschen(xAR.ARKarechnungsnr)
+        Assert.Equal(1D, CDec(Wert("SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'RENRKREIS' AND CTPindex = ?", xKreis & "29")))
+        Assert.Equal(1D, CDec(Wert("SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'RENRKREIS' AND CTPindex = ?", xKreis & "30")))
+    End Sub
+
+    <Fact>
+    Public Sub Zeile_mit_NULL_Spalten_wird_mit_Leerwerten_gelesen()
+        Dim xNr = A_BO.GetNewRecordID("AD")
+        Ausfuehren("INSERT INTO ADRESSE (ADadnr) VALUES (" & xNr & ")")
+        Dim xAD = New ADRESSE().Read_ADRESSE(xNr)
+        Assert.NotNull(xAD)
+        Assert.Equal("", xAD.ADznf1)
+        Assert.Equal(0L, xAD.ADfadnr)
+        Assert.Equal(#1/1/1900#, If(xAD.ADgebdatum < #1/1/1900#, #1/1/1900#, xAD.ADgebdatum))
+    End Sub
+
+    <Fact>
+    Public Sub Betrag_mit_Dezimalkomma_wird_im_SQL_richtig_geschrieben()
+        Dim xAR = NeueAusgangsrechnung(NeuesProjekt(), NeueAdresse("Komma"), 1000)
+        xAR = xAR.Read_AR(xAR.ARKarechnungsnr)
+        xAR.ARKnetto = 1234.56D
+        Assert.True(xAR.Update_AR(xAR))
+        Assert.Equal(1234.56D, CDec(Wert("SELECT ARKnetto FROM AR WHERE ARKarechnungsnr = ?", xAR.ARKarechnungsnr)))
+    End Sub
+
+    <Fact>
+    Public Sub Fehlgeschlagener_Befehl_meldet_False_und_die_Verbindung_bleibt_nutzbar()
+        Assert.False(A_BO.RunSQL("UPDATE GIBTSNICHT SET x = 1", "GIBTSNICHT"))
+        Assert.Equal(ConnectionState.Open, gCnn.State)
+        Assert.NotNull(New PROJEKT().Read_PROJEKT(NeuesProjekt().PJprojektnr))
+    End Sub
+
+    <Fact>
+    Public Sub Kaufvertrag_UVS_Anteil_bei_Steuerung_2_vom_Nettopreis()
+        Code("VERKAUFSSTEUERUNG", "N2", "", "", "", "2")
+        Parameterwert("VK2", "CTPnum2", 1.5D)
+        Dim xKV = NeuerKaufvertrag(120000)
+        Ausfuehren("UPDATE PROJEKT SET PJland2 = 'N2' WHERE PJprojektnr = " & xKV.KVKprojektnr)
+        Assert.True(A_BO.Kaufvertrag_neu_berechnen(xKV.KVKvertragsnr))
+        ' 100000 net * 1.5 % = 1500
+        Assert.Equal(1500D, New KVERTRAG_POS().Read_KVERTRAG_POS(xKV.KVKvertragsnr, -1).KVPbrutto)
+    End Sub
+
+    <Fact>
+    Public Sub Kaufvertrag_loeschen_entlinkt_die_Geschaeftsfaelle_des_Vertrags()
+        Dim xKV = NeuerKaufvertrag(50000)
+        Dim xGFvertrag = NeuerGeschäftsfall(xKV.KVKprojektnr, "Kaufvertrag")
+        xKV = xKV.Read_KVERTRAG(xKV.KVKvertragsnr)
+        xKV.KVKkvgfnummer = xGFvertrag.GFgfnummer
+        Assert.True(xKV.Update_KVERTRAG_GF(xKV))
+        Dim xGF = NeuerGeschäftsfall(xKV.KVKprojektnr, "Schriftverkehr")
+        Ausfuehren("UPDATE GFALL SET GFkvertragsnr = " & xKV.KVKvertragsnr & ", GFlink = 'KV' WHERE GFgfnummer = " & xGF.GFgfnummer)
+
+        Assert.True(A_BO.Kaufvertrag_löschen(xKV.KVKvertragsnr))
+        Assert.Null(New KVERTRAG().Read_KVERTRAG(xKV.KVKvertragsnr))
+        Assert.Equal(0L, CLng(Wert("SELECT GFkvertragsnr FROM GFALL WHERE GFgfnummer = ?", xGF.GFgfnummer)))
+    End Sub
+
+    <Fact>
+    Public Sub Geschaeftsfall_kopieren_ohne_Datei_wird_zurueckgenommen()
+        Dim xGF = NeuerGeschäftsfall(0, "Datei fehlt")
+        Dim xST = NeueDatei(xGF.GFgfnummer, "weg")
+        File.Delete(xFilePath(gFilePath & xST.STfilename))
+        xGF = xGF.Read_GFALL(xGF.GFgfnummer)
+        xGF.GFAstoreid = xST.STstoreid
+        Assert.True(xGF.Update_GFALL_GFAstoreid(xGF))
+        Dim xVorher = CLng(Wert("SELECT COUNT(*) FROM GFALL"))
+
+        Assert.Equal(0L, A_BO.Geschäftsfall_kopieren(xGF))
+        Assert.Equal(xVorher, CLng(Wert("SELECT COUNT(*) FROM GFALL")))
+    End Sub
+
+    <Fact>
+    Public Sub Liquiditaet_Meilenstein_nach_dem_letzten_Quartal_landet_im_letzten()
+        ' Plan of 4 quarters; completion lies in the 5th.
+        Dim xPJ = LiquiditätsProjekt(4, 13)
+        Dim xLQ As New Liquidität
+        Assert.True(xLQ.Liquidität_Berechnen(xPJ, False), xLQ.xMsg)
+        Assert.Equal(84000D, Isteinnahme(xPJ, 4))
+        Assert.Equal(0D, Isteinnahme(xPJ, 1))
+    End Sub
+End Class
