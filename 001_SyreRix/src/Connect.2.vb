@@ -259,13 +259,13 @@ Partial Public Class Connect
         If applicationObject.ActiveExplorer.Selection.Item(1).Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olAppointment Then
             Dim TerminList() As String
             ' An appointment counts as already linked when BillingInformation splits into exactly
-            ' three parts, for example "a|b|c".
+            ' two parts: "switch|case" from the calendar handler or "*firm|case" from this button.
             Try
                 TerminList = applicationObject.ActiveExplorer.Selection.Item(1).BillingInformation.Split("|")
             Catch ex As Exception
             End Try
 
-            If TerminList.Length = 3 Then
+            If TerminList.Length = 2 Then
                 MsgBox("Termin wurde bereits mit Pelvetor verknüpft", , "Termin ablegen")
                 Exit Sub
             End If

@@ -202,7 +202,7 @@ ExitHere:
 
         If Not arrData Is Nothing Then
             If arrData.Length = 2 Then
-                lngSWITCHID = CLng(arrData(0))
+                lngSWITCHID = CLng(arrData(0).TrimStart("*"c))
                 lngGFALLrecord = CLng(arrData(1))
 
                 ' Jumping to exit_here skips ClosePelvetorDB, which is right because no database
@@ -369,7 +369,7 @@ exit_here:
 
             If Not arrData Is Nothing Then
                 If arrData.Length = 2 Then
-                    lngSWITCHID = CLng(arrData(0))
+                    lngSWITCHID = CLng(arrData(0).TrimStart("*"c))
                     lngGFALLrecord = CLng(arrData(1))
 
                     ' A record number of 0 means nothing is linked, so no database is opened or

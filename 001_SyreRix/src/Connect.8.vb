@@ -225,6 +225,7 @@ Partial Public Class Connect
                 If Not rADRESSE.ADadtype = "F" And Not rADRESSE.ADzuskennz = "P" And Not rADRESSE.ADfadnr = 0 Or (rADRESSE.ADfadnr > 0 And Not rADRESSE._ADadtype = "F") Then
                     ' Changes the caller's rGFV to the company address before inserting.
                     rGFV.GFVadnr = rADRESSE.ADfadnr
+                    rGFV.GFVsort = ADRESSE.GetF_ADsube(rGFV.GFVadnr, True)
                     rGFV.GFVkopie = True
                     rGFV.Insert_GFALL_VTL_nocheck(rGFV)
                 End If

@@ -227,8 +227,8 @@ Partial Public Class Connect
                     PrintLog("Start", "... Button wird erstellt")
                     ' A missing or unreadable image throws into the Catch below before the button
                     ' is added, so Pelvetor stays Nothing there.
-                    Dim NewCaptionImage As New System.Drawing.Bitmap(PathPGM & "\Pelvetor.ms1")
-                    Dim NewMaskImage As New System.Drawing.Bitmap(PathPGM & "\Pelvetor.ms2")
+                    Dim NewCaptionImage As New System.Drawing.Bitmap(PathPGM & "Pelvetor.ms1")
+                    Dim NewMaskImage As New System.Drawing.Bitmap(PathPGM & "Pelvetor.ms2")
 
                     ' 891 goes in as the Parameter, and the final False makes the button
                     ' persistent. It therefore survives restarts and has to be deleted explicitly

@@ -44,20 +44,29 @@ Friend Module Testhilfe
     Sub Beim_Oeffnen(Of T As Control)(ByVal nAktion As Action(Of T))
         Dim lTimer As New Timer With {.Interval = 200}
         Dim lTicks As Integer
+        Dim lGetan As Form = Nothing
         Fehler = ""
         AddHandler lTimer.Tick,
             Sub()
                 lTicks += 1
+                If lGetan IsNot Nothing Then
+                    ' The action had a tick to close the dialog.
+                    lTimer.Stop()
+                    If lGetan.Visible Then
+                        Fehler &= "Dialog blieb offen: " & lGetan.Text & vbCrLf
+                        lGetan.Close()
+                    End If
+                    Exit Sub
+                End If
                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                     If Not f.Visible Then Continue For
                     Dim c As T = If(TypeOf f Is T, DirectCast(CObj(f), T), f.Controls.OfType(Of T)().FirstOrDefault())
                     If c IsNot Nothing Then
-                        lTimer.Stop()
+                        lGetan = f
                         Try
                             nAktion(c)
                         Catch ex As Exception
-                            Fehler = ex.ToString
-                            f.Close()
+                            Fehler &= ex.ToString & vbCrLf
                         End Try
                         Exit Sub
                     ElseIf Not TypeOf f Is ValneRex.FormWindow OrElse lTicks > 100 Then

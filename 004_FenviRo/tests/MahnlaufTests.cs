@@ -51,7 +51,7 @@ namespace FenviRo.Tests {
             Path.GetFullPath(Path.Combine(Path.GetDirectoryName(quelle), "..", ".."));
 
         public static ADRESSE Adresse(string name, string email) {
-            ADRESSE ad = new ADRESSE { ADadnr = A_BO.GetNewRecordID("AD"), ADznf1 = name, ADsube = name, ADbriefa = "Sehr geehrte(r) " + name, ADemail = email, ADland = "A", ADloek = "" };
+            ADRESSE ad = new ADRESSE { ADadnr = A_BO.GetNewRecordID("AD"), ADanrede = "1", ADznf1 = name, ADsube = name, ADbriefa = "Sehr geehrte(r) " + name, ADemail = email, ADland = "A", ADloek = "" };
             Assert.True(ad.Insert_ADRESSE(ad));
             return ad;
         }
@@ -103,6 +103,7 @@ namespace FenviRo.Tests {
             ProcessStartInfo start = new ProcessStartInfo("mono", "FenviRo.exe " + string.Join(" ", args)) { WorkingDirectory = ordner, UseShellExecute = false };
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             start.EnvironmentVariables["LANG"] = "de_AT.UTF-8";
+            start.EnvironmentVariables.Remove("DISPLAY");
             start.EnvironmentVariables["MONO_EVENTLOG_TYPE"] = "local:" + Path.Combine(ordner, "eventlog");
             using (Process lauf = Process.Start(start)) {
                 if (!lauf.WaitForExit(180000)) { lauf.Kill(); throw new TimeoutException("FenviRo.exe endet nicht"); }

@@ -32,7 +32,6 @@ Module Beispiel
         xAD.Insert_ADRESSE(xAD)
         xAD = xAD.Read_ADRESSE(xAD.ADadnr)
         Console.WriteLine("Adresse " & xAD.ADadnr & ": " & xAD.ADsube & ", " & xAD.ADstrasse & ", " & xAD.ADplz & " " & xAD.ADort)
-        Console.WriteLine("Anschrift: " & New Adresse_aufbereitet(xAD.ADadnr, "P").aaAnschrift.Replace(vbLf, " / "))
 
         ' Projekt mit einer Einheit
         Dim xPJ As New PROJEKT

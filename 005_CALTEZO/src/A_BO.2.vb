@@ -103,9 +103,10 @@ Partial Public Class A_BO
                     End Select
 
 
-                    ' The counter key is the range plus the last two digits of today's year, e.g.
-                    ' range "3" gives "3yy". It is not the year of the invoice.
-                    codex = codex.Read_CODE_POS("RENRKREIS", mR.ARKrekreis & System.DateTime.Today.Year.ToString.Substring(2, 2))
+                    ' The counter is the one GetARBelegnummer drew from: for a one-character range the
+                    ' range plus the invoice year's last two digits, e.g. "3" and 2024 give "324", for
+                    ' longer range codes their base row.
+                    codex = codex.Read_CODE_POS("RENRKREIS", mR.ARKrekreis & If(Len(mR.ARKrekreis) = 1, mR.ARKdatum.Year.ToString.Substring(2, 2), ""))
                     If codex IsNot Nothing Then
                         Trace.WriteLine("RKR:" & codex.CTPnum1 & " = " & nErechnungsnr)
                         ' Double is compared with String, so the text is converted to a number:
@@ -174,7 +175,7 @@ Partial Public Class A_BO
                                 nErechnungsnr = 9999999
                         End Select
 
-                        codex = codex.Read_CODE_POS("NUMBERS", "R" & System.DateTime.Today.Year.ToString.Substring(2, 2))
+                        codex = codex.Read_CODE_POS("NUMBERS", "R" & mR.ARKdatum.Year.ToString.Substring(2, 2))
                         If codex IsNot Nothing Then
                             Trace.WriteLine("CTP:" & Right(codex.CTPnum1.ToString, 4) & " = " & nErechnungsnr)
                             ' The last four digits of the counter are compared, e.g. 123 becomes
@@ -461,9 +462,9 @@ Partial Public Class A_BO
             ' ggf. den Storeeintrag kopieren
             If rGF.GFAstoreid > 0 Then
                 rGF.GFAstoreid = Geschäftsfall_Dokument_kopieren(rGF.GFgfnummer, xGFNr, rGF.GFAstoreid)
+                ' Store id 0 means the copy failed; it aborts and triggers the rollback below.
+                If rGF.GFAstoreid = 0 Then Throw New Exception("rollback")
             End If
-            ' A negative store id aborts and triggers the rollback below.
-            If rGF.GFAstoreid < 0 Then Throw New Exception("rollback")
 
             'Jetzt noch die DOCS kopieren
             nDoc = New DOK_GF
@@ -473,8 +474,8 @@ Partial Public Class A_BO
                 nDoc = nGFDoc.Get_DOK_GF(i)
                 If nDoc.DGFstoreid > 0 Then
                     nDoc.DGFstoreid = Geschäftsfall_Dokument_kopieren(rGF.GFgfnummer, xGFNr, nDoc.DGFstoreid)
+                    If nDoc.DGFstoreid = 0 Then Throw New Exception("rollback")
                 End If
-                If nDoc.DGFstoreid < 0 Then Throw New Exception("rollback")
                 nDoc.DGFgfnummer = xGFNr
                 nDoc.Insert_DOK_GF(nDoc)
             Next

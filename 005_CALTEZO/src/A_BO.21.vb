@@ -108,7 +108,7 @@ Partial Public Class A_BO
           ' The share is computed per address, rounded to whole units with +0.49 pushing most
           ' fractions up, then multiplied back so it divides evenly by nD. Example: 100000 with z2
           ' = 1.5 and nD = 2 gives 750.49, rounded to 750, times 2 = 1500.
-          xKVP.KVPbrutto = CDec(System.Math.Round((dblHonorina / nD * Programmoptionen.PARVK2.z2 / 100) + 0.49, 0) * nD) ''### Anteil UVS
+          xKVP.KVPbrutto = CDec(System.Math.Round((dblSumNetto / nD * Programmoptionen.PARVK2.z2 / 100) + 0.49, 0) * nD) ''### Anteil UVS
         Else
           xKVP.KVPbrutto = CDec(System.Math.Round((dblSumBrutto / nD * Programmoptionen.PARVK2.z2 / 100) + 0.49, 0) * nD) ''### Anteil UVS
         End If

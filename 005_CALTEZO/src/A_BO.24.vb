@@ -131,8 +131,8 @@ Partial Public Class A_BO
                 descriptor.SetSeller(IIf(BauherrADR.ADvnf2 = "", BauherrADR.ADznf1, BauherrADR.ADznf1 & " " & BauherrADR.ADvnf2), BauherrADR.ADplz, BauherrADR.ADort, BauherrADR.ADstrasse, BauherrLand)
                 descriptor.SetBuyer(IIf(AbsenderADR.ADvnf2 = "", AbsenderADR.ADznf1, AbsenderADR.ADznf1 & " " & AbsenderADR.ADvnf2), AbsenderADR.ADplz, AbsenderADR.ADort, AbsenderADR.ADstrasse, AbsenderLand, Nothing, Nothing, "")
 
-                descriptor.AddSellerTaxRegistration(BauherrADR.ADuid, TaxRegistrationSchemeID.FC)
-                descriptor.AddBuyerTaxRegistration(AbsenderADR.ADuid, TaxRegistrationSchemeID.FC)
+                descriptor.AddSellerTaxRegistration(BauherrADR.ADuid, TaxRegistrationSchemeID.VA)
+                descriptor.AddBuyerTaxRegistration(AbsenderADR.ADuid, TaxRegistrationSchemeID.VA)
 
 
                 If .ARKleistungszeitraum <> "" Then

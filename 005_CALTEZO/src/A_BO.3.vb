@@ -208,10 +208,10 @@ Partial Public Class A_BO
 
                 Delete_ALL("ZAHLUNG", "ZLGvertragsnr = " & mKVb.KVKvertragsnr)
 
-                ' The business case and its links are keyed by the contract's business case
-                ' number, not by the contract number.
+                ' The business case is keyed by the contract's business case number, the links
+                ' to cases by the contract number.
                 CALTEZO.A_BO.Geschäftsfall_löschen(mKVb.KVKkvgfnummer, 0)
-                CALTEZO.A_BO.Zugeordnete_GF_entlinken("KV", mKVb.KVKkvgfnummer, 0)
+                CALTEZO.A_BO.Zugeordnete_GF_entlinken("KV", mKVb.KVKvertragsnr, 0)
 
                 Delete_ALL("DOK_KV", "DVKvertragsnr = " & mKVb.KVKvertragsnr)
 

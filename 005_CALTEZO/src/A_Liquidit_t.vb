@@ -778,7 +778,7 @@ Public Class Liquidität
         'kleiner als Startquartal
         If mDat < nDate Then mDat = nDate
         'letzes Quartal falls über der Maximalen Laufzeit
-        If mDat > DateAdd(DateInterval.Quarter, rPJ.PJlq, rPJ.PJliquid) Then
+        If mDat > DateAdd(DateInterval.Quarter, rPJ.PJlq - 1, rPJ.PJliquid) Then
             mDat = DateAdd(DateInterval.Quarter, rPJ.PJlq - 1, rPJ.PJliquid)
         End If
         Return mDat

@@ -581,13 +581,13 @@ Public Class Einheiten_Summen
         ' is added unrounded. When xxErlösSoll is 0 the share is reset to 0 on every row.
         While READER.Read
             dUebergabe = CheckDBNull(READER.Item("KVKuebergabe"), enumObjectType.adDate)
-            GUauftragssumme += CheckDBNull(READER.Item("KVKnetto"), enumObjectType.StrType)
+            GUauftragssumme += CheckDBNull(READER.Item("KVKnetto"), enumObjectType.DblType)
             If dUebergabe.Year <= 1901 Or dUebergabe.Year >= Now.Year Then
-                GUauftragNbil += CheckDBNull(READER.Item("KVKnetto"), enumObjectType.StrType)
+                GUauftragNbil += CheckDBNull(READER.Item("KVKnetto"), enumObjectType.DblType)
             End If
 
             If xxErlösSoll <> 0 Then
-                xxAnteilAnleger += (CheckDBNull(READER.Item("KVKnetto"), enumObjectType.StrType) / xxErlösSoll) * 100
+                xxAnteilAnleger += (CheckDBNull(READER.Item("KVKnetto"), enumObjectType.DblType) / xxErlösSoll) * 100
             Else : xxAnteilAnleger = 0
             End If
 
@@ -621,11 +621,11 @@ Public Class Einheiten_Summen
         READER.Read()
         If READER.HasRows Then
             If Not NettoProjekt Then
-                xxKostenschaetzung = CheckDBNull(READER.Item("SumKSbrutto"), enumObjectType.StrType)
-                xxVorkalkulation = CheckDBNull(READER.Item("SumVKbrutto"), enumObjectType.StrType)
+                xxKostenschaetzung = CheckDBNull(READER.Item("SumKSbrutto"), enumObjectType.DblType)
+                xxVorkalkulation = CheckDBNull(READER.Item("SumVKbrutto"), enumObjectType.DblType)
             Else
-                xxKostenschaetzung = CheckDBNull(READER.Item("SumKSnetto"), enumObjectType.StrType)
-                xxVorkalkulation = CheckDBNull(READER.Item("SumVKnetto"), enumObjectType.StrType)
+                xxKostenschaetzung = CheckDBNull(READER.Item("SumKSnetto"), enumObjectType.DblType)
+                xxVorkalkulation = CheckDBNull(READER.Item("SumVKnetto"), enumObjectType.DblType)
             End If
         End If
 
@@ -643,13 +643,13 @@ Public Class Einheiten_Summen
         READER = KOMMAND.ExecuteReader()
         READER.Read()
         If READER.HasRows Then
-            xxGrundkostenKS = CheckDBNull(READER.Item("SumKSbrutto"), enumObjectType.StrType)
-            xxGrundkosten = CheckDBNull(READER.Item("SumPRbrutto"), enumObjectType.StrType)
+            xxGrundkostenKS = CheckDBNull(READER.Item("SumKSbrutto"), enumObjectType.DblType)
+            xxGrundkosten = CheckDBNull(READER.Item("SumPRbrutto"), enumObjectType.DblType)
             If NettoProjekt Then
-                xxGrundkostenKS = CheckDBNull(READER.Item("SumKSnetto"), enumObjectType.StrType)
-                xxGrundkosten = CheckDBNull(READER.Item("SumPRnetto"), enumObjectType.StrType)
+                xxGrundkostenKS = CheckDBNull(READER.Item("SumKSnetto"), enumObjectType.DblType)
+                xxGrundkosten = CheckDBNull(READER.Item("SumPRnetto"), enumObjectType.DblType)
             End If
-            xxGrundkostenUst = CheckDBNull(READER.Item("SumPRust"), enumObjectType.StrType)
+            xxGrundkostenUst = CheckDBNull(READER.Item("SumPRust"), enumObjectType.DblType)
         End If
 
         READER.Close()
@@ -684,14 +684,14 @@ Public Class Einheiten_Summen
             READER = KOMMAND.ExecuteReader()
             READER.Read()
             If READER.HasRows Then
-                xxErrichtungskostenKS = CheckDBNull(READER.Item("SumKSbrutto"), enumObjectType.StrType)
-                xxErrichtungskosten = CheckDBNull(READER.Item("SumPRbrutto"), enumObjectType.StrType)
+                xxErrichtungskostenKS = CheckDBNull(READER.Item("SumKSbrutto"), enumObjectType.DblType)
+                xxErrichtungskosten = CheckDBNull(READER.Item("SumPRbrutto"), enumObjectType.DblType)
                 If NettoProjekt Then
-                    xxErrichtungskosten = CheckDBNull(READER.Item("SumPRnetto"), enumObjectType.StrType)
-                    xxErrichtungskostenKS = CheckDBNull(READER.Item("SumKSnetto"), enumObjectType.StrType)
+                    xxErrichtungskosten = CheckDBNull(READER.Item("SumPRnetto"), enumObjectType.DblType)
+                    xxErrichtungskostenKS = CheckDBNull(READER.Item("SumKSnetto"), enumObjectType.DblType)
                 End If
 
-                xxErrichtungskostenUst = CheckDBNull(READER.Item("SumPRust"), enumObjectType.StrType)
+                xxErrichtungskostenUst = CheckDBNull(READER.Item("SumPRust"), enumObjectType.DblType)
             End If
             READER.Close()
         Catch ex As Exception
@@ -705,8 +705,8 @@ Public Class Einheiten_Summen
         READER = KOMMAND.ExecuteReader()
         READER.Read()
         If READER.HasRows Then
-            xxZinsenKSbrutto = CheckDBNull(READER.Item("PRbrutto"), enumObjectType.StrType)
-            xxZinsenZAbrutto = CheckDBNull(READER.Item("ZAbrutto"), enumObjectType.StrType)
+            xxZinsenKSbrutto = CheckDBNull(READER.Item("PRbrutto"), enumObjectType.DblType)
+            xxZinsenZAbrutto = CheckDBNull(READER.Item("ZAbrutto"), enumObjectType.DblType)
         End If
         READER.Close()
 
@@ -720,11 +720,11 @@ Public Class Einheiten_Summen
         KOMMAND = New OleDbCommand(SQLstring, gCnn)
         READER = KOMMAND.ExecuteReader()
         While READER.Read
-            If CheckDBNull(READER.Item("BLgrundkosten"), enumObjectType.StrType) > 0 Then
-                xxGrundkostenBL = xxGrundkostenBL + CheckDBNull(READER.Item("BLgrundkosten"), enumObjectType.StrType)
-                If CheckDBNull(READER.Item("NW"), enumObjectType.StrType) > 0 Then
-                    xxNWgesBL = xxNWgesBL + CheckDBNull(READER.Item("NW"), enumObjectType.StrType)
-                    NwBaulos.Add(CheckDBNull(READER.Item("TOPbaulos"), enumObjectType.ObjType), CheckDBNull(READER.Item("BLgrundkosten"), enumObjectType.StrType) / CheckDBNull(READER.Item("NW"), enumObjectType.StrType))
+            If CheckDBNull(READER.Item("BLgrundkosten"), enumObjectType.DblType) > 0 Then
+                xxGrundkostenBL = xxGrundkostenBL + CheckDBNull(READER.Item("BLgrundkosten"), enumObjectType.DblType)
+                If CheckDBNull(READER.Item("NW"), enumObjectType.DblType) > 0 Then
+                    xxNWgesBL = xxNWgesBL + CheckDBNull(READER.Item("NW"), enumObjectType.DblType)
+                    NwBaulos.Add(CheckDBNull(READER.Item("TOPbaulos"), enumObjectType.ObjType), CheckDBNull(READER.Item("BLgrundkosten"), enumObjectType.DblType) / CheckDBNull(READER.Item("NW"), enumObjectType.DblType))
                 Else : NwBaulos.Add(CheckDBNull(READER.Item("TOPbaulos"), enumObjectType.ObjType), 0)
                 End If
 

@@ -1,4 +1,3 @@
-Imports System.Collections.Concurrent
 Imports System.Threading
 Imports System.Windows.Forms
 
@@ -11,30 +10,34 @@ Imports System.Windows.Forms
 Public Class Datenbank
     Implements IDisposable
 
-    Public Shared ReadOnly Name As String = If(Environment.GetEnvironmentVariable("CALTEZO_TESTDB"), "caltezo_test")
-    ''' <summary>Titles of the message boxes that CALTEZO showed and the fixture closed.</summary>
-    Public Shared ReadOnly Meldungen As New ConcurrentQueue(Of String)
-    Private ReadOnly mSchliesser As Thread
+    Public Const Name As String = "caltezo_test"
 
     Public Sub New()
-        Dim xRepo As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(xRepo, "005_CALTEZO", "db", "setup.sh")) OrElse Path.GetDirectoryName(xRepo.TrimEnd("/"c)) Is Nothing
-            xRepo = Path.GetDirectoryName(xRepo.TrimEnd("/"c))
-        Loop
+        Dim xRepo = GetType(Datenbank).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyMetadataAttribute), False).
+            Cast(Of Reflection.AssemblyMetadataAttribute).First(Function(a) a.Key = "Repo").Value
         Dim xStart As New ProcessStartInfo("bash", Path.Combine(xRepo, "005_CALTEZO", "db", "setup.sh") & " " & Name) With {.UseShellExecute = False}
         Using xSetup As Process = Process.Start(xStart)
             xSetup.WaitForExit()
             If xSetup.ExitCode <> 0 Then Throw New InvalidOperationException("setup.sh endete mit " & xSetup.ExitCode)
         End Using
 
-        ' CALTEZO reports errors in message boxes; they are closed at once and their titles kept.
-        mSchliesser = New Thread(AddressOf BoxenSchliessen) With {.IsBackground = True}
-        mSchliesser.Start()
+        ' CALTEZO reports errors in message boxes; they are closed at once and written to a log.
+        Dim xSchliesser As New Thread(AddressOf BoxenSchliessen) With {.IsBackground = True}
+        xSchliesser.Start()
 
         gSQLserver = "localhost"
         Call New dbConnection().Connect(Name, "S")
         If gCnn.State <> ConnectionState.Open Then Throw New InvalidOperationException("Datenbank " & Name & " ist nicht offen")
         gWinUser = "*TEST"
+        ' The code rows a company sets up before its first work: country, standard VAT code and rate.
+        For Each xZeile In {({"LAND", "A", "1", "Österreich"}), ({"*STD", "1", "20", ""}), ({"MWST", "20", "20 %", ""})}
+            Using xCmd As New OleDbCommand("INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPsort, CTPtxt1, CTPtxt2, CTPnum1, CTPloek) VALUES (?, ?, 1, ?, ?, 20, ' ')", gCnn)
+                For Each xWert In xZeile
+                    xCmd.Parameters.AddWithValue("@p", xWert)
+                Next
+                xCmd.ExecuteNonQuery()
+            End Using
+        Next
         A_BO.InitCodetabelle("")
         Parameter.Standardwerte_initialisieren()
         gFilePath = Path.Combine(Path.GetTempPath(), "caltezo-ablage")
@@ -47,7 +50,9 @@ Public Class Datenbank
             Thread.Sleep(100)
             Try
                 For Each xForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                    Meldungen.Enqueue(xForm.Text)
+                    ' Mono's message box keeps its text in the field msgbox_text.
+                    Dim xText = xForm.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                    File.AppendAllText(Path.Combine(Path.GetTempPath(), "caltezo-tests-meldungen.log"), Now & " " & xForm.Text & ": " & If(xText?.GetValue(xForm), "") & vbLf)
                     xForm.BeginInvoke(New MethodInvoker(AddressOf xForm.Close))
                 Next
             Catch
@@ -167,6 +172,8 @@ Public Module Testdaten
     End Function
 
     Public Function NeuerWerkvertrag(ByVal nPJ As PROJEKT, ByVal nAD As ADRESSE, ByVal nNetto As Decimal) As WVERTRAG
+        ' The project worked on sets the currency the amounts are converted to.
+        gPJwcd = nPJ.PJwcd
         Dim xGEW = NeuesGewerk(nPJ, "2", CStr(A_BO.GetNewRecordID("GW")))
         Dim xWV As New WVERTRAG
         xWV.WVwvnr = A_BO.GetNewRecordID("WV")
@@ -310,6 +317,10 @@ Public Module Testdaten
         xER.ERnetto = nBrutto / 1.2D
         xER.ERust = nBrutto - xER.ERnetto
         xER.ERbrutto = nBrutto
+        ' The checked amounts (4) equal the invoice.
+        xER.ERnetto4 = xER.ERnetto
+        xER.ERust4 = xER.ERust
+        xER.ERbrutto4 = nBrutto
         xER.ERwcode = "EUR"
         Assert.True(xER.Insert_ER(xER))
         Return xER
@@ -321,6 +332,9 @@ Public Module Testdaten
         xU.USRname = "Test " & nName
         xU.USRpassword = nPasswort
         xU.USRbersystem = "1"
+        ' The screen colours InitAppUser applies.
+        xU.USRchdr1 = "-1" : xU.USRchdr2 = "-1" : xU.USRcbot1 = "-1" : xU.USRcbot2 = "-1" : xU.USRctab1 = "-1" : xU.USRctab2 = "-1"
+        xU.USRctaba1 = "-1" : xU.USRctaba2 = "-1" : xU.USRctabc1 = "-1" : xU.USRctabc2 = "-1" : xU.USRcgridh1 = "-1" : xU.USRcgridh2 = "-1" : xU.USRcgridr = "-1"
         Assert.True(xU.Insert_BENUTZER(xU))
         Return xU
     End Function
@@ -343,6 +357,7 @@ Public Module Testdaten
     Public Function LiquiditätsProjekt(ByVal nQuartale As Integer, ByVal nFertig As Integer) As PROJEKT
         Dim xKV = NeuerKaufvertrag(120000)
         Assert.True(A_BO.Kaufvertrag_neu_berechnen(xKV.KVKvertragsnr))
+        NeuesGewerk(New PROJEKT().Read_PROJEKT(xKV.KVKprojektnr), "2", "01")
         Dim xStart = New Date(Today.Year, 1, 1)
         Ausfuehren("UPDATE KVERTRAG_POS SET KVPzahlung = 'GF' WHERE KVPvertragsnr = " & xKV.KVKvertragsnr & " AND KVPposnr = 2")
         Ausfuehren(String.Format("UPDATE KVERTRAG SET KVKdatum = '{0:yyyy-MM-dd}', KVKunterschrift = '{0:yyyy-MM-dd}' WHERE KVKvertragsnr = {1}", xStart, xKV.KVKvertragsnr))

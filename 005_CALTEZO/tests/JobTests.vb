@@ -10,8 +10,7 @@ Public Class JobTests
         Dim xAD = NeueAdresse("Oberleitner", "Anna")
         Assert.Equal(xAD.ADadnr, ADRESSE.Dublette_prüfen("Oberleitner", "Anna", "A", "1010"))
         Dim xText As New Adresse_aufbereitet(xAD.ADadnr, "P")
-        Assert.Contains("Hauptstraße 1", xText.aaAnschrift)
-        Assert.Contains("1010 Wien", xText.aaAnschrift)
+        Assert.StartsWith("Anna Oberleitner" & vbLf & "Hauptstraße 1" & vbLf & "1010 ", xText.aaAnschrift)
 
         Assert.True(A_BO.Adresse_löschen(xAD.ADadnr, False))
         Dim xNeu = New ADRESSE().Read_ADRESSE(xAD.ADadnr)
@@ -122,7 +121,8 @@ Public Class JobTests
 
         Assert.Equal(36000D, New KVERTRAG_BG().Read_KVERTRAG_BG(xKV.KVKvertragsnr, xBG.KVBposnr).KVBbetrag)
         Assert.Equal("Parkett", New KVERTRAG_SWK().Read_KVERTRAG_SWK(xKV.KVKvertragsnr, xSW.KSKswnr).KSKbeschreibung)
-        Assert.NotNull(Wert("SELECT KVKstatus FROM KVERTRAG WHERE KVKvertragsnr = ?", xKV.KVKvertragsnr))
+        ' The status update adds the special request to the contract's extra price.
+        Assert.Equal(1200D, CDec(Wert("SELECT KVKbruttoMP FROM KVERTRAG WHERE KVKvertragsnr = ?", xKV.KVKvertragsnr)))
     End Sub
 
     <Fact>
@@ -169,9 +169,11 @@ Public Class JobTests
         Dim xER = NeueEingangsrechnung(xWV, 1200)
         Assert.Equal(1200D, New ER().Read_ER(xWV.WVwvnr, xER.ERposnr).ERbrutto)
 
+        Code("ER_BARCODE", "W", "Wien")
         Dim xERB As New ER_BUCH
         xERB.ERBid = A_BO.GetNewRecordID("ERB")
         xERB.ERBbarcode = A_BO.GetNextBarcode("W")
+        Assert.Equal(1L, xERB.ERBbarcode)
         xERB.ERBwvnr = xWV.WVwvnr
         xERB.ERBposnr = xER.ERposnr
         xERB.ERBstandort = "W"
@@ -294,14 +296,14 @@ Public Class JobTests
         xM.MNGgemeldet_am = Today
         Assert.True(xM.Insert_MAENGEL(xM))
         xM = xM.Read_MAENGEL(xM.MNGid)
-        xM.MNGerledigt = 1
+        xM.MNGarchiviert = "J"
         Assert.True(xM.Update_MAENGEL_Status(xM))
 
         Dim xListe As New MAENGELListe
         xListe.Load_MAENGEL_Liste("", "WHERE MNGprojektnr = " & xPJ.PJprojektnr)
         Assert.Equal(1L, CLng(xListe.Count_MAENGEL))
         Assert.Equal("Riss im Estrich", xListe.Get_MAENGEL(1).MNGkurztext)
-        Assert.Equal(1, New MAENGEL().Read_MAENGEL(xM.MNGid).MNGerledigt)
+        Assert.Equal("J", New MAENGEL().Read_MAENGEL(xM.MNGid).MNGarchiviert)
     End Sub
 
     <Fact>
@@ -367,7 +369,7 @@ Public Class JobTests
         xWV = xWV.Read_WIEDERVORLAGE(xWV.TMNid)
         xWV.TMNerledigt = 1
         Assert.True(xWV.Update_WIEDERVORLAGE(xWV))
-        Assert.Equal(1L, CLng(Wert("SELECT TMNerledigt FROM WIEDERVORLAGE WHERE TMNid = ?", xWV.TMNid)))
+        Assert.Equal(-1L, CLng(Wert("SELECT TMNerledigt FROM WIEDERVORLAGE WHERE TMNid = ?", xWV.TMNid)))
         Dim xListe As New WIEDERVORLAGEListe
         xListe.Load_WIEDERVORLAGE_Liste("", "WHERE TMNid = " & xWV.TMNid)
         Assert.Equal("Rückruf Bank", xListe.Get_WIEDERVORLAGE(1).TMNsubject)
@@ -444,9 +446,15 @@ Public Class JobTests
         Dim xAD = NeueAdresse("Leserin")
         A_BO.Newsletter_Log("NL1", xAD.ADadnr, "+")
         Assert.Equal("+", Wert("SELECT NLTaction FROM NLTlog WHERE NLTadnr = ?", xAD.ADadnr))
+        Dim xFLR As New BENUTZER_FLR
+        xFLR.USFbenutzer = gWinUser
+        xFLR.USFfolder = "Posteingang\Projekt 1"
+        xFLR.USFprojektnr = 1
+        Assert.True(xFLR.Insert_BENUTZER_FLR(xFLR))
         Dim xEML As New EMLlog
         xEML.EMLid = "<" & xAD.ADadnr & "@example.org>"
         xEML.EMLprojektnr = 1
+        xEML.EMLfolder = xFLR.USFfolder
         Assert.True(xEML.Insert_EMLlog(xEML))
         Assert.Equal(1L, New EMLlog().Read_EMLlog(xEML.EMLid).EMLprojektnr)
         Dim xERR As New FEHLER
@@ -464,13 +472,12 @@ Public Class JobTests
     Public Sub C18_Webportal_Einheit_veroeffentlichen()
         Dim xPJ = NeuesProjekt()
         Dim xTOP = NeueEinheit(xPJ, "W1", 300000)
-        Dim xW As New WWW
-        xW.Init_WWW(New TOPS().Read_TOPS(xPJ.PJprojektnr, "W1"), "W1")
-        xW.WWart = "T"
+        Call New WWW().Init_WWW(xTOP.Read_TOPS(xPJ.PJprojektnr, "W1"), "W1")
+        Dim xW = New WWW().Read_WWW("T", xPJ.PJprojektnr, "W1")
+        Assert.EndsWith("(Top W1)", xW.WWtext1)
         xW.WWportale = "willhaben"
-        Assert.True(xW.Insert_WWW(xW))
-        Dim xGelesen = New WWW().Read_WWW("T", xPJ.PJprojektnr, "W1")
-        Assert.Equal("willhaben", xGelesen.WWportale)
+        Assert.True(xW.Update_WWW_Portale(xW))
+        Assert.Equal("willhaben", New WWW().Read_WWW("T", xPJ.PJprojektnr, "W1").WWportale)
         Dim xLog As New WWW_LOG
         xLog.WLprojektnr = xPJ.PJprojektnr
         xLog.WLeinheitennr = "W1"

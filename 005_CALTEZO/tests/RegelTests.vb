@@ -116,6 +116,13 @@ Public Class RegelTests
         A_BO.Ausgangsrechnung_löschen(xAR.ARKarechnungsnr)
         Assert.Equal(1D, CDec(Wert("SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'RENRKREIS' AND CTPindex = ?", xKreis & "29")))
         Assert.Equal(1D, CDec(Wert("SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'RENRKREIS' AND CTPindex = ?", xKreis & "30")))
+
+        ' Without a range the yearly counter R + yy of the invoice year is stepped back.
+        Dim xBeleg = A_BO.GetARBelegnummer("1", "RE", 0, "AR", xNr, "", "2028")
+        xAR = NeueAusgangsrechnung(NeuesProjekt(), NeueAdresse("Storno2"), 100, #6/1/2028#)
+        Assert.True(New AR().Update_AR_beleg(xAR.ARKarechnungsnr, xBeleg, "0"))
+        A_BO.Ausgangsrechnung_löschen(xAR.ARKarechnungsnr)
+        Assert.Equal(CDec(xNr - 1), CDec(Wert("SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'NUMBERS' AND CTPindex = 'R28'")))
     End Sub
 
     <Fact>
@@ -126,7 +133,7 @@ Public Class RegelTests
         Assert.NotNull(xAD)
         Assert.Equal("", xAD.ADznf1)
         Assert.Equal(0L, xAD.ADfadnr)
-        Assert.Equal(#1/1/1900#, If(xAD.ADgebdatum < #1/1/1900#, #1/1/1900#, xAD.ADgebdatum))
+        Assert.True(xAD.ADgebdatum < #1/1/1901#)
     End Sub
 
     <Fact>

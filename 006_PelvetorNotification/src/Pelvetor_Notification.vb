@@ -456,6 +456,7 @@ NextJ:
                 Dim standorte = ""
                 Dim konnte = ""
                 Dim standortcount As Long = 0
+                Dim letzter As String = Nothing
 
                 ' This selects contracts signed after the cut-off date that have no notification
                 ' date yet and have a unit of one of the listed types.
@@ -466,7 +467,10 @@ NextJ:
                 'Loop through each row
                 If RDR.HasRows Then
                     Do While RDR.Read
-                        standortcount = 1
+                        ' Rows come sorted by area: each area is named and counted once.
+                        If CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString)) = letzter Then Continue Do
+                        letzter = CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString))
+                        standortcount += 1
                         Select Case CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString))
                             Case "001"
                                 standorte = "PELLEVIK Vorarlberg"
@@ -485,8 +489,8 @@ NextJ:
                         If standortcount = 1 Then konnte = " konnte "
                         If standortcount > 1 Then konnte = " konnten "
 
-                        ' A mail is built and sent inside the read loop, once for each row
-                        ' returned.
+                    Loop
+                        ' After the loop one mail names every area found.
                         Dim msg As New Outlook.Storage.Message(DokPath & "\PELLEVIK_Abschlussglocke.msg", IO.FileAccess.Read)
                         Dim MailMsg As New Net.Mail.MailMessage
                         With MailMsg
@@ -533,7 +537,6 @@ NextJ:
                             If nOutput Then Console.WriteLine(ex.ToString)
                             Logfill("Fehler beim Senden PELLEVIK-Glocke" & vbNewLine & ex.ToString, xLogfile)
                         End Try
-                    Loop
                 End If
 
                 ' This marks every contract signed after the cut-off that has no notification date

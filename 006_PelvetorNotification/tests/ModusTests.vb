@@ -100,7 +100,7 @@ Public Class ModusTests
     End Sub
 
     Private Function Kaeufer(ByVal nName As String, ByVal nGeburtstag As Date, ByVal nProjekt As PROJEKT, ByVal nUebergabe As Date, ByVal nUnterschrift As Date) As ADRESSE
-        Dim xAD As New ADRESSE With {.ADadnr = A_BO.GetNewRecordID("AD"), .ADznf1 = nName, .ADsube = nName & " Eva", .ADbriefa = "Liebe Frau " & nName,
+        Dim xAD As New ADRESSE With {.ADadnr = A_BO.GetNewRecordID("AD"), .ADanrede = "1", .ADznf1 = nName, .ADvnf2 = "Eva", .ADsube = nName & " Eva", .ADbriefa = "Liebe Frau " & nName,
             .ADemail = nName.ToLower & "@localhost", .ADgebdatum = nGeburtstag, .ADloek = ""}
         Assert.True(xAD.Insert_ADRESSE(xAD))
         Dim xNr = A_BO.GetNewRecordID("KV")
@@ -118,6 +118,7 @@ Public Class ModusTests
         Dim xOrdner As String = ""
         ' Without sender and copy address the mode does nothing.
         Assert.Empty(Programmlauf.Starten(xOrdner, "BD", "001"))
+        Assert.False(File.Exists(Path.Combine(xOrdner, "Pelvetor_Notification.log")))
         Dim xMails = Programmlauf.Starten(xOrdner, "BD", "001", "marketing@localhost", "kopie@localhost")
 
         Dim xMail = Assert.Single(xMails)

@@ -97,6 +97,7 @@ Public Class Programmlauf
             .WorkingDirectory = nOrdner, .UseShellExecute = False}
         xStart.EnvironmentVariables("MONO_IOMAP") = "all"
         xStart.EnvironmentVariables("LANG") = "de_AT.UTF-8"
+        xStart.EnvironmentVariables.Remove("DISPLAY")
         Using xLauf = Process.Start(xStart)
             If Not xLauf.WaitForExit(180000) Then
                 xLauf.Kill()

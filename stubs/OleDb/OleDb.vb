@@ -87,7 +87,13 @@ Namespace Global.System.Data.OleDb
                 Dim lMuster = Globalization.CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern.ToLowerInvariant().TrimStart("%"c)
                 Ausfuehren("SET DateStyle = 'ISO, " & If(lMuster.StartsWith("d"), "DMY", If(lMuster.StartsWith("y"), "YMD", "MDY")) & "'")
                 SyncLock mVorbereitet
-                    If mVorbereitet.Add(Database) Then Ausfuehren(SqlDialekt.Funktionen)
+                    If mVorbereitet.Add(Database) Then
+                        Try
+                            Ausfuehren(SqlDialekt.Funktionen)
+                        Catch ex As PostgresException
+                            mVorbereitet.Remove(Database) ' another program was defining them at the same moment
+                        End Try
+                    End If
                 End SyncLock
             Catch ex As NpgsqlException
                 Throw OleDbException.Aus(ex)
@@ -261,7 +267,6 @@ Namespace Global.System.Data.OleDb
                     Return nArbeit(lCmd)
                 End Using
             Catch ex As NpgsqlException
-                IO.File.AppendAllText("/tmp/oledb-trace.log", ex.Message & vbLf & "   " & lSQL & vbLf & "   " & CommandText & vbLf) 'TRACE
                 Throw OleDbException.Aus(ex)
             End Try
         End Function
@@ -576,11 +581,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Overrides Function GetBytes(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer() As Byte, ByVal bufferOffset As Integer, ByVal length As Integer) As Long
-            Dim lDaten = CType(GetValue(ordinal), Byte())
-            If buffer Is Nothing Then Return lDaten.Length
-            Dim n = CInt(Math.Max(0, Math.Min(length, lDaten.Length - dataOffset)))
-            Array.Copy(lDaten, dataOffset, buffer, bufferOffset, n)
-            Return n
+            Throw New NotSupportedException()
         End Function
 
         Public Overrides Function GetChar(ByVal ordinal As Integer) As Char
@@ -588,11 +589,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Overrides Function GetChars(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer() As Char, ByVal bufferOffset As Integer, ByVal length As Integer) As Long
-            Dim lText = GetString(ordinal)
-            If buffer Is Nothing Then Return lText.Length
-            Dim n = CInt(Math.Max(0, Math.Min(length, lText.Length - dataOffset)))
-            lText.CopyTo(CInt(dataOffset), buffer, bufferOffset, n)
-            Return n
+            Throw New NotSupportedException()
         End Function
 
         Public Overrides Function GetDateTime(ByVal ordinal As Integer) As DateTime

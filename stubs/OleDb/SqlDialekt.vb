@@ -7,14 +7,21 @@ Namespace Global.System.Data.OleDb
 
     Friend Module SqlDialekt
 
-        ''' <summary>SQL Server's functions, defined in each database when the stand-in first opens it.</summary>
+        ''' <summary>
+        ''' SQL Server's functions, defined in each database when the stand-in first opens it, and = / &lt;&gt; between a
+        ''' text column and a number, which SQL Server compares after turning the text into a number.
+        ''' </summary>
         Friend Const Funktionen As String =
             "CREATE OR REPLACE FUNCTION getdate() RETURNS timestamp LANGUAGE sql AS 'SELECT localtimestamp(3)';" &
             "CREATE OR REPLACE FUNCTION year(timestamp) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT extract(year FROM $1)::int';" &
             "CREATE OR REPLACE FUNCTION month(timestamp) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT extract(month FROM $1)::int';" &
             "CREATE OR REPLACE FUNCTION day(timestamp) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT extract(day FROM $1)::int';" &
             "CREATE OR REPLACE FUNCTION isnull(anyelement, anyelement) RETURNS anyelement LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2)';" &
-            "CREATE OR REPLACE FUNCTION len(text) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim($1))';"
+            "CREATE OR REPLACE FUNCTION len(text) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim($1))';" &
+            "CREATE OR REPLACE FUNCTION text_gleich_zahl(text, bigint) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1::numeric = $2';" &
+            "CREATE OR REPLACE FUNCTION text_ungleich_zahl(text, bigint) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1::numeric <> $2';" &
+            "DO $$ BEGIN CREATE OPERATOR = (LEFTARG = text, RIGHTARG = bigint, FUNCTION = text_gleich_zahl);" &
+            "CREATE OPERATOR <> (LEFTARG = text, RIGHTARG = bigint, FUNCTION = text_ungleich_zahl); EXCEPTION WHEN duplicate_function THEN NULL; END $$;"
 
         Private ReadOnly mZeit As New Regex("^\d{1,2}:\d{2}(:\d{2})?( ?[AP]M)?$", RegexOptions.IgnoreCase)
         Private ReadOnly mAccessDatum As New Regex("\G#(\d{1,2})/(\d{1,2})/(\d{4})( [\d:]+)?#")
@@ -75,6 +82,7 @@ Namespace Global.System.Data.OleDb
             Dim lSperren = Regex.IsMatch(q, "\bWITH\s*\(\s*UPDLOCK\s*\)", O)
             q = Regex.Replace(q, "\s*\bWITH\s*\(\s*UPDLOCK\s*\)", "", O)
             q = Regex.Replace(q, "\bCHAR\s*\(", "chr(", O)
+            q = Regex.Replace(q, "\bLIKE\b", "ILIKE", O) ' SQL Server's collation compares without case
             q = Aufrufe(q, "DATEADD", Function(a) String.Format("({2} + ({1}) * interval '1 {0}')", a(0), a(1), a(2)))
             q = Aufrufe(q, "DATEPART", Function(a) String.Format("extract({0} FROM {1})::int", a(0), a(1)))
             q = Aufrufe(q, "CONVERT", Function(a) String.Format("CAST({1} AS {0})", a(0), a(1)))
