@@ -3,7 +3,7 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' Example host of the Outlook add-in SyreRix. It does Outlook's part and no more: it sets up the
-''' registry values the add-in reads (when missing), creates the Outlook stand-in with its folders
+''' registry values the add-in reads, creates the Outlook stand-in with its folders
 ''' and a few items, loads Connect as Outlook loads an add-in (OnConnection, OnStartupComplete) and
 ''' shows an explorer window: pick a folder and items (the selection), edit an item's properties,
 ''' press the add-in's "Pelvetor" button, save, send or delete items; closing the window shuts the
@@ -30,16 +30,17 @@ Public Module Beispiel
 
     ''' <summary>
     ''' The values the add-in's setup would write: the program folder (this folder, with the config
-    ''' file and the button images), active, the folder of PelvetorMain.mdb, the last company and user.
+    ''' file and the button images), the folder of PelvetorMain.mdb, the company and user of
+    ''' beispiel.sql; Active stays as it is ("0" switches the add-in off), "1" when missing.
     ''' </summary>
     Private Sub Einrichten()
         Dim lAddIn = Registry.CurrentUser.CreateSubKey("Software\Pelvetor\OutlookAddIn")
-        If lAddIn.GetValue("PathPGM") Is Nothing Then lAddIn.SetValue("PathPGM", AppDomain.CurrentDomain.BaseDirectory)
+        lAddIn.SetValue("PathPGM", AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c) & "/")
         If lAddIn.GetValue("Active") Is Nothing Then lAddIn.SetValue("Active", "1")
-        If lAddIn.GetValue("PathDB") Is Nothing Then lAddIn.SetValue("PathDB", AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c))
+        lAddIn.SetValue("PathDB", AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c))
         Dim lPelvetor = Registry.CurrentUser.CreateSubKey("Software\Pelvetor")
-        If lPelvetor.GetValue("LastFirma") Is Nothing Then lPelvetor.SetValue("LastFirma", "1")
-        If lPelvetor.GetValue("LastUser") Is Nothing Then lPelvetor.SetValue("LastUser", "admin")
+        lPelvetor.SetValue("LastFirma", "1")
+        lPelvetor.SetValue("LastUser", "admin")
     End Sub
 
     ''' <summary>Two mails (one received, one to send), an appointment, a contact and a task.</summary>
@@ -51,6 +52,7 @@ Public Module Beispiel
         lMail.SenderEmailAddress = "kunde@example.com"
         lMail.SenderName = "Kunde"
         lMail.ReceivedByName = Environment.UserName
+        lMail.SentOn = Now.AddMinutes(-5)
         lMail.ReceivedTime = Now
         lMail.To = "office@example.com"
         lMail.Move(lOrdner.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox))

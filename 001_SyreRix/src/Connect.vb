@@ -209,7 +209,7 @@ Partial Public Class Connect
                 'DebugLogging'
                 PrintLog("Start", "-- Exit: ActiveExplorer ist leer, Count = " & ApplicationObject.Explorers.Count)
                 For i As Long = 1 To ApplicationObject.Explorers.Count
-                    PrintLog("Start", "-- Exit: " & ApplicationObject.Explorers(i - 1).Caption)
+                    PrintLog("Start", "-- Exit: " & ApplicationObject.Explorers(i).Caption)
                 Next
                 ' Returns with folder events already hooked but no button, and ERRflag stays
                 ' False.

@@ -20,13 +20,25 @@ Public Class AddInTests
     Public Sub J13_Start_und_Ende_verbinden_und_trennen()
         Assert.Equal("Pelvetor", Knopf.Caption)
         Assert.True(Knopf.Visible)
-        Dim lSperre = AppDomain.CurrentDomain.BaseDirectory & "OutlookAddIn_" & Environment.MachineName & ".MailIn"
+        Dim lSperre = Programm & "OutlookAddIn_" & Environment.MachineName & ".MailIn"
         IO.File.WriteAllText(lSperre, "")
         Beenden()
         Assert.Null(App.ActiveExplorer.CommandBars("Standard").FindControl(Tag:="891"))
         Assert.False(IO.File.Exists(lSperre))
         Assert.Null(GCON.syKonstanten.gCnn)
         Assert.Empty(Unerwartet)
+    End Sub
+
+    <Fact>
+    Public Sub J13_Start_ohne_aktives_Fenster_haengt_nur_die_Ordner_an()
+        Starten(nOhneFenster:=True)
+        Assert.Null(App.Explorers(1).CommandBars("Standard").FindControl(Tag:="891"))
+        Assert.Empty(Unerwartet)
+        Dim lAufgabe = Aufgabe(940203)
+        lAufgabe.Complete = True
+        lAufgabe.Save()
+        App.Ereignisse_ausliefern()
+        Assert.Equal("*", Zeilen("SELECT * FROM WIEDERVORLAGE WHERE TMNid = ?", 940203).Single()("TMNsynch"))
     End Sub
 
     ''' <summary>The case filed for a subject (the newest), or Nothing.</summary>
@@ -77,7 +89,7 @@ Public Class AddInTests
         Dim lFall = Fall(lTermin.Subject)
         Assert.Equal(-4L, CLng(lFall("GFgfvorlagenr")))
         Assert.Equal(lTermin.Start, CDate(lFall("GFdatum")))
-        Assert.Equal("*1|" & lFall("GFgfnummer"), lTermin.BillingInformation)
+        Assert.Equal("*94|" & lFall("GFgfnummer"), lTermin.BillingInformation)
         Assert.Single(Zeilen("SELECT * FROM GFALL_AKT WHERE GFAgfnummer = ?", lFall("GFgfnummer")))
         ' Filed once: a second press only says so.
         Bedienen(Drücken("OK"))
@@ -129,7 +141,7 @@ Public Class AddInTests
         Assert.Contains("Bitte prüfen", lNeu.HTMLBody)
         Assert.Contains("Text zu " & lMail.Subject, lNeu.HTMLBody)
         Assert.Equal(7, lNeu.BillingInformation.Split("|"c).Length)
-        Assert.StartsWith("1|0|", lNeu.BillingInformation)
+        Assert.StartsWith("94|0|", lNeu.BillingInformation)
         Assert.True(CLng(lNeu.Mileage) > CLng(lFall("GFgfnummer")))
         Assert.Empty(Unerwartet)
     End Sub
@@ -157,7 +169,7 @@ Public Class AddInTests
         SQL("Pelvetor", "DELETE FROM GFALL_VTL WHERE GFVgfnummer = ?", nFall)
         SQL("Pelvetor", "DELETE FROM GFALL_AKT WHERE GFAgfnummer = ?", nFall)
         Dim lMail = Mail(nBetreff, "office@firma.test", "karla@kunde.test; bernd@berater.test")
-        lMail.BillingInformation = "1|0|0|0|N"
+        lMail.BillingInformation = "94|0|0|0|N"
         lMail.Mileage = CStr(nFall)
         lMail.Send()
         Warten(Function() lMail.Subject.EndsWith(ChrW(&HA0)))
@@ -172,7 +184,7 @@ Public Class AddInTests
         Assert.Equal(-3L, CLng(lFall("GFgfvorlagenr")))
         Assert.Equal("D", Zeilen("SELECT * FROM GFALL_AKT WHERE GFAgfnummer = ?", 940101).Single()("GFAart"))
         Assert.Equal({940001L, 940002L, 940003L}, Zeilen("SELECT * FROM GFALL_VTL WHERE GFVgfnummer = ? ORDER BY GFVadnr", 940101).Select(Function(v) CLng(v("GFVadnr"))).ToArray)
-        Assert.Matches("^1\|0\|0\|0\|N\|done \d", lMail.BillingInformation)
+        Assert.Matches("^94\|0\|0\|0\|N\|done \d", lMail.BillingInformation)
         Assert.Same(Ordner(Outlook.OlDefaultFolders.olFolderSentMail), lMail.Parent)
         Assert.Empty(Unerwartet)
     End Sub
@@ -188,7 +200,7 @@ Public Class AddInTests
         Assert.Equal(CStr(lFall("GFgfnummer")), lMail.Mileage)
         Assert.Equal("E", Zeilen("SELECT * FROM GFALL_AKT WHERE GFAgfnummer = ?", lFall("GFgfnummer")).Single()("GFAart"))
         Assert.Equal(940003L, CLng(Zeilen("SELECT * FROM GFALL_VTL WHERE GFVgfnummer = ?", lFall("GFgfnummer")).Single()("GFVadnr")))
-        Assert.Matches("^1\|0\|0\|0\|.*\|done \d", lMail.BillingInformation)
+        Assert.Matches("^94\|0\|0\|0\|.*\|done \d", lMail.BillingInformation)
         Assert.StartsWith("Email in Pelvetor ablegen?: ", Fenster.First)
         Assert.Empty(Unerwartet)
     End Sub
@@ -213,14 +225,14 @@ Public Class AddInTests
         Dim lTermin As Outlook.AppointmentItem = App.CreateItem(Outlook.OlItemType.olAppointmentItem)
         lTermin.Subject = "J9 Übergabe " & Now.Ticks
         lTermin.Start = Today.AddDays(5).AddHours(14)
-        lTermin.BillingInformation = "1|940003|0"
+        lTermin.BillingInformation = "94|940003|0"
         Bedienen(Drücken("OK"))
         lTermin.Save()
         App.Ereignisse_ausliefern()
 
         Dim lFall = Fall(lTermin.Subject)
         Assert.Equal(-4L, CLng(lFall("GFgfvorlagenr")))
-        Assert.Equal("1|" & lFall("GFgfnummer"), lTermin.BillingInformation)
+        Assert.Equal("94|" & lFall("GFgfnummer"), lTermin.BillingInformation)
         Assert.Equal(940003L, CLng(Zeilen("SELECT * FROM GFALL_VTL WHERE GFVgfnummer = ?", lFall("GFgfnummer")).Single()("GFVadnr")))
         Assert.Empty(Unerwartet)
     End Sub
@@ -243,14 +255,14 @@ Public Class AddInTests
         Assert.Empty(Unerwartet)
     End Sub
 
-    ''' <summary>A follow-up of user "test" and a task linked to it.</summary>
+    ''' <summary>A follow-up of user "syrerix" and a task linked to it.</summary>
     Private Function Aufgabe(ByVal nId As Long) As Outlook.TaskItem
         SQL("Pelvetor", "DELETE FROM WIEDERVORLAGE WHERE TMNid = ?", nId)
         SQL("Pelvetor", "INSERT INTO WIEDERVORLAGE (TMNbenutzer, TMNid, TMNgfnummer, TMNdatum, TMNsubject, TMNtext, TMNsynch, TMNerledigt) VALUES (?, ?, ?, ?, ?, ?, ?, ?)",
-            "test", nId, 0, Today, "Nachfassen", "", " ", 0)
+            "syrerix", nId, 0, Today, "Nachfassen", "", " ", 0)
         Dim lAufgabe As Outlook.TaskItem = App.CreateItem(Outlook.OlItemType.olTaskItem)
         lAufgabe.Subject = "Nachfassen"
-        lAufgabe.BillingInformation = "1|" & nId
+        lAufgabe.BillingInformation = "94|" & nId
         lAufgabe.Save()
         App.Ereignisse_ausliefern()
         Return lAufgabe

@@ -94,7 +94,8 @@ Public Class ImportTests
         Assert.True(File.Exists(Path.Combine(xEin, "Processed", "status.xml")))
         Assert.False(File.Exists(Path.Combine(xEin, "notiz.txt")))
         Assert.True(File.Exists(Path.Combine(xEin, "kaputt.xml")))
-        Assert.NotEmpty(Directory.GetFiles(Path.Combine(xExe, "eventlog"), "*", SearchOption.AllDirectories))
+        Assert.Contains(Directory.GetFiles(Path.Combine(xExe, "eventlog"), "*.log", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f)),
+                        Function(t) t.Contains("Source: ELO-Import") AndAlso t.Contains("kaputt.xml"))
 
         ' The same file again: A is a duplicate in status 0 and takes the new values, and the file
         ' goes beside the first one in Processed.

@@ -10,6 +10,8 @@ Public Class Programmlauf
     Public Shared ReadOnly Repo As String = RepoSuchen()
 
     Public Sub New()
+        ' A message box of CALTEZO fails at once instead of waiting for a click.
+        Environment.SetEnvironmentVariable("DISPLAY", Nothing)
         Dim xSetup = Process.Start(New ProcessStartInfo("bash", Path.Combine(Repo, "005_CALTEZO", "db", "setup.sh") & " " & Datenbank & " projektcontrolling") With {.UseShellExecute = False})
         xSetup.WaitForExit()
         If xSetup.ExitCode <> 0 Then Throw New InvalidOperationException("setup.sh endete mit " & xSetup.ExitCode)
@@ -42,7 +44,6 @@ Public Class Programmlauf
             .WorkingDirectory = nOrdner, .UseShellExecute = False}
         xStart.EnvironmentVariables("MONO_IOMAP") = "all"
         xStart.EnvironmentVariables("LANG") = "de_AT.UTF-8"
-        xStart.EnvironmentVariables.Remove("DISPLAY")
         xStart.EnvironmentVariables("MONO_EVENTLOG_TYPE") = "local:" & Path.Combine(nOrdner, "eventlog")
         Using xLauf = Process.Start(xStart)
             If Not xLauf.WaitForExit(180000) Then

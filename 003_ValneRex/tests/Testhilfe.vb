@@ -18,6 +18,8 @@ Friend Module Testhilfe
         Dim db As New GCON.dbConnection
         db.Connect(If(Environment.GetEnvironmentVariable("VALNEREX_DB"), "PELVETOR"), "S")
         Assert.Equal(ConnectionState.Open, GCON.syKonstanten.gCnn.State)
+        ' As the add-in does after connecting: the code lists the dialogs and Insert_ADRESSE read.
+        CALTEZO.A_BO.InitCodetabelle("OutlookAddIn")
         mVerbunden = True
     End Sub
 
@@ -39,36 +41,36 @@ Friend Module Testhilfe
 
     ''' <summary>
     ''' Runs nAktion on the control of type T once the dialog showing it is open. Call it right
-    ''' before the statement that opens the dialog.
+    ''' before the statement that opens the dialog. The action runs from the dialog's message
+    ''' loop, so a MsgBox it raises is closed by the next tick; a dialog still open two ticks
+    ''' later is closed and noted in Fehler.
     ''' </summary>
     Sub Beim_Oeffnen(Of T As Control)(ByVal nAktion As Action(Of T))
         Dim lTimer As New Timer With {.Interval = 200}
-        Dim lTicks As Integer
+        Dim lTicks, lGetanTick As Integer
         Dim lGetan As Form = Nothing
         Fehler = ""
         AddHandler lTimer.Tick,
             Sub()
                 lTicks += 1
-                If lGetan IsNot Nothing Then
-                    ' The action had a tick to close the dialog.
-                    lTimer.Stop()
-                    If lGetan.Visible Then
-                        Fehler &= "Dialog blieb offen: " & lGetan.Text & vbCrLf
-                        lGetan.Close()
-                    End If
+                If lGetan IsNot Nothing AndAlso Not lGetan.Visible Then
+                    ' Done: the dialog closed.
+                    lTimer.Dispose()
                     Exit Sub
                 End If
                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                    If Not f.Visible Then Continue For
+                    If Not f.Visible OrElse f Is lGetan Then Continue For
                     Dim c As T = If(TypeOf f Is T, DirectCast(CObj(f), T), f.Controls.OfType(Of T)().FirstOrDefault())
-                    If c IsNot Nothing Then
+                    If c IsNot Nothing AndAlso lGetan Is Nothing Then
                         lGetan = f
-                        Try
-                            nAktion(c)
-                        Catch ex As Exception
-                            Fehler &= ex.ToString & vbCrLf
-                        End Try
-                        Exit Sub
+                        lGetanTick = lTicks
+                        f.BeginInvoke(New MethodInvoker(Sub()
+                                                            Try
+                                                                nAktion(c)
+                                                            Catch ex As Exception
+                                                                Fehler &= ex.ToString & vbCrLf
+                                                            End Try
+                                                        End Sub))
                     ElseIf Not TypeOf f Is ValneRex.FormWindow OrElse lTicks > 100 Then
                         ' Mono's MessageBox form keeps its text in msgbox_text.
                         Dim lText = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -76,6 +78,13 @@ Friend Module Testhilfe
                         f.Close()
                     End If
                 Next
+                If lGetan IsNot Nothing AndAlso lTicks > lGetanTick + 2 Then
+                    lTimer.Dispose()
+                    If lGetan.Visible Then
+                        Fehler &= "Dialog blieb offen: " & lGetan.Text & vbCrLf
+                        lGetan.Close()
+                    End If
+                End If
             End Sub
         lTimer.Start()
     End Sub

@@ -22,6 +22,8 @@ namespace FenviRo.Tests {
         public readonly ADRESSE Vermieter;
 
         public Mahnlauf() {
+            // A message box of CALTEZO fails at once instead of waiting for a click.
+            Environment.SetEnvironmentVariable("DISPLAY", null);
             string repo = Repo();
             foreach (string skript in new[] { Path.Combine(repo, "005_CALTEZO", "db", "setup.sh") + " " + Datenbank, Path.Combine(repo, "stubs", "smtp", "sink.sh") + " start" }) {
                 using (Process lauf = Process.Start(new ProcessStartInfo("bash", skript) { UseShellExecute = false })) {
@@ -40,6 +42,8 @@ namespace FenviRo.Tests {
                        "VALUES ('*PAR', 'MMA', 'S', 1, 'Mahnung1.html|Mahnung2.html', ?, 'hausverwaltung@localhost|geheim', 'kopie1@localhost||bcc1@localhost', 'kopie2@localhost', 'protokoll@localhost|chef@localhost', 14, 28, '')",
                        "127.0.0.1|" + (Environment.GetEnvironmentVariable("SMTP_SINK_PORT") ?? "2525") + "|N");
             Ausfuehren("INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPcodeart, CTPsort, CTPtxt1, CTPtxt3, CTPloek) VALUES ('EINHEITENART', 'W', 'A', 1, 'Wohnung', '1', '')");
+            Ausfuehren("INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPcodeart, CTPsort, CTPtxt1, CTPloek) VALUES ('LAND', 'A', 'A', 1, 'Österreich', '')");
+            Ausfuehren("INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPcodeart, CTPsort, CTPtxt1, CTPloek) VALUES ('TITEL', '0', 'A', 1, '-', '')");
             Vermieter = Adresse("Seeblick Errichtungs GmbH", "");
             Projekt = new PROJEKT { PJprojektnr = A_BO.PJ_GetProjektnr(), PJname = "Seeblick", PJkurzzeichen = "SEE", PJbereich = "001", PJland = "A", PJwcd = "EUR",
                 PJstrasse = "Seestraße 5", PJplz = "6900", PJort = "Bregenz", PJbankMV = "Landesbank", PJbankbicMV = "LBANATWW", PJbankibanMV = "AT11 2222 3333 4444 5555", PJbankWortlautMV = "Seeblick Mieten" };
@@ -51,7 +55,7 @@ namespace FenviRo.Tests {
             Path.GetFullPath(Path.Combine(Path.GetDirectoryName(quelle), "..", ".."));
 
         public static ADRESSE Adresse(string name, string email) {
-            ADRESSE ad = new ADRESSE { ADadnr = A_BO.GetNewRecordID("AD"), ADanrede = "1", ADznf1 = name, ADsube = name, ADbriefa = "Sehr geehrte(r) " + name, ADemail = email, ADland = "A", ADloek = "" };
+            ADRESSE ad = new ADRESSE { ADadnr = A_BO.GetNewRecordID("AD"), ADanrede = "1", ADtitel = "0", ADznf1 = name, ADsube = name, ADbriefa = "Sehr geehrte(r) " + name, ADemail = email, ADland = "A", ADloek = "" };
             Assert.True(ad.Insert_ADRESSE(ad));
             return ad;
         }
@@ -103,7 +107,6 @@ namespace FenviRo.Tests {
             ProcessStartInfo start = new ProcessStartInfo("mono", "FenviRo.exe " + string.Join(" ", args)) { WorkingDirectory = ordner, UseShellExecute = false };
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             start.EnvironmentVariables["LANG"] = "de_AT.UTF-8";
-            start.EnvironmentVariables.Remove("DISPLAY");
             start.EnvironmentVariables["MONO_EVENTLOG_TYPE"] = "local:" + Path.Combine(ordner, "eventlog");
             using (Process lauf = Process.Start(start)) {
                 if (!lauf.WaitForExit(180000)) { lauf.Kill(); throw new TimeoutException("FenviRo.exe endet nicht"); }

@@ -367,7 +367,7 @@ NextJ:
             ' xArgs(2) is the sender; xArgs(3) is the BCC address, and an empty string means no
             ' BCC.
             If xArgs(0) = "BD" Then ' Alle Geburtstage eines Bereichs -----------------------------------------------------------
-                If xArgs.Length < 2 Then Exit Sub
+                If xArgs.Length < 4 Then Exit Sub
                 If nOutput Then Console.WriteLine("PC5 = " & Programmoptionen.PARPC5.x1)
                 Dim nuzStr As String = ""
                 Dim CMD As OleDbCommand = Nothing

@@ -15,7 +15,7 @@ Public Class ModusTests
     End Function
 
     Private Sub Rechnung(ByVal nNr As String, ByVal nFreigabe1 As String, ByVal nFreigabe2 As String, ByVal nStatus As String, ByVal nGF As Long, ByVal nZahlbetrag As Decimal, ByVal nBrutto4 As Decimal)
-        Dim xER As New ER With {.ERwvnr = A_BO.GetNewRecordID("WV"), .ERposnr = 1, .ERprojektnr = D.Vorarlberg.PJprojektnr, .ERadnr = D.Lieferant.ADadnr,
+        Dim xER As New ER With {.ERwvnr = D.Werkvertrag.WVwvnr, .ERposnr = A_BO.GetNewRecordID("ER"), .ERprojektnr = D.Vorarlberg.PJprojektnr, .ERbaulos = "1", .ERgewgruppe = "2", .ERgewerknr = "07", .ERwkurs = 1, .ERwcode = "EUR", .ERadnr = D.Lieferant.ADadnr,
             .ERerechnungsnr = nNr, .ERdatum = #12/1/2026#, .ERfbUser = nFreigabe1, .ERfbUser2 = nFreigabe2, .ERfbStatus = nStatus, .ERgfnummer = nGF,
             .ERzahlbetrag = nZahlbetrag, .ERbrutto4 = nBrutto4}
         Assert.True(xER.Insert_ER(xER))
@@ -41,14 +41,14 @@ Public Class ModusTests
         Dim xGruber = Assert.Single(An(xMails, "gruber@localhost"))
         Assert.Contains("<td>R-2</td>", Text(xGruber))
         Assert.Contains("99,00", Text(xGruber))
-        Assert.DoesNotContain("FEHLER", Log(xOrdner))
+        Assert.False(File.Exists(Path.Combine(xOrdner, "Pelvetor_Notification.log")))
     End Sub
 
     <Fact>
     Public Sub WV_faellige_Wiedervorlagen()
         For Each xWV In {New With {.Von = "huber", .Fuer = "huber", .Tag = -1, .Text = "Angebot nachfassen", .Erledigt = 0},
-                         New With {.Von = "huber", .Fuer = "leitner", .Tag = 0, .Text = "Plan prüfen", .Erledigt = 0},
-                         New With {.Von = "huber", .Fuer = "huber", .Tag = 1, .Text = "Morgen fällig", .Erledigt = 0},
+                         New With {.Von = "huber", .Fuer = "leitner", .Tag = 0, .Text = "Plan pruefen", .Erledigt = 0},
+                         New With {.Von = "huber", .Fuer = "huber", .Tag = 1, .Text = "Morgen faellig", .Erledigt = 0},
                          New With {.Von = "huber", .Fuer = "huber", .Tag = -2, .Text = "Schon erledigt", .Erledigt = 1}}
             gWinUser = xWV.Von
             Dim xTMN As New WIEDERVORLAGE With {.TMNbenutzer = xWV.Fuer, .TMNid = A_BO.GetNewRecordID("TM"), .TMNdatum = Today.AddDays(xWV.Tag),
@@ -63,10 +63,10 @@ Public Class ModusTests
         Assert.Equal(2, xHuber.Count)
         Dim xEigene = xHuber.Single(Function(m) m.Headers.Subject = "Fällige Wiedervorlagen (eigene)")
         Assert.Contains("Angebot nachfassen", Text(xEigene))
-        Assert.DoesNotContain("Morgen fällig", Text(xEigene))
+        Assert.DoesNotContain("Morgen faellig", Text(xEigene))
         Assert.DoesNotContain("Schon erledigt", Text(xEigene))
         Dim xDelegiert = xHuber.Single(Function(m) m.Headers.Subject = "Fällige Wiedervorlagen (delegiert)")
-        Assert.Contains("<td>Leitner</td><td>" & Today.ToString("dd.MM.yyyy") & "</td><td>Plan prüfen</td>", Text(xDelegiert))
+        Assert.Contains("<td>Leitner</td><td>" & Today.ToString("dd.MM.yyyy") & "</td><td>Plan pruefen</td>", Text(xDelegiert))
         Dim xLeitner = Assert.Single(An(xMails, "leitner@localhost"))
         Assert.Equal("Fällige Wiedervorlagen (eigene)", xLeitner.Headers.Subject)
         Assert.Empty(An(xMails, "gruber@localhost"))
@@ -101,7 +101,7 @@ Public Class ModusTests
 
     Private Function Kaeufer(ByVal nName As String, ByVal nGeburtstag As Date, ByVal nProjekt As PROJEKT, ByVal nUebergabe As Date, ByVal nUnterschrift As Date) As ADRESSE
         Dim xAD As New ADRESSE With {.ADadnr = A_BO.GetNewRecordID("AD"), .ADanrede = "1", .ADznf1 = nName, .ADvnf2 = "Eva", .ADsube = nName & " Eva", .ADbriefa = "Liebe Frau " & nName,
-            .ADemail = nName.ToLower & "@localhost", .ADgebdatum = nGeburtstag, .ADloek = ""}
+            .ADemail = nName.ToLower & "@localhost", .ADgebdatum = nGeburtstag, .ADland = "A", .ADloek = ""}
         Assert.True(xAD.Insert_ADRESSE(xAD))
         Dim xNr = A_BO.GetNewRecordID("KV")
         Programmlauf.Ausfuehren("INSERT INTO KVERTRAG (KVKvertragsnr, KVKprojektnr, KVKadnr, KVKadnr2, KVKuebergabe, KVKunterschrift) VALUES (?, ?, ?, 0, ?, ?)",
@@ -160,11 +160,7 @@ Public Class ModusTests
 
     <Fact>
     Public Sub BG_ablaufende_Bankgarantien()
-        Dim xGEW As New GEWERKE With {.GEWprojektnr = D.Vorarlberg.PJprojektnr, .GEWbaulos = "1", .GEWgewgruppe = "2", .GEWgewerknr = "07", .GEWbezeichnung = "Dachdecker"}
-        Assert.True(xGEW.Insert_GEWERKE(xGEW, False))
-        Dim xWV As New WVERTRAG With {.WVwvnr = A_BO.GetNewRecordID("WV"), .WVprojektnr = D.Vorarlberg.PJprojektnr, .WVbaulos = "1", .WVgewgruppe = "2", .WVgewerknr = "07",
-            .WVadnr = D.Lieferant.ADadnr, .WVvertragsdat = Today, .WVwcode = "EUR", .WVwkurs = 1}
-        Assert.True(xWV.Insert_WVERTRAG(xWV))
+        Dim xWV = D.Werkvertrag
         For Each xTage In {30, 200}
             Dim xBG As New WVERTRAG_BG With {.WVBwvnr = xWV.WVwvnr, .WVBposnr = xTage, .WVBgarantieart = "1", .WVBbetrag = 5000, .WVBdatausgestellt = #1/1/2026#,
                 .WVBdatablauf = Today.AddDays(xTage), .WVBnummer = "BG-" & xTage}

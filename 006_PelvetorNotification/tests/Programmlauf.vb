@@ -14,8 +14,12 @@ Public Class Programmlauf
     Public ReadOnly Lieferant As ADRESSE
     Public ReadOnly Vorarlberg As PROJEKT
     Public ReadOnly Tirol As PROJEKT
+    Public ReadOnly Gewerk As GEWERKE
+    Public ReadOnly Werkvertrag As WVERTRAG
 
     Public Sub New()
+        ' A message box of CALTEZO fails at once instead of waiting for a click.
+        Environment.SetEnvironmentVariable("DISPLAY", Nothing)
         Dim xRepo = Repo()
         For Each xSkript In {Path.Combine(xRepo, "005_CALTEZO", "db", "setup.sh") & " " & Datenbank, Path.Combine(xRepo, "stubs", "smtp", "sink.sh") & " start"}
             Using xLauf = Process.Start(New ProcessStartInfo("bash", xSkript) With {.UseShellExecute = False})
@@ -33,6 +37,7 @@ Public Class Programmlauf
         Ausfuehren("UPDATE CODE_POS SET CTPtxt1 = ?, CTPtxt3 = ?, CTPtxt4 = ?, CTPtxt5 = ? WHERE CTPcodename = '*PAR' AND CTPindex IN ('PC4', 'PC5')",
                    "127.0.0.1|" & If(Environment.GetEnvironmentVariable("SMTP_SINK_PORT"), "2525") & "|N", "pelvetor@localhost|pelvetor|geheim", "Benachrichtigung.html", "")
         Ausfuehren("INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPcodeart, CTPsort, CTPtxt1, CTPmemo1, CTPloek) VALUES ('BEREICH', '001', 'A', 1, 'Vorarlberg', ?, '')", "bereich001@localhost|Vorarlberg")
+        Ausfuehren("INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPcodeart, CTPsort, CTPtxt1, CTPloek) VALUES ('LAND', 'A', 'A', 1, 'Österreich', '')")
         For Each xUser In {New With {.Name = "huber", .Crm6 = "3", .Berar = "2"}, New With {.Name = "gruber", .Crm6 = "1", .Berar = "0"}, New With {.Name = "leitner", .Crm6 = "2", .Berar = "0"}}
             Dim xUSR As New BENUTZER With {.USRbenutzer = xUser.Name, .USRname = StrConv(xUser.Name, VbStrConv.ProperCase), .USRemail = xUser.Name & "@localhost", .USRberar = xUser.Berar}
             Assert.True(xUSR.Insert_BENUTZER(xUSR))
@@ -43,6 +48,12 @@ Public Class Programmlauf
         Assert.True(Lieferant.Insert_ADRESSE(Lieferant))
         Vorarlberg = Projekt("Seeblick", "001", "AT12 3456 7890 1234 5678")
         Tirol = Projekt("Alpenblick", "010", "AT99 0000 1111 2222 3333")
+        Gewerk = New GEWERKE With {.GEWprojektnr = Vorarlberg.PJprojektnr, .GEWbaulos = "1", .GEWgewgruppe = "2", .GEWgewerknr = "07", .GEWbezeichnung = "Dachdecker"}
+        Assert.True(Gewerk.Insert_GEWERKE(Gewerk, False))
+        gPJwcd = "EUR"
+        Werkvertrag = New WVERTRAG With {.WVwvnr = A_BO.GetNewRecordID("WV"), .WVprojektnr = Vorarlberg.PJprojektnr, .WVbaulos = "1", .WVgewgruppe = "2", .WVgewerknr = "07",
+            .WVadnr = Lieferant.ADadnr, .WVvertragsdat = Today, .WVwcode = "EUR", .WVwkurs = 1}
+        Assert.True(Werkvertrag.Insert_WVERTRAG(Werkvertrag))
     End Sub
 
     ''' <summary>The repository root, two folders above this source file.</summary>
@@ -97,7 +108,6 @@ Public Class Programmlauf
             .WorkingDirectory = nOrdner, .UseShellExecute = False}
         xStart.EnvironmentVariables("MONO_IOMAP") = "all"
         xStart.EnvironmentVariables("LANG") = "de_AT.UTF-8"
-        xStart.EnvironmentVariables.Remove("DISPLAY")
         Using xLauf = Process.Start(xStart)
             If Not xLauf.WaitForExit(180000) Then
                 xLauf.Kill()

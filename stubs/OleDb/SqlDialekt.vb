@@ -14,10 +14,6 @@ Namespace Global.System.Data.OleDb
         Friend Const Funktionen As String =
             "CREATE OR REPLACE FUNCTION getdate() RETURNS timestamp LANGUAGE sql AS 'SELECT localtimestamp(3)';" &
             "CREATE OR REPLACE FUNCTION year(timestamp) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT extract(year FROM $1)::int';" &
-            "CREATE OR REPLACE FUNCTION month(timestamp) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT extract(month FROM $1)::int';" &
-            "CREATE OR REPLACE FUNCTION day(timestamp) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT extract(day FROM $1)::int';" &
-            "CREATE OR REPLACE FUNCTION isnull(anyelement, anyelement) RETURNS anyelement LANGUAGE sql IMMUTABLE AS 'SELECT coalesce($1, $2)';" &
-            "CREATE OR REPLACE FUNCTION len(text) RETURNS int LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim($1))';" &
             "CREATE OR REPLACE FUNCTION text_gleich_zahl(text, bigint) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1::numeric = $2';" &
             "CREATE OR REPLACE FUNCTION text_ungleich_zahl(text, bigint) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1::numeric <> $2';" &
             "DO $$ BEGIN CREATE OPERATOR = (LEFTARG = text, RIGHTARG = bigint, FUNCTION = text_gleich_zahl);" &

@@ -492,7 +492,6 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class Explorers
-        Implements IEnumerable
         Friend mListe As New List(Of Explorer)
 
         Public ReadOnly Property Count As Integer
@@ -507,10 +506,6 @@ Namespace Microsoft.Office.Interop.Outlook
                 Return mListe(Index - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return mListe.GetEnumerator
-        End Function
     End Class
 
     Public Class Explorer
