@@ -17,7 +17,7 @@ Public Class Mvertrag_SEL_MVKvertragsnr
         If nAnfang > 0 Then lWhere = "WHERE MVERTRAG.MVKprojektnr = " & CStr(nAnfang) & " " & lWhere
         lListe.Load_MVERTRAG_Liste("", lWhere)
 
-        Spalten("Projekt|90", "Vertrag|70", "Mieter|200", "Mieter 2|130", "Tops|70", "Beginn|80")
+        Spalten("Projekt|90", "Vertrag|70", "Mieter|180", "Mieter 2|120", "Tops|70", "Beginn|80")
         For i As Long = 1 To lListe.Count_MVERTRAG
             Dim m As CALTEZO.MVERTRAG = lListe.Get_MVERTRAG(i)
             If m.MVKloek <> "*" Then Zeile(m, m._PJkurzzeichen, m.MVKvertragsnr, m._ADsube, m._ADsube2, m.MVKtops, Format(m.MVKbeginn, "d"))
