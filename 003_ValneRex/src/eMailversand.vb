@@ -104,7 +104,7 @@ Public Class eMailversand
         lBCC = txtBCC.Text
         lSubject = txtSubject.Text
         ' The caller puts lBody into the mail's HTML body.
-        lBody = Replace(txtBody.Text, vbCrLf, "<br>")
+        lBody = txtBody.Text.Replace(vbCrLf, "<br>")
         GCON.syKonstanten.gCmdRC = "ok"
         ParentForm.Close()
     End Sub

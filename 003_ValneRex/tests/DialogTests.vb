@@ -2,24 +2,13 @@ Imports ValneRex
 
 ''' <summary>
 ''' Each test opens a dialog the way its caller does, picks or edits a row and confirms, then
-''' opens it again and cancels. Rows of project 9301 and numbers 930101-930199 belong to these
-''' tests.
+''' opens it again and cancels. Projects 9301 and 9302 and addresses 930101-930103 come from
+''' Testhilfe.Verbinden.
 ''' </summary>
 Public Class DialogTests
 
     Public Sub New()
         Verbinden()
-        For Each lTab As String() In {New String() {"MAENGEL", "MNGid"}, New String() {"MVERTRAG", "MVKvertragsnr"},
-                                     New String() {"WVERTRAG", "WVwvnr"}, New String() {"ADRESSE", "ADadnr"}}
-            SQL("DELETE FROM " & lTab(0) & " WHERE " & lTab(1) & " BETWEEN ? AND ?", 930100, 930199)
-        Next
-        SQL("DELETE FROM PROJEKT WHERE PJprojektnr IN (?, ?)", 9301, 9302)
-        SQL("INSERT INTO PROJEKT (PJprojektnr, PJkurzzeichen, PJname, PJloek) VALUES (?, ?, ?, ?)", 9301, "VRX", "Wohnanlage Test", " ")
-        SQL("INSERT INTO PROJEKT (PJprojektnr, PJkurzzeichen, PJname, PJloek) VALUES (?, ?, ?, ?)", 9302, "VRY", "Andere Anlage", " ")
-        For Each a As Object() In {New Object() {930101, "Huber Anna", "huber@valnerex.test"}, New Object() {930102, "Gruber Bau GmbH", "office@gruber.test"},
-                                   New Object() {930103, "Maler Moser", "moser@valnerex.test"}}
-            SQL("INSERT INTO ADRESSE (ADadnr, ADsube, ADemail, ADort, ADloek) VALUES (?, ?, ?, ?, ?)", a(0), a(1), a(2), "Wien", " ")
-        Next
     End Sub
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Data.OleDb
 
 ''' <summary>
-''' Opens the test database once and drives the modal dialogs: a timer on the test thread finds
+''' Makes the test database once and drives the modal dialogs: a timer on the test thread finds
 ''' the open dialog, hands the wanted control to the test's action and closes anything else
 ''' (a MsgBox from a failed load), so no test waits forever.
 ''' </summary>
@@ -10,16 +10,34 @@ Friend Module Testhilfe
     Private mVerbunden As Boolean
     Public Fehler As String
 
-    ''' <summary>Connects gCnn as the programs do (setup.sh creates and loads the database).</summary>
+    ''' <summary>
+    ''' Creates the test database afresh with setup.sh (once per run), connects gCnn as the
+    ''' programs do and adds the projects and addresses the tests pick from. Each test adds its
+    ''' own rows with its own numbers.
+    ''' </summary>
     Sub Verbinden()
         If mVerbunden Then Exit Sub
+        Dim lRepo = GetType(Testhilfe).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyMetadataAttribute), False).
+            Cast(Of Reflection.AssemblyMetadataAttribute).First(Function(a) a.Key = "Repo").Value
+        Using lSetup = Process.Start(New ProcessStartInfo("bash", IO.Path.Combine(lRepo, "005_CALTEZO", "db", "setup.sh") & " valnerex_test") With {.UseShellExecute = False})
+            lSetup.WaitForExit()
+            Assert.Equal(0, lSetup.ExitCode)
+        End Using
+        GCON.syKonstanten.gSQLserver = "localhost"
         GCON.syKonstanten.gWinUser = "valnerex"
         GCON.syKonstanten.gFilePath = IO.Path.GetTempPath()
         Dim db As New GCON.dbConnection
-        db.Connect(If(Environment.GetEnvironmentVariable("VALNEREX_DB"), "PELVETOR"), "S")
+        db.Connect("valnerex_test", "S")
         Assert.Equal(ConnectionState.Open, GCON.syKonstanten.gCnn.State)
         ' As the add-in does after connecting: the code lists the dialogs and Insert_ADRESSE read.
         CALTEZO.A_BO.InitCodetabelle("OutlookAddIn")
+
+        SQL("INSERT INTO PROJEKT (PJprojektnr, PJkurzzeichen, PJname, PJloek) VALUES (?, ?, ?, ?)", 9301, "VRX", "Wohnanlage Test", " ")
+        SQL("INSERT INTO PROJEKT (PJprojektnr, PJkurzzeichen, PJname, PJloek) VALUES (?, ?, ?, ?)", 9302, "VRY", "Andere Anlage", " ")
+        For Each a As Object() In {New Object() {930101, "Huber Anna", "huber@valnerex.test"}, New Object() {930102, "Gruber Bau GmbH", "office@gruber.test"},
+                                   New Object() {930103, "Maler Moser", "moser@valnerex.test"}}
+            SQL("INSERT INTO ADRESSE (ADadnr, ADsube, ADemail, ADort, ADloek) VALUES (?, ?, ?, ?, ?)", a(0), a(1), a(2), "Wien", " ")
+        Next
         mVerbunden = True
     End Sub
 
