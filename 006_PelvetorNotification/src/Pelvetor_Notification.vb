@@ -468,8 +468,9 @@ NextJ:
                 If RDR.HasRows Then
                     Do While RDR.Read
                         ' Rows come sorted by area: each area is named and counted once.
-                        If CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString)) = letzter Then Continue Do
-                        letzter = CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString))
+                        Dim bereich As String = CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString))
+                        If bereich = letzter Then Continue Do
+                        letzter = bereich
                         standortcount += 1
                         Select Case CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString))
                             Case "001"
