@@ -176,15 +176,15 @@ Partial Public Class A_BO
         If vWCD <> "EUR" Then
             ' DataTable filter expressions take dates as #MM/dd/yyyy#, so the invariant culture
             ' keeps the literal independent of the user's locale. Only the first returned row is
-            ' used, and rows are loaded newest-first per code.
-            dr = gDTwcd.Select("WCD = '" & vWCD & "' and Datum <= " & nDatum.ToString("#MM/dd/yyyy#", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+            ' used, and the sort puts the newest valid rate first.
+            dr = gDTwcd.Select("WCD = '" & vWCD & "' and Datum <= " & nDatum.ToString("#MM/dd/yyyy#", System.Globalization.DateTimeFormatInfo.InvariantInfo), "Datum DESC")
             For Each sSingleRow In dr
                 GetWährungskurs = sSingleRow!Kurs
                 Exit For
             Next
         End If
         If nWCD <> "EUR" Then
-            dr = gDTwcd.Select("WCD = '" & nWCD & "' and Datum <= " & nDatum.ToString("#MM/dd/yyyy#", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+            dr = gDTwcd.Select("WCD = '" & nWCD & "' and Datum <= " & nDatum.ToString("#MM/dd/yyyy#", System.Globalization.DateTimeFormatInfo.InvariantInfo), "Datum DESC")
             For Each sSingleRow In dr
                 ' The source currency uses column Kurs and the target currency uses column Kurs1.
                 ' When neither code is EUR, this lookup replaces the value found above.
@@ -209,8 +209,8 @@ Partial Public Class A_BO
 
         InitWährungsKurse = False
 
-        ' Rates are sorted by date descending within each code, which GetWährungskurs relies on to
-        ' take the newest valid rate.
+        ' Rates are sorted by date descending within each code; the table keeps them in key order
+        ' (oldest first), so GetWährungskurs sorts its own selection to take the newest valid rate.
         cmd = New OleDbCommand("SELECT * FROM WCODE ORDER BY WCDwcode, WCDdatum DESC", gCnn)
         dr = cmd.ExecuteReader
 

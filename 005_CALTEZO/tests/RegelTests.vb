@@ -193,6 +193,26 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Waehrungskurs_ist_der_neueste_bis_zum_Stichtag()
+        ' The job test C07 keeps a CHF rate of its own; this test works on its own CHF rows only.
+        Ausfuehren("DELETE FROM WCODE WHERE WCDwcode = 'CHF'")
+        Try
+            For Each xKurs In {({-10, 0.94D, 1.0638D}), ({-3, 0.935D, 1.0695D}), ({5, 0.5D, 2D})}
+                Dim xWCD As New WCODE
+                xWCD.WCDwcode = "CHF"
+                xWCD.WCDdatum = Today.AddDays(xKurs(0))
+                xWCD.WCDwkurs = xKurs(1)
+                xWCD.WCDwkurs1 = xKurs(2)
+                Assert.True(xWCD.Insert_WCODE(xWCD))
+            Next
+            Assert.True(A_BO.InitWährungsKurse())
+            Assert.Equal(1.0695, A_BO.GetWährungskurs("EUR", "CHF", Today))
+        Finally
+            Ausfuehren("DELETE FROM WCODE WHERE WCDwcode = 'CHF'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Liquiditaet_Meilenstein_nach_dem_letzten_Quartal_landet_im_letzten()
         ' Plan of 4 quarters; completion lies in the 5th.
         Dim xPJ = LiquiditätsProjekt(4, 13)
