@@ -1,6 +1,7 @@
 ''' <summary>
 ''' One row of the CODE table (the head of a code table, keyed by CTKcodename), as CODEListe reads
-''' it. Its callers only fill and read the properties.
+''' it. Its callers only fill and read the properties. CTKnum1/2 and CTKdat1/2 hold what CODEListe
+''' hands them: the value, or "" where the column is empty.
 ''' </summary>
 Public Class CODE
     Private mCTKcodename As String
@@ -13,10 +14,10 @@ Public Class CODE
     Private mCTKtxt5 As String
     Private mCTKtxt6 As String
     Private mCTKmemo1 As String
-    Private mCTKnum1 As Decimal
-    Private mCTKnum2 As Decimal
-    Private mCTKdat1 As Date
-    Private mCTKdat2 As Date
+    Private mCTKnum1 As Object
+    Private mCTKnum2 As Object
+    Private mCTKdat1 As Object
+    Private mCTKdat2 As Object
     Private mCTKbemerkung As String
     Private mCTKloek As String
     Private mCTKaeda As Date
@@ -105,35 +106,35 @@ Public Class CODE
             mCTKmemo1 = Value
         End Set
     End Property
-    Public Property CTKnum1() As Decimal
+    Public Property CTKnum1() As Object
         Get
             Return mCTKnum1
         End Get
-        Set(ByVal Value As Decimal)
+        Set(ByVal Value As Object)
             mCTKnum1 = Value
         End Set
     End Property
-    Public Property CTKnum2() As Decimal
+    Public Property CTKnum2() As Object
         Get
             Return mCTKnum2
         End Get
-        Set(ByVal Value As Decimal)
+        Set(ByVal Value As Object)
             mCTKnum2 = Value
         End Set
     End Property
-    Public Property CTKdat1() As Date
+    Public Property CTKdat1() As Object
         Get
             Return mCTKdat1
         End Get
-        Set(ByVal Value As Date)
+        Set(ByVal Value As Object)
             mCTKdat1 = Value
         End Set
     End Property
-    Public Property CTKdat2() As Date
+    Public Property CTKdat2() As Object
         Get
             Return mCTKdat2
         End Get
-        Set(ByVal Value As Date)
+        Set(ByVal Value As Object)
             mCTKdat2 = Value
         End Set
     End Property

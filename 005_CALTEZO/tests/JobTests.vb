@@ -416,6 +416,14 @@ Public Class JobTests
         Assert.Equal(7.5D, A_BO.LadeCodeNum1("TESTCODE", "7"))
         Assert.True(A_BO.InitCodetabelle(""))
         Assert.Equal("Drei", A_BO.LadeCodebezeichnung_3("TESTCODE", "7"))
+        ' The head rows of the code tables, one of them with empty numbers and dates.
+        Ausfuehren("INSERT INTO CODE (CTKcodename, CTKsort, CTKtxt1, CTKnum1, CTKdat1) VALUES ('TESTCODE', 1, 'Testcodes', 2.5, '2030-01-31')")
+        Ausfuehren("INSERT INTO CODE (CTKcodename, CTKsort, CTKtxt1) VALUES ('TESTLEER', 2, 'Ohne Zahlen')")
+        Dim xCodes As New CODEListe
+        xCodes.Load_CODE_Liste("", "WHERE CTKcodename LIKE 'TEST%' ORDER BY CTKsort")
+        Assert.Equal(2L, xCodes.Count_CODE)
+        Assert.Equal(2.5D, xCodes.Get_CODE(1).CTKnum1)
+        Assert.Equal("Ohne Zahlen", xCodes.Get_CODE(2).CTKtxt1)
 
         Dim xErste = A_BO.GetNewRecordID("TESTNR")
         Assert.Equal(xErste + 1, A_BO.GetNewRecordID("TESTNR"))
