@@ -116,7 +116,7 @@ Fehlerbehandlung:
             nEMLlog.EMLfolder = CheckDBNull(rs("EMLfolder"), enumObjectType.StrType)
             nEMLlog.EMLgfnummer = CheckDBNull(rs("EMLgfnummer"), enumObjectType.StrType)
 
-            nEMLlog._USFprojektnr = CheckDBNull(rs("USFprojektnr"), enumObjectType.StrType)
+            nEMLlog._USFprojektnr = CheckDBNull(rs("USFprojektnr"), enumObjectType.LngType)
             nEMLlog._USFfolder = CheckDBNull(rs("USFfolder"), enumObjectType.StrType)
         Else
             nEMLlog = Nothing

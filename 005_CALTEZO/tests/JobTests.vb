@@ -465,6 +465,11 @@ Public Class JobTests
         xEML.EMLfolder = xFLR.USFfolder
         Assert.True(xEML.Insert_EMLlog(xEML))
         Assert.Equal(1L, New EMLlog().Read_EMLlog(xEML.EMLid).EMLprojektnr)
+        ' A mail logged in a folder nobody owns (no BENUTZER_FLR row).
+        xEML.EMLid = "<" & xAD.ADadnr & ".2@example.org>"
+        xEML.EMLfolder = "Posteingang\Ohne Besitzer"
+        Assert.True(xEML.Insert_EMLlog(xEML))
+        Assert.Equal(xEML.EMLfolder, New EMLlog().Read_EMLlog(xEML.EMLid).EMLfolder)
         Dim xERR As New FEHLER
         xERR.ERRid = 9000 + xAD.ADadnr Mod 1000
         xERR.ERRtext = "Projekt fehlt"
