@@ -611,9 +611,8 @@ Partial Public Class Connect
         ' Send an info to a service address mangel
         '###############################################################
         Try
-            ' The defect mailbox is notified after every successful filing whenever
-            ' gMangelMailTo is set, whatever GFmangelId holds. Failures here do not change the
-            ' return value.
+            ' The defect picked in the case dialog set gMangelMailTo to its responsible user's
+            ' address; without a pick it is empty. Failures here do not change the return value.
             If gMangelMailTo <> "" Then
 
                 Dim noFileatt As New ArrayList

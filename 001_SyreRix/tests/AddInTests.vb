@@ -148,18 +148,30 @@ Public Class AddInTests
 
     <Fact>
     Public Sub J5_Mangelmeldung_nach_dem_Ablegen()
-        GCON.syKonstanten.gMangelMailTo = "mangel@firma.test"
-        GCON.syKonstanten.gMangelMailBody = "Neuer Mangel"
-        Try
-            Dim lTermin = Termin("J5 Mangel " & Now.Ticks)
-            Bedienen(Drücken("OK"), Drücken("OK"))
-            Ablegen(lTermin)
-        Finally
-            GCON.syKonstanten.gMangelMailTo = ""
-        End Try
+        SQL("Pelvetor", "DELETE FROM BENUTZER WHERE USRbenutzer = ?", "maengel")
+        SQL("Pelvetor", "INSERT INTO BENUTZER (USRbenutzer, USRemail) VALUES (?, ?)", "maengel", "mangel@firma.test")
+        SQL("Pelvetor", "DELETE FROM MAENGEL WHERE MNGid = ?", 940301)
+        SQL("Pelvetor", "INSERT INTO MAENGEL (MNGid, MNGprojektnr, MNGbeschreibung, MNGzustaendig, MNGloek) VALUES (?, ?, ?, ?, ?)",
+            940301, 0, "Riss im Putz", "maengel", " ")
+        Dim lMail = Mail("J5 Mangel " & Now.Ticks, "karla@kunde.test", "office@firma.test")
+        lMail.ReceivedByName = "Test"
+        lMail.Move(Ordner(Outlook.OlDefaultFolders.olFolderInbox))
+        Bedienen(Drücken("OK"),
+                 Sub(f)
+                     Drücken("Mangel ...")(f)
+                     Drücken("OK")(f)
+                 End Sub,
+                 Sub(f)
+                     Alle(f).OfType(Of TextBox).Single.Text = "940301"
+                     Drücken("OK")(f)
+                 End Sub)
+        Ablegen(lMail)
+        ' A filing without a picked defect sends no notice.
+        Bedienen(Drücken("OK"), Drücken("OK"))
+        Ablegen(Termin("J5 ohne Mangel " & Now.Ticks))
 
         Dim lNeu As Outlook.MailItem = Ordner(Outlook.OlDefaultFolders.olFolderDrafts).Items.Cast(Of Outlook.MailItem).Single
-        Assert.Equal({"Pelvetor: Neuer Mangel zugewiesen ...", "mangel@firma.test", "*Pelvetor*", "Neuer Mangel"}, {lNeu.Subject, lNeu.To, lNeu.BillingInformation, lNeu.HTMLBody})
+        Assert.Equal({"Pelvetor: Neuer Mangel zugewiesen ...", "mangel@firma.test", "*Pelvetor*", "940301  Riss im Putz"}, {lNeu.Subject, lNeu.To, lNeu.BillingInformation, lNeu.HTMLBody})
         Assert.Empty(Unerwartet)
     End Sub
 

@@ -113,6 +113,9 @@ Public Class GFALL_DTL
     Public Sub GFALL_DTL_show(ByVal nKlasse As Long, ByVal nBezeichnung As String, ByVal nBemerkung As String,
                               ByVal nDatum As Date, ByVal nProjektnr As Long, ByVal nKategorie As String)
         GCON.syKonstanten.gCmdRC = "exit"
+        ' The defect notice after filing is sent only for a defect picked in this dialog.
+        GCON.syKonstanten.gMangelMailTo = ""
+        GCON.syKonstanten.gMangelMailBody = ""
         txtBezeichnung.Text = nBezeichnung
         txtBemerkung.Text = nBemerkung
         If nDatum > dtpDatum.MinDate Then dtpDatum.Value = nDatum
@@ -166,6 +169,10 @@ Public Class GFALL_DTL
         If lMangel.ErgMNGid > 0 Then
             GFXmangelid = lMangel.ErgMNGid
             lblMangel.Text = lMangel.ErgMNGid & "  " & lMangel.ErgMNGbeschreibung
+            ' The notice goes to the defect's responsible user (MNGzustaendig).
+            Dim lZustaendig As CALTEZO.BENUTZER = New CALTEZO.BENUTZER().Read_BENUTZER(New CALTEZO.MAENGEL().Read_MAENGEL(lMangel.ErgMNGid).MNGzustaendig)
+            GCON.syKonstanten.gMangelMailTo = If(lZustaendig Is Nothing, "", lZustaendig.USRemail)
+            GCON.syKonstanten.gMangelMailBody = lblMangel.Text
         End If
     End Sub
 
