@@ -1,8 +1,10 @@
 #!/usr/bin/env bash
 # Starts PostgreSQL 15 and creates the databases that the OLE DB stand-in (stubs/OleDb) maps the code's catalogs
 # (and Access files) to: schema.sql beside this script goes into each ERP database, firmen.sql into pelvetormain (the
-# company directory PelvetorMain.mdb), stubs/Projektcontrolling/schema.sql into projektcontrolling.
-#   bash 005_CALTEZO/db/setup.sh             creates what is missing: pelvetor, pelvetormain, caltezo, projektcontrolling
+# company directory PelvetorMain.mdb), stubs/Projektcontrolling/schema.sql into projektcontrolling,
+# stubs/Pelvetor_Auswertung/schema.sql into pelvetor_auswertung.
+#   bash 005_CALTEZO/db/setup.sh             creates what is missing: pelvetor, pelvetormain, caltezo, projektcontrolling,
+#                                            pelvetor_auswertung
 #   bash 005_CALTEZO/db/setup.sh NAME ...    creates these databases afresh (names are lower-cased, as the stand-in does)
 # Settings, the same the stand-in reads (defaults in brackets): PGHOST [localhost], PGPORT [5432], PGUSER [pelvetor],
 # PGPASSWORD [pelvetor]. The server runs on this machine; run the script as root (or as postgres) after
@@ -36,6 +38,7 @@ anlegen() {
   local db=${1,,} schema=$hier/schema.sql
   [ "$db" = pelvetormain ] && schema=$hier/firmen.sql
   [ "$db" = projektcontrolling ] && schema=$repo/stubs/Projektcontrolling/schema.sql
+  [ "$db" = pelvetor_auswertung ] && schema=$repo/stubs/Pelvetor_Auswertung/schema.sql
   admin -c "DROP DATABASE IF EXISTS \"$db\" WITH (FORCE)"
   admin -c "CREATE DATABASE \"$db\" OWNER \"$PGUSER\" TEMPLATE template0 ENCODING 'UTF8' LOCALE 'C.UTF-8' LOCALE_PROVIDER icu ICU_LOCALE 'de-AT'"
   # db.dbo.table reaches other databases through postgres_fdw (the stand-in imports them as schemas)
@@ -47,7 +50,7 @@ anlegen() {
 if [ $# -gt 0 ]; then
   for db in "$@"; do anlegen "$db"; done
 else
-  for db in pelvetor pelvetormain caltezo projektcontrolling; do
+  for db in pelvetor pelvetormain caltezo projektcontrolling pelvetor_auswertung; do
     admin -tAc "SELECT 1 FROM pg_database WHERE datname = '$db'" | grep -q 1 || anlegen "$db"
   done
 fi

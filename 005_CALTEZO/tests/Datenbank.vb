@@ -15,7 +15,7 @@ Public Class Datenbank
     Public Sub New()
         Dim xRepo = GetType(Datenbank).Assembly.GetCustomAttributes(GetType(Reflection.AssemblyMetadataAttribute), False).
             Cast(Of Reflection.AssemblyMetadataAttribute).First(Function(a) a.Key = "Repo").Value
-        Dim xStart As New ProcessStartInfo("bash", Path.Combine(xRepo, "005_CALTEZO", "db", "setup.sh") & " " & Name) With {.UseShellExecute = False}
+        Dim xStart As New ProcessStartInfo("bash", Path.Combine(xRepo, "005_CALTEZO", "db", "setup.sh") & " " & Name & " pelvetor_auswertung") With {.UseShellExecute = False}
         Using xSetup As Process = Process.Start(xStart)
             xSetup.WaitForExit()
             If xSetup.ExitCode <> 0 Then Throw New InvalidOperationException("setup.sh endete mit " & xSetup.ExitCode)

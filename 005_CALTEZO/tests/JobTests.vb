@@ -1,5 +1,5 @@
 ''' <summary>
-''' One test per job of the library (C1..C20): each runs through CALTEZO's own entry methods on
+''' One test per job of the library (C1..C21): each runs through CALTEZO's own entry methods on
 ''' rows it makes, and reads the result back from the database.
 ''' </summary>
 <Collection("DB")>
@@ -529,5 +529,15 @@ Public Class JobTests
         Assert.True(xLQ.Liquidität_Berechnen(xPJ, False), xLQ.xMsg)
         Assert.Equal(84000D, Isteinnahme(xPJ, 3))
         Assert.Equal(0D, Isteinnahme(xPJ, 1))
+    End Sub
+
+    <Fact>
+    Public Sub C21_Projektcontrolling_in_Auswertung_kopieren()
+        Ausfuehren("INSERT INTO Pelvetor_Auswertung.dbo.Projektcontrolling VALUES (4711, 'Seeblick', 1000, 800), (4712, 'Lendplatz', 2000, 2500)")
+        For xLauf = 1 To 2
+            Assert.Equal("", New ZREPORT18().Copy_Projektcontrolling_View())
+            Assert.Equal(2L, CLng(Wert("SELECT COUNT(*) FROM Pelvetor_Auswertung.dbo.Projektcontrolling_stat")))
+        Next
+        Assert.Equal(3300D, CDec(Wert("SELECT SUM(istkosten) FROM Pelvetor_Auswertung.dbo.Projektcontrolling_stat")))
     End Sub
 End Class
