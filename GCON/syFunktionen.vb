@@ -196,9 +196,10 @@ Public Module syFunktionen
 
     ''' <summary>
     ''' Sets gMousePosX/gMousePosY to the mouse position, moved so that a window of the given size
-    ''' stays inside the working area of that screen.
+    ''' stays inside the working area of that screen. Without a size, that of ValneRex's dialogs is
+    ''' taken: a FormWindow with a pick list is 646 x 423 under Mono, the others up to 440 high.
     ''' </summary>
-    Public Sub CalcWindowPos(Optional ByVal nHoehe As Integer = 0, Optional ByVal nBreite As Integer = 0)
+    Public Sub CalcWindowPos(Optional ByVal nHoehe As Integer = 440, Optional ByVal nBreite As Integer = 646)
         Dim nPos As Point = Cursor.Position
         Dim nBereich As Rectangle = Screen.FromPoint(nPos).WorkingArea
         Dim x As Integer = nPos.X
