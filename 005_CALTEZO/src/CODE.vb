@@ -1,11 +1,11 @@
 ''' <summary>
 ''' One row of the CODE table (the head of a code table, keyed by CTKcodename), as CODEListe reads
-''' it. Its callers only fill and read the properties. CTKnum1/2 and CTKdat1/2 hold what CODEListe
-''' hands them: the value, or "" where the column is empty.
+''' it. Its callers only fill and read the properties. CTKsort, CTKnum1/2 and CTKdat1/2 hold what
+''' CODEListe hands them: the value, or "" where the column is empty.
 ''' </summary>
 Public Class CODE
     Private mCTKcodename As String
-    Private mCTKsort As Long
+    Private mCTKsort As Object
     Private mCTKcodeart As String
     Private mCTKtxt1 As String
     Private mCTKtxt2 As String
@@ -34,11 +34,11 @@ Public Class CODE
             mCTKcodename = Value
         End Set
     End Property
-    Public Property CTKsort() As Long
+    Public Property CTKsort() As Object
         Get
             Return mCTKsort
         End Get
-        Set(ByVal Value As Long)
+        Set(ByVal Value As Object)
             mCTKsort = Value
         End Set
     End Property

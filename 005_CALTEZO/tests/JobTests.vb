@@ -418,7 +418,7 @@ Public Class JobTests
         Assert.Equal("Drei", A_BO.LadeCodebezeichnung_3("TESTCODE", "7"))
         ' The head rows of the code tables, one of them with empty numbers and dates.
         Ausfuehren("INSERT INTO CODE (CTKcodename, CTKsort, CTKtxt1, CTKnum1, CTKdat1) VALUES ('TESTCODE', 1, 'Testcodes', 2.5, '2030-01-31')")
-        Ausfuehren("INSERT INTO CODE (CTKcodename, CTKsort, CTKtxt1) VALUES ('TESTLEER', 2, 'Ohne Zahlen')")
+        Ausfuehren("INSERT INTO CODE (CTKcodename, CTKtxt1) VALUES ('TESTLEER', 'Ohne Zahlen')")
         Dim xCodes As New CODEListe
         xCodes.Load_CODE_Liste("", "WHERE CTKcodename LIKE 'TEST%' ORDER BY CTKsort")
         Assert.Equal(2L, xCodes.Count_CODE)
