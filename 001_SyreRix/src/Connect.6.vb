@@ -184,7 +184,8 @@ ExitHere:
 
     ''' <summary>
     ''' Handles changed appointments tagged "switch|case". It copies subject, body and start into
-    ''' the stored case. Items with another number of fields, or with case 0, are ignored.
+    ''' the stored case. Items with another number of fields, or with case 0, are ignored; an
+    ''' appointment filed with the button ("*firm|case") fails at CLng and keeps its case as filed.
     ''' </summary>
     Private Sub CalItems_ItemChg(ByVal Item As Object) Handles CalItems.ItemChange
         Trace.WriteLine("CalItems_ItemChg")
@@ -202,7 +203,7 @@ ExitHere:
 
         If Not arrData Is Nothing Then
             If arrData.Length = 2 Then
-                lngSWITCHID = CLng(arrData(0).TrimStart("*"c))
+                lngSWITCHID = CLng(arrData(0))
                 lngGFALLrecord = CLng(arrData(1))
 
                 ' Jumping to exit_here skips ClosePelvetorDB, which is right because no database
@@ -343,7 +344,8 @@ exit_here:
 
     ''' <summary>
     ''' Handles items moved to Deleted Items. Tagged appointments delete their case, and tagged
-    ''' tasks delete their follow-up record. Other item classes and untagged items are ignored.
+    ''' tasks delete their follow-up record. Other item classes and untagged items are ignored;
+    ''' an appointment filed with the button ("*firm|case") fails at CLng and its case stays.
     ''' </summary>
     Private Sub Deleteditems_ItemAdd(ByVal Item As Object) Handles DeletedItems.ItemAdd
         Trace.WriteLine("DeletedItems_ItemAdd")
@@ -369,7 +371,7 @@ exit_here:
 
             If Not arrData Is Nothing Then
                 If arrData.Length = 2 Then
-                    lngSWITCHID = CLng(arrData(0).TrimStart("*"c))
+                    lngSWITCHID = CLng(arrData(0))
                     lngGFALLrecord = CLng(arrData(1))
 
                     ' A record number of 0 means nothing is linked, so no database is opened or

@@ -70,11 +70,15 @@ Public Class AddInTests
         Assert.Empty(Unerwartet)
     End Sub
 
-    Private Function Termin(ByVal nBetreff As String) As Outlook.AppointmentItem
+    ''' <summary>An appointment saved in the calendar; one created with a tag "switch|adnr|0" is filed by
+    ''' CalItems_ItemAdd (its dialog answered OK) and re-tagged "switch|case".</summary>
+    Private Function Termin(ByVal nBetreff As String, Optional ByVal nTag As String = "") As Outlook.AppointmentItem
         Dim lTermin As Outlook.AppointmentItem = App.CreateItem(Outlook.OlItemType.olAppointmentItem)
         lTermin.Subject = nBetreff
         lTermin.Body = "Ort: Baustelle"
         lTermin.Start = Today.AddDays(3).AddHours(9)
+        lTermin.BillingInformation = nTag
+        If nTag <> "" Then Bedienen(Drücken("OK"))
         lTermin.Save()
         App.Ereignisse_ausliefern()
         Return lTermin
@@ -82,11 +86,17 @@ Public Class AddInTests
 
     <Fact>
     Public Sub J2_Knopf_legt_Termin_einmal_ab()
-        Dim lTermin = Termin("J2 Begehung " & Now.Ticks)
-        Bedienen(Drücken("OK"), Drücken("OK"))
+        Dim lTermin = Termin("J2 HS Begehung Keller " & Now.Ticks)
+        Dim lTitel = "J2 HS Kellerbegehung Nord " & Now.Ticks
+        Bedienen(Drücken("OK"),
+                 Sub(f)
+                     Alle(f).OfType(Of TextBox).First.Text = lTitel
+                     Drücken("OK")(f)
+                 End Sub)
         Ablegen(lTermin)
 
-        Dim lFall = Fall(lTermin.Subject)
+        ' The case keeps the title typed in the dialog: the tag "*94|case" stays out of CalItems_ItemChg.
+        Dim lFall = Fall(lTitel)
         Assert.Equal(-4L, CLng(lFall("GFgfvorlagenr")))
         Assert.Equal(lTermin.Start, CDate(lFall("GFdatum")))
         Assert.Equal("*94|" & lFall("GFgfnummer"), lTermin.BillingInformation)
@@ -94,7 +104,7 @@ Public Class AddInTests
         ' Filed once: a second press only says so.
         Bedienen(Drücken("OK"))
         Ablegen(lTermin)
-        Assert.Single(Zeilen("SELECT * FROM GFALL WHERE GFbezeichnung = ?", lTermin.Subject))
+        Assert.Single(Zeilen("SELECT * FROM GFALL WHERE GFbezeichnung = ?", lTitel))
         Assert.Equal("Termin ablegen: Termin wurde bereits mit Pelvetor verknüpft", Fenster.Last)
         Assert.Empty(Unerwartet)
     End Sub
@@ -251,9 +261,7 @@ Public Class AddInTests
 
     <Fact>
     Public Sub J10_geaenderter_Termin_aendert_den_Geschaeftsfall()
-        Dim lTermin = Termin("J10 Termin " & Now.Ticks)
-        Bedienen(Drücken("OK"), Drücken("OK"))
-        Ablegen(lTermin)
+        Dim lTermin = Termin("J10 Termin " & Now.Ticks, "94|940003|0")
         Dim lNummer = Fall(lTermin.Subject)("GFgfnummer")
 
         lTermin.Subject = "J10 verschoben " & Now.Ticks
@@ -299,19 +307,24 @@ Public Class AddInTests
 
     <Fact>
     Public Sub J12_geloeschter_Termin_und_Aufgabe_loeschen_Fall_und_Wiedervorlage()
-        Dim lTermin = Termin("J12 Termin " & Now.Ticks)
-        Bedienen(Drücken("OK"), Drücken("OK"))
-        Ablegen(lTermin)
+        Dim lTermin = Termin("J12 Termin " & Now.Ticks, "94|940003|0")
         Dim lNummer = Fall(lTermin.Subject)("GFgfnummer")
+        Dim lAbgelegt = Termin("J12 abgelegt " & Now.Ticks)
+        Bedienen(Drücken("OK"), Drücken("OK"))
+        Ablegen(lAbgelegt)
+        Dim lAbgelegtNummer = Fall(lAbgelegt.Subject)("GFgfnummer")
         Dim lAufgabe = Aufgabe(940202)
 
         lTermin.Delete()
+        lAbgelegt.Delete()
         lAufgabe.Delete()
         App.Ereignisse_ausliefern()
 
         Assert.Empty(Zeilen("SELECT * FROM GFALL WHERE GFgfnummer = ?", lNummer))
         Assert.Empty(Zeilen("SELECT * FROM GFALL_VTL WHERE GFVgfnummer = ?", lNummer))
         Assert.Empty(Zeilen("SELECT * FROM WIEDERVORLAGE WHERE TMNid = ?", 940202))
+        ' A case filed with the button (tag "*94|case") stays.
+        Assert.Single(Zeilen("SELECT * FROM GFALL WHERE GFgfnummer = ?", lAbgelegtNummer))
         Assert.Empty(Unerwartet)
     End Sub
 End Class
