@@ -472,7 +472,7 @@ NextJ:
                         If bereich = letzter Then Continue Do
                         letzter = bereich
                         standortcount += 1
-                        Select Case CStr(sy.CheckDBNull(RDR("PJbereich"), st.enumObjectType.StrNormString))
+                        Select Case bereich
                             Case "001"
                                 standorte = "PELLEVIK Vorarlberg"
                             Case "010"
