@@ -185,10 +185,14 @@ namespace FenviRo {
                     // recipient and nothing is filed in the archive, while instalments are still
                     // flagged.
                     if (!xDebugMode) {
-                        mail.To.Add(vertrag.kaEmail1);
+                        if (!string.IsNullOrWhiteSpace(vertrag.kaEmail1)) mail.To.Add(vertrag.kaEmail1);
                         if (!string.IsNullOrEmpty(vertrag.kaEmail2)) mail.To.Add(vertrag.kaEmail2);
                     } else {
                         mail.To.Add(EmpfProt.First());
+                    }
+                    if (mail.To.Count == 0) {
+                        Logfill(string.Format("FEHLER: keine E-Mail-Adresse beim Mietvertrag {0}, Mahnung nicht versendet", vertrag.kaVertragsnr), xLogfile);
+                        continue;
                     }
                     long anzahlKopien = 0;
                     foreach (string empfaenger in mahnstufe == 1 ? EmpfCC1 : EmpfCC2) {
