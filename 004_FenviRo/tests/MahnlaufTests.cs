@@ -193,5 +193,20 @@ namespace FenviRo.Tests {
             Assert.Null(Mahnlauf.Wert("SELECT GFgfnummer FROM GFALL WHERE GFmvertragsnr = ?", v));
             Assert.Single(mails, x => x.Headers.Subject == "Protokoll Mahnungsversand Miete");
         }
+
+        [Fact]
+        public void Mieter_ohne_Email_haelt_den_Lauf_nicht_auf() {
+            ADRESSE ohne = Mahnlauf.Adresse("Ohne", "");
+            ADRESSE lang = Mahnlauf.Adresse("Lang", "lang@localhost");
+            long v1 = d.Vertrag(ohne, "5", (20, 500m, 0m, 0));
+            long v2 = d.Vertrag(lang, "6", (20, 600m, 0m, 0));
+
+            List<Message> mails = Mahnlauf.Starten(out string ordner);
+
+            Assert.Equal("lang@localhost", mails.Single(m => m.Headers.Subject.StartsWith("1. ")).Headers.To.Single().Address);
+            Assert.Single(mails, m => m.Headers.Subject == "Protokoll Mahnungsversand Miete");
+            Assert.Equal(1, Mahnkz(v2, 20));
+            Assert.Contains("keine E-Mail-Adresse beim Mietvertrag " + v1, File.ReadAllText(Path.Combine(ordner, "Log", "FenviRo_" + DateTime.Today.ToString("dd.MM.yyyy") + ".log")));
+        }
     }
 }
