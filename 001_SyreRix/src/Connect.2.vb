@@ -79,7 +79,7 @@ Partial Public Class Connect
 
             If Len(gWinUser) = 0 Then
                 MsgBox("FEHLER: Pelvetor-Benutzer konnte nicht gelesen werden." & vbCrLf & _
-                         "Bitte zuerst Pelvetor starten." & vbCrLf & "AddIn wurde deaktiviert.", 48, "OnConnection-Reading Registry")
+                         "Bitte zuerst Pelvetor starten." & vbCrLf & "AddIn wurde deaktiviert.", MsgBoxStyle.Exclamation, "OnConnection-Reading Registry")
                 ERRflag = True
                 Exit Sub
             End If
@@ -93,7 +93,7 @@ Partial Public Class Connect
                 PathPGM = keyPelvetorAddIn.GetValue("PathPGM").ToString()
             Catch ex As Exception
                 MsgBox("FEHLER: Pelvetor-Programmverzeichnis nicht in Registry vorhanden." & vbCrLf & _
-                              "AddIn wurde deaktiviert.", 48, "OnConnection-Reading Registry")
+                              "AddIn wurde deaktiviert.", MsgBoxStyle.Exclamation, "OnConnection-Reading Registry")
                 ERRflag = True
                 Exit Sub
             End Try
@@ -197,7 +197,7 @@ Partial Public Class Connect
             PrintLog("Connect", "OnConnection - Ende")
 
         Catch ex As Exception
-            MsgBox("Fehler in Event OnConnection aufgetreten" & vbCrLf & ex.ToString, 16, "Pelvetor OutlookAddIn")
+            MsgBox("Fehler in Event OnConnection aufgetreten" & vbCrLf & ex.ToString, MsgBoxStyle.Critical, "Pelvetor OutlookAddIn")
             ERRflag = True
         End Try
     End Sub
@@ -208,7 +208,7 @@ Partial Public Class Connect
         ' This is checked before ERRflag so a manual deactivation shows a message, while other
         ' setup errors exit silently.
         If AddInActive = "0" Then
-            MsgBox("Pelvetor OutlookAddIn wurde manuell deaktiviert", 16, "Pelvetor")
+            MsgBox("Pelvetor OutlookAddIn wurde manuell deaktiviert", MsgBoxStyle.Critical, "Pelvetor")
             Exit Sub
         End If
 
@@ -232,26 +232,26 @@ Partial Public Class Connect
                     Shell("regsvr32 """ & PathPGM & "Redemption.dll""", AppWinStyle.Hide)
                 Catch ex2 As Exception
                     PrintLog("Reg", "* ERROR: " & ex2.ToString)
-                    MsgBox("Fehler beim Registrieren von Redemption.dll !" & vbCrLf & vbCrLf & ex2.ToString, 16, "Pelvetor")
+                    MsgBox("Fehler beim Registrieren von Redemption.dll !" & vbCrLf & vbCrLf & ex2.ToString, MsgBoxStyle.Critical, "Pelvetor")
                 End Try
             End Try
 
             If applicationObject.ActiveExplorer.Selection Is Nothing Then
-                MsgBox("Es wurde kein Eintrag markiert", 16, "Fehler")
+                MsgBox("Es wurde kein Eintrag markiert", MsgBoxStyle.Critical, "Fehler")
                 Exit Sub
             ElseIf applicationObject.ActiveExplorer.Selection.Count = 0 Then
-                MsgBox("Es wurde kein Eintrag markiert", 16, "Fehler")
+                MsgBox("Es wurde kein Eintrag markiert", MsgBoxStyle.Critical, "Fehler")
                 Exit Sub
             ElseIf applicationObject.ActiveExplorer.Selection.Item(1).Class <> Microsoft.Office.Interop.Outlook.OlObjectClass.olMail And _
                    applicationObject.ActiveExplorer.Selection.Item(1).Class <> Microsoft.Office.Interop.Outlook.OlObjectClass.olAppointment And _
                    applicationObject.ActiveExplorer.Selection.Item(1).Class <> Microsoft.Office.Interop.Outlook.OlObjectClass.olContact Then
 
-                MsgBox("Es können nur eMail-Dokumente, Termine oder Kontakte verarbeitet werden", 16, "Fehler")
+                MsgBox("Es können nur eMail-Dokumente, Termine oder Kontakte verarbeitet werden", MsgBoxStyle.Critical, "Fehler")
                 Exit Sub
             End If
 
         Catch ex As Exception
-            MsgBox("Es wurde kein gültiges Objekt für die Verarbeitung markiert", 64, "Hinweis")
+            MsgBox("Es wurde kein gültiges Objekt für die Verarbeitung markiert", MsgBoxStyle.Information, "Hinweis")
             Exit Sub
         End Try
 
@@ -275,7 +275,7 @@ Partial Public Class Connect
         ' the database at the same time.
         If File.Exists(PathPGM & "OutlookAddIn_" & Environment.MachineName & ".MailOut") Then
 
-            MsgBox("Speicherung von ausgehenden Mails ist aktiv." & vbCrLf & vbCrLf & "Bitte später versuchen", 16, "Hinweis")
+            MsgBox("Speicherung von ausgehenden Mails ist aktiv." & vbCrLf & vbCrLf & "Bitte später versuchen", MsgBoxStyle.Critical, "Hinweis")
 
         Else
 
@@ -296,7 +296,7 @@ Partial Public Class Connect
                 If Not gCnnM.State = ConnectionState.Open Or Not gCnn.State = ConnectionState.Open Then
                     'DB Verbindung wurde unterbrochen
                     PrintLog("MailIn", "---Exit: DB-Verbindung verloren")
-                    MsgBox("Keine Verbindung zu Datenbank !" & vbCrLf & vbCrLf & "Bitte Outlook beenden und neu starten.", 16, "Datenbankfehler")
+                    MsgBox("Keine Verbindung zu Datenbank !" & vbCrLf & vbCrLf & "Bitte Outlook beenden und neu starten.", MsgBoxStyle.Critical, "Datenbankfehler")
                     GoTo ERRtes
                 End If
 
