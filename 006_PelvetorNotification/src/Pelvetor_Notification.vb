@@ -551,19 +551,19 @@ NextJ:
             ' For each area code that has a mail address in its code memo, every project of that
             ' area is checked for expiring supplier bank guarantees.
             If xArgs(0) = "BG" Then ' -------------------------------------------------------------------------------------------
-                Dim bilyL As Long = 0
+                Dim bereichL As Long = 0
                 Dim prjListL As Long = 0
                 Dim projekte As Long = 0
                 Dim xDatatab As New DataTable
                 xDatatab = BO.A_BO.LadeCodetabelle("BEREICH", "A") ' Bereich-Code
                 Dim xMail As String
-                ' The loop counter starts at 1, but DataTable rows are zero-based, hence bilyL -
+                ' The loop counter starts at 1, but DataTable rows are zero-based, hence bereichL -
                 ' 1.
-                For bilyL = 1 To xDatatab.Rows.Count
-                    xMail = BO.A_BO.LadeCodeMemo1("BEREICH", xDatatab.Rows(bilyL - 1)("Code"))
+                For bereichL = 1 To xDatatab.Rows.Count
+                    xMail = BO.A_BO.LadeCodeMemo1("BEREICH", xDatatab.Rows(bereichL - 1)("Code"))
                     If xMail <> "" Then
                         Dim xPROJEKTListe As New PROJEKTListe
-                        Call xPROJEKTListe.Load_PROJEKT_Liste("", "WHERE PROJEKT.PJbereich = '" & xDatatab.Rows(bilyL - 1)("Code") & "'", True, False)
+                        Call xPROJEKTListe.Load_PROJEKT_Liste("", "WHERE PROJEKT.PJbereich = '" & xDatatab.Rows(bereichL - 1)("Code") & "'", True, False)
                         For prjListL = 1 To xPROJEKTListe.Count_PROJEKT
                             Dim xPROJEKT As New PROJEKT
                             xPROJEKT = xPROJEKTListe.Get_PROJEKT(prjListL)
