@@ -369,14 +369,14 @@ NextJ:
             If xArgs(0) = "BD" Then ' Alle Geburtstage eines Bereichs -----------------------------------------------------------
                 If xArgs.Length < 4 Then Exit Sub
                 If nOutput Then Console.WriteLine("PC5 = " & Programmoptionen.PARPC5.x1)
-                Dim nuzStr As String = ""
+                Dim strSQL As String = ""
                 Dim CMD As OleDbCommand = Nothing
                 Dim RDR As OleDbDataReader = Nothing
                 ' Birthdays are matched on day and month against the database server's clock, so a
                 ' 29 February birthday only matches in leap years. GROUP BY gives one row per
                 ' address even when it is linked to several contracts or appears as either
                 ' contract party.
-                nuzStr = "SELECT ADadnr " &
+                strSQL = "SELECT ADadnr " &
                                     "from ADRESSE  " &
                                     "LEFT JOIN KVERTRAG on (ADadnr = KVKadnr or ADadnr=KVKadnr2)  " &
                                     "LEFT JOIN PROJEKT on KVKprojektnr = PJprojektnr  " &
@@ -386,7 +386,7 @@ NextJ:
                                     "KVKuebergabe='01.01.1900' and " &
                                     "PJbereich = ? " &
                                     "GROUP BY ADadnr "
-                CMD = New OleDbCommand(nuzStr, st.gCnn)
+                CMD = New OleDbCommand(strSQL, st.gCnn)
                 ' OLE DB binds "?" placeholders by position, not by name, so the parameter order
                 ' must match the order of "?" in the SQL.
                 CMD.Parameters.AddWithValue("@PJbereich", xArgs(1))
@@ -452,7 +452,7 @@ NextJ:
             If xArgs(0) = "ZG" Then ' -------------------------------------------------------------------------------------------
                 Dim CMD As OleDbCommand
                 Dim RDR As OleDbDataReader
-                Dim nuzStr As String
+                Dim strSQL As String
                 Dim standorte = ""
                 Dim konnte = ""
                 Dim standortcount As Long = 0
@@ -460,8 +460,8 @@ NextJ:
 
                 ' This selects contracts signed after the cut-off date that have no notification
                 ' date yet and have a unit of one of the listed types.
-                nuzStr = "SELECT PJbereich from KVERTRAG left join projekt on KVKprojektnr = PJprojektnr left join kvertrag_top On KVKvertragsnr = KVTvertragsnr left join tops on KVTprojektnr = TOPprojektnr And KVTeinheitennr=Topeinheitennr WHERE KVKunterschrift > '01.01.2023' and KVKunterschriftnachricht is null AND TOPeinheitenart in ('B', 'BH', 'G', 'S', 'T', 'W', 'WA') ORDER BY PJbereich"
-                CMD = New OleDbCommand(nuzStr, st.gCnn)
+                strSQL = "SELECT PJbereich from KVERTRAG left join projekt on KVKprojektnr = PJprojektnr left join kvertrag_top On KVKvertragsnr = KVTvertragsnr left join tops on KVTprojektnr = TOPprojektnr And KVTeinheitennr=Topeinheitennr WHERE KVKunterschrift > '01.01.2023' and KVKunterschriftnachricht is null AND TOPeinheitenart in ('B', 'BH', 'G', 'S', 'T', 'W', 'WA') ORDER BY PJbereich"
+                CMD = New OleDbCommand(strSQL, st.gCnn)
                 RDR = CMD.ExecuteReader
 
                 'Loop through each row
@@ -543,8 +543,8 @@ NextJ:
                 ' This marks every contract signed after the cut-off that has no notification date
                 ' yet, without the unit-type filter of the SELECT. It runs after the loop even
                 ' when sends failed, so each contract triggers at most one announcement.
-                nuzStr = "UPDATE KVERTRAG set KVKunterschriftnachricht = CONVERT(date, GETDATE())  from KVERTRAG left join projekt on KVKprojektnr=PJprojektnr  WHERE KVKunterschrift > '01.01.2023' and KVKunterschriftnachricht is null"
-                CMD = New OleDbCommand(nuzStr, st.gCnn)
+                strSQL = "UPDATE KVERTRAG set KVKunterschriftnachricht = CONVERT(date, GETDATE())  from KVERTRAG left join projekt on KVKprojektnr=PJprojektnr  WHERE KVKunterschrift > '01.01.2023' and KVKunterschriftnachricht is null"
+                CMD = New OleDbCommand(strSQL, st.gCnn)
                 CMD.ExecuteNonQuery()
             End If
 
