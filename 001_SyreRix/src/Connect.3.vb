@@ -35,13 +35,13 @@ Partial Public Class Connect
         Dim myMailItem As Microsoft.Office.Interop.Outlook.MailItem
         Dim myApptItem As Microsoft.Office.Interop.Outlook.AppointmentItem
         ' lclass holds the numeric class as a string; VB converts it when comparing with the
-        ' numeric cases here and with 43 and 26 below.
+        ' class values here and below.
         Select Case lclass
-            Case 40 'Outlook.OlObjectClass.olContact
+            Case Outlook.OlObjectClass.olContact
                 Dim mycontact As Microsoft.Office.Interop.Outlook.ContactItem = applicationObject.ActiveExplorer.Selection.Item(1)
                 Kontakt_speichern(DirectCast(OutlookItem, Microsoft.Office.Interop.Outlook.ContactItem))
                 Exit Function
-            Case 43 'Outlook.OlObjectClass.olMail 'Mailitem
+            Case Outlook.OlObjectClass.olMail 'Mailitem
                 Try
                     myMailItem = CType(OutlookItem, Microsoft.Office.Interop.Outlook.MailItem)
                 Catch e As System.Exception
@@ -61,7 +61,7 @@ Partial Public Class Connect
 
         ' Adresse und Name über Mail 
         'http://www.add-in-express.com/forum/read.php?FID=5&TID=8484
-        If lclass = 43 Then 'olmail
+        If lclass = Outlook.OlObjectClass.olMail Then
             '###############################################
             ' Fehler -1008501247 -> Zugriff auf EX-Email ...
             ' resolve to SMTP address %H39FE001E
@@ -271,15 +271,15 @@ Partial Public Class Connect
 
             'Bezeichnung und Bemerkungstext (= Betreff und Bodytext der eMail)
             NewGFall.GFbezeichnung = LTrim(Left(myMailItem.Subject, 100))
-            If lclass = 43 Then
+            If lclass = Outlook.OlObjectClass.olMail Then
                 NewGFall.GFbemerkung = Extract_Bodytext(myMailItem)
             End If
-            ' 26 is the appointment class. Only 43 and 26 get a remark text from the body.
-            If lclass = 26 Then
+            ' Only mails and appointments get a remark text from the body.
+            If lclass = Outlook.OlObjectClass.olAppointment Then
                 NewGFall.GFbemerkung = Extract_Bodytext(myApptItem)
             End If
             NewGFall.GFdatum = Now
-            If lclass = 43 Then
+            If lclass = Outlook.OlObjectClass.olMail Then
                 NewGFall.GFdatum = myMailItem.ReceivedTime
                 'Geschäftsfallvorlagen-Nr
                 NewGFall.GFgfvorlagenr = -2
@@ -336,7 +336,7 @@ Partial Public Class Connect
             CHKmailreply = GFitem.GFXreply
 
             '------------
-            If lclass = 26 Then
+            If lclass = Outlook.OlObjectClass.olAppointment Then
                 ' Tags the appointment with the firm and case number, e.g. firm 01 and case
                 ' 4711 give "*01|4711". The tag is saved back to the appointment.
                 myApptItem.BillingInformation = "*" & FirmaAktuell & "|" & NewGFall.GFgfnummer
@@ -369,10 +369,10 @@ Partial Public Class Connect
             ' call for each item.
             Directory.CreateDirectory(gUserApplPath & "\temp")
 
-            If lclass = 43 Then
+            If lclass = Outlook.OlObjectClass.olMail Then
                 myMailItem.SaveAs(filename)
             End If
-            If lclass = 26 Then
+            If lclass = Outlook.OlObjectClass.olAppointment Then
                 myApptItem.SaveAs(filename)
             End If
 
@@ -532,7 +532,7 @@ Partial Public Class Connect
         Try
             ' Only mail items are queued for deletion; they are not deleted here. Failures
             ' while queueing are ignored.
-            If lclass = 43 And CHKmaildelete Then
+            If lclass = Outlook.OlObjectClass.olMail And CHKmaildelete Then
                 ItemDelete.Enqueue(myMailItem)
             End If
         Catch e As System.Exception
@@ -546,8 +546,8 @@ Partial Public Class Connect
         Try
             ' Forward and reply are offered only for mail items, and both may be chosen
             ' together.
-            If (lclass = 43 And CHKmailforward) Or
-                (lclass = 43 And CHKmailreply) Then
+            If (lclass = Outlook.OlObjectClass.olMail And CHKmailforward) Or
+                (lclass = Outlook.OlObjectClass.olMail And CHKmailreply) Then
 
                 Dim aADnr As New ArrayList
                 ' Reply preselects the primary address; forward starts with no address. The
