@@ -74,10 +74,10 @@ Module Pelvetor_Notification
             ' both. The loop runs in every mode but only acts for ER and WV.
             Call xBENUTZER_OPTListe.Load_BENUTZER_OPTListe("", "WHERE USOcrm6 <> '0'")
             For i As Long = 1 To xBENUTZER_OPTListe.Count_BENUTZER_OPT
-                Dim xKONTOAZ As New BENUTZER_OPT
-                xKONTOAZ = xBENUTZER_OPTListe.Get_BENUTZER_OPT(i)
-                If xKONTOAZ._USRemail = "" Then GoTo NextI
-                If xArgs(0) = "ER" And (xKONTOAZ.USOcrm6 = "1" Or xKONTOAZ.USOcrm6 = "3") Then
+                Dim xBENUTZER_OPT As New BENUTZER_OPT
+                xBENUTZER_OPT = xBENUTZER_OPTListe.Get_BENUTZER_OPT(i)
+                If xBENUTZER_OPT._USRemail = "" Then GoTo NextI
+                If xArgs(0) = "ER" And (xBENUTZER_OPT.USOcrm6 = "1" Or xBENUTZER_OPT.USOcrm6 = "3") Then
                     Dim myMsg As String = ""
                     Dim xERListe As New ERListe
                     ' This selects invoices waiting for this user, either as second approver with
@@ -115,7 +115,7 @@ Module Pelvetor_Notification
                             ' password [2]. A missing part throws outside the send Try and ends
                             ' the whole run through the outer Catch.
                             .From = New MailAddress(Programmoptionen.PARPC4.x3.Split("|")(0), "Pelvetor")
-                            .To.Add(xKONTOAZ._USRemail)
+                            .To.Add(xBENUTZER_OPT._USRemail)
                             .Subject = "Bitte Rechnungen prüfen/freigeben"
                             .Body = mailbodyNew
                             .IsBodyHtml = True
@@ -141,11 +141,11 @@ Module Pelvetor_Notification
                         Try
                             sc.Send(smail)
                         Catch ex As Exception
-                            Logfill("Fehler beim Senden für Benutzer: " & xKONTOAZ.USObenutzer & vbNewLine & ex.ToString, xLogfile)
+                            Logfill("Fehler beim Senden für Benutzer: " & xBENUTZER_OPT.USObenutzer & vbNewLine & ex.ToString, xLogfile)
                         End Try
                     End If
                 End If
-                If xArgs(0) = "WV" And (xKONTOAZ.USOcrm6 = "2" Or xKONTOAZ.USOcrm6 = "3") Then
+                If xArgs(0) = "WV" And (xBENUTZER_OPT.USOcrm6 = "2" Or xBENUTZER_OPT.USOcrm6 = "3") Then
                     Dim myMsg As String = ""
 
                     Dim xWIEDERVORLAGEListe As New WIEDERVORLAGEListe
@@ -173,7 +173,7 @@ Module Pelvetor_Notification
                         Dim smail As New MailMessage
                         With smail
                             .From = New MailAddress(Programmoptionen.PARPC4.x3.Split("|")(0), "Pelvetor")
-                            .To.Add(xKONTOAZ._USRemail)
+                            .To.Add(xBENUTZER_OPT._USRemail)
                             .Subject = "Fällige Wiedervorlagen (eigene)"
                             .Body = mailbodyNew
                             .IsBodyHtml = True
@@ -193,7 +193,7 @@ Module Pelvetor_Notification
                         Try
                             sc.Send(smail)
                         Catch ex As Exception
-                            Logfill("Fehler beim Senden für Benutzer: " & xKONTOAZ.USObenutzer & vbNewLine & ex.ToString, xLogfile)
+                            Logfill("Fehler beim Senden für Benutzer: " & xBENUTZER_OPT.USObenutzer & vbNewLine & ex.ToString, xLogfile)
                         End Try
                     End If
                     ' Clearing myMsg keeps an empty delegated result from resending the table of
@@ -223,7 +223,7 @@ Module Pelvetor_Notification
                         Dim smail As New MailMessage
                         With smail
                             .From = New MailAddress(Programmoptionen.PARPC4.x3.Split("|")(0), "Pelvetor")
-                            .To.Add(xKONTOAZ._USRemail)
+                            .To.Add(xBENUTZER_OPT._USRemail)
                             .Subject = "Fällige Wiedervorlagen (delegiert)"
                             .Body = mailbodyNew
                             .IsBodyHtml = True
@@ -243,7 +243,7 @@ Module Pelvetor_Notification
                         Try
                             sc.Send(smail)
                         Catch ex As Exception
-                            Logfill("Fehler beim Senden für Benutzer: " & xKONTOAZ.USObenutzer & vbNewLine & ex.ToString, xLogfile)
+                            Logfill("Fehler beim Senden für Benutzer: " & xBENUTZER_OPT.USObenutzer & vbNewLine & ex.ToString, xLogfile)
                         End Try
                     End If
                 End If
