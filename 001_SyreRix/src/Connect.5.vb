@@ -611,7 +611,7 @@ MailOUTPelvetor:
                 GFx.GFkategorie = "0" 'hier neutral anzeigen da sonst nicht showdetail
                 GFx.GFklasse = "0"
                 'Belegdaten aus aktuellem Mailfile übernehmen
-                Dim GFDTLx As New GFALL_DTL_show(43, GFx.GFgfnummer, GFx.GFbezeichnung, GFx.GFbemerkung, GFx.GFdatum, GFx.GFprojektnr, GFx.GFkategorie)
+                Dim GFDTLx As New GFALL_DTL_show(Outlook.OlObjectClass.olMail, GFx.GFgfnummer, GFx.GFbezeichnung, GFx.GFbemerkung, GFx.GFdatum, GFx.GFprojektnr, GFx.GFkategorie)
                 ' "exit" in gCmdRC means the user cancelled the dialog.
                 If gCmdRC = "exit" Then
                     PrintLog("MailOut", "---Exit: Benutzerabbruch")
