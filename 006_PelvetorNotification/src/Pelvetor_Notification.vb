@@ -567,7 +567,7 @@ NextJ:
                         For prjListL = 1 To xPROJEKTListe.Count_PROJEKT
                             Dim xPROJEKT As New PROJEKT
                             xPROJEKT = xPROJEKTListe.Get_PROJEKT(prjListL)
-                            Dim rqrMail As String = BO.BENUTZER.GetF_USRemail(xPROJEKT.PJsachb)
+                            Dim sachbMail As String = BO.BENUTZER.GetF_USRemail(xPROJEKT.PJsachb)
                             Dim zfkMail As String = BO.BENUTZER.GetF_USRemail(xPROJEKT.PJuserZF)
                             Dim fibuMail As String = BO.BENUTZER.GetF_USRemail(xPROJEKT.PJuserfibu)
                             Dim tablestring As String = ""
@@ -614,7 +614,7 @@ NextJ:
                                     ' The project's responsible user and ZF user are the To
                                     ' recipients. The area address is copied in, or becomes the
                                     ' sole recipient when neither user has an e-mail address.
-                                    If rqrMail <> "" Then .To.Add(rqrMail)
+                                    If sachbMail <> "" Then .To.Add(sachbMail)
                                     If zfkMail <> "" Then .To.Add(zfkMail)
                                     If .To.Count > 0 Then
                                         .CC.Add(xMail)
