@@ -553,7 +553,7 @@ NextJ:
             If xArgs(0) = "BG" Then ' -------------------------------------------------------------------------------------------
                 Dim bereichL As Long = 0
                 Dim prjListL As Long = 0
-                Dim projekte As Long = 0
+                Dim bgListL As Long = 0
                 Dim xDatatab As New DataTable
                 xDatatab = BO.A_BO.LadeCodetabelle("BEREICH", "A") ' Bereich-Code
                 Dim xMail As String
@@ -576,9 +576,9 @@ NextJ:
                             ' PJprojektnr is inserted without quotes, so it is compared as a
                             ' number.
                             Call xWVERTRAG_BGListe.Load_WVERTRAG_BG_Liste("", "WHERE PROJEKT.PJprojektnr = " & xPROJEKT.PJprojektnr & " ORDER BY GEWERKE.GEWgewgruppe, GEWERKE.GEWgewerknr")
-                            For projekte = 1 To xWVERTRAG_BGListe.Count_WVERTRAG_BG
+                            For bgListL = 1 To xWVERTRAG_BGListe.Count_WVERTRAG_BG
                                 Dim xWVERTRAG_BG As New WVERTRAG_BG
-                                xWVERTRAG_BG = xWVERTRAG_BGListe.Get_WVERTRAG_BG(projekte)
+                                xWVERTRAG_BG = xWVERTRAG_BGListe.Get_WVERTRAG_BG(bgListL)
 
                                 ' A guarantee is listed only if it expires within the next 89
                                 ' days, has not been reported yet, and has not already expired. A
