@@ -458,14 +458,14 @@ Module BrasaRa
                 End If
                 objSW.Close()
             Else
-                Dim sRead As StreamWriter
-                sRead = File.AppendText(logfile)
+                Dim sWrite As StreamWriter
+                sWrite = File.AppendText(logfile)
                 If lMsgText.Length > 0 Then
-                    sRead.WriteLine(Now.ToShortDateString + vbTab + Now.ToLongTimeString + vbTab + lMsgText)
+                    sWrite.WriteLine(Now.ToShortDateString + vbTab + Now.ToLongTimeString + vbTab + lMsgText)
                 Else
-                    sRead.WriteLine(" ")
+                    sWrite.WriteLine(" ")
                 End If
-                sRead.Close()
+                sWrite.Close()
             End If
         Catch ex As Exception
             EventLog.WriteEntry("ELO-Import", ex.ToString)
