@@ -206,9 +206,8 @@ Partial Public Class Connect
 
                 'Mailfile-Satz zu Geschäftsfall
                 Try
-                    Dim hNr As Long = 1
                     SYSx.STstoreid = storeid
-                    SYSx.SThnr = hNr
+                    SYSx.SThnr = 1
                     SYSx.STtitel = Left(MailToBeSend.Subject, 100)
                     SYSx.STdatum = Now
                     SYSx.STfileorig = origMSGFilepath
@@ -681,9 +680,8 @@ MailOUTPelvetor:
                 GoTo MailIn
             End Try
             Try
-                Dim h As Long = 1
                 SYSx.STstoreid = storeid
-                SYSx.SThnr = h
+                SYSx.SThnr = 1
                 SYSx.STtitel = Left(MailToBeSend.Subject, 100)
                 SYSx.STdatum = Now
                 SYSx.STfileorig = origMSGFilepath
