@@ -1,5 +1,5 @@
 ' Part of the System.Data.OleDb stand-in: rewrites the SQL Server / Access SQL the code writes into PostgreSQL's
-' dialect (see shared/gaps/sql-dialect.md), and defines the SQL Server functions the code calls.
+' dialect, and defines the SQL Server functions the code calls.
 Imports System.Text
 Imports System.Text.RegularExpressions
 
