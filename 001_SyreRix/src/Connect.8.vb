@@ -29,7 +29,7 @@ Partial Public Class Connect
             Dim m As Object
             Dim session As Object
             Dim b As Integer
-            b = 2 '2 = OLFormatHTML
+            b = Outlook.OlBodyFormat.olFormatHTML
 
             Try
                 Try
@@ -55,7 +55,7 @@ Partial Public Class Connect
                     If mailitem.MessageClass.StartsWith("IPM.Note") Then
 
                         If mailitem.BodyFormat <> Outlook.OlBodyFormat.olFormatHTML Then
-                            b = 1 '1= OLFormatPlain
+                            b = Outlook.OlBodyFormat.olFormatPlain
                         End If
 
                         m = session.GetMessageFromMsgFile(nMSGfile)
