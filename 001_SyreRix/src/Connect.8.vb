@@ -87,7 +87,7 @@ Partial Public Class Connect
                 End If
 
                 If nMSGfile = "" Then
-                    mailitem = applicationObject.CreateItem(0)
+                    mailitem = applicationObject.CreateItem(Outlook.OlItemType.olMailItem)
                 End If
             Catch ex As Exception
                 nBody = nBody & "<br>FEHLER bei der Aufbereitung eines eMails:<br><br>" & ex.ToString
