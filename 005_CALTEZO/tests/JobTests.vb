@@ -250,7 +250,7 @@ Public Class JobTests
         Ausfuehren("INSERT INTO KONTOAZ (KTAid, KTAdatum, KTAbetrag, KTAnameDbt, KTAtext, KTAarechnungsnr) VALUES ('KTA-" & xAR.ARKarechnungsnr & "', '" & Today.ToString("yyyy-MM-dd") & "', 900, 'Käuferin', 'Rechnung', " & xAR.ARKarechnungsnr & ")")
         Dim xKTA As New KONTOAZListe
         xKTA.Load_KONTOAZ_Liste("", "WHERE KTAid = 'KTA-" & xAR.ARKarechnungsnr & "'")
-        Assert.Equal(1L, CLng(xKTA.Count_KONTOAZ))
+        Assert.Equal(1L, xKTA.Count_KONTOAZ)
         Assert.Equal(900D, xKTA.Get_KONTOAZ(1).KTAbetrag)
 
         Dim xFIBU As New FIBU
@@ -301,7 +301,7 @@ Public Class JobTests
 
         Dim xListe As New MAENGELListe
         xListe.Load_MAENGEL_Liste("", "WHERE MNGprojektnr = " & xPJ.PJprojektnr)
-        Assert.Equal(1L, CLng(xListe.Count_MAENGEL))
+        Assert.Equal(1L, xListe.Count_MAENGEL)
         Assert.Equal("Riss im Estrich", xListe.Get_MAENGEL(1).MNGkurztext)
         Assert.Equal("J", New MAENGEL().Read_MAENGEL(xM.MNGid).MNGarchiviert)
     End Sub

@@ -55,14 +55,14 @@ Public Class RegelTests
             Assert.Equal({xErlaubt.PJprojektnr}, gProjektListe.Rows.Cast(Of DataRow).Select(Function(r) CLng(r("Projekt"))).ToArray())
             Dim xListe As New TOPSListe
             xListe.Load_TOPS_Liste("", xWhere)
-            Assert.Equal(1L, CLng(xListe.Count_TOPS))
+            Assert.Equal(1L, xListe.Count_TOPS)
             Assert.Equal(xErlaubt.PJprojektnr, xListe.Get_TOPS(1).TOPprojektnr)
 
             ' A technical user ("*...") sees every project.
             gWinUser = "*TASK"
             xListe = New TOPSListe
             xListe.Load_TOPS_Liste("", xWhere)
-            Assert.Equal(2L, CLng(xListe.Count_TOPS))
+            Assert.Equal(2L, xListe.Count_TOPS)
         Finally
             gWinUser = xAltUser
             gProjektSicherheit = xAltSicherheit
