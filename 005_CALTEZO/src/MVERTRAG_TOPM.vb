@@ -44,11 +44,11 @@ Error_Handler:
 
     Public Function Update_MVERTRAG_TOPM(ByVal mMVERTRAG_TOPM As MVERTRAG_TOPM, ByVal xMVTdatum As Date) As Boolean
         'Method:    Update_MVERTRAG_TOPM
-        Dim csException As New MVERTRAG_TOPM
+        Dim mMVERTRAG_TOPMalt As New MVERTRAG_TOPM
         On Error GoTo Error_Handler
 
-        csException = csException.Read_MVERTRAG_TOPM(mMVERTRAG_TOPM.MVTvertragsnr, mMVERTRAG_TOPM.MVTprojektnr, mMVERTRAG_TOPM.MVTeinheitennr, mMVERTRAG_TOPM.MVTdatum)
-        If CheckAEDA(csException.mMVTaeda, mMVERTRAG_TOPM.MVTaeda) = False Then
+        mMVERTRAG_TOPMalt = mMVERTRAG_TOPMalt.Read_MVERTRAG_TOPM(mMVERTRAG_TOPM.MVTvertragsnr, mMVERTRAG_TOPM.MVTprojektnr, mMVERTRAG_TOPM.MVTeinheitennr, mMVERTRAG_TOPM.MVTdatum)
+        If CheckAEDA(mMVERTRAG_TOPMalt.mMVTaeda, mMVERTRAG_TOPM.MVTaeda) = False Then
             Return False
         End If
 
