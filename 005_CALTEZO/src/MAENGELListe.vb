@@ -6,7 +6,7 @@ Public Class MAENGELListe
     ' Löschen und Neuladen der Mängelliste 
     '---------------------------------------------------------------------------
     Sub Load_MAENGEL_Liste(ByVal gSQLlimit As String, ByVal gSQLwhere As String)
-        Dim gMNGid As Long
+        Dim lfdnr As Long
 
         lstMAENGEL.Clear()
         '-----------------------------------------------------------------------
@@ -38,7 +38,7 @@ Public Class MAENGELListe
         MAcmd = New OleDb.OleDbCommand(sSQL, syKonstanten.gCnn)
         MArs = MAcmd.ExecuteReader
         Do While MArs.Read()
-            gMNGid = gMNGid + 1
+            lfdnr = lfdnr + 1
             Maengel = New MAENGEL
             Maengel.MNGid = CheckDBNull(MArs("MNGid"), enumObjectType.TYPElng)
             Maengel.MNGprojektnr = CheckDBNull(MArs("MNGprojektnr"), enumObjectType.TYPElng)
@@ -138,7 +138,7 @@ Public Class MAENGELListe
 
             Maengel._GEWbezeichnung = CheckDBNull(MArs("GEWbezeichnung"), enumObjectType.TYPEstr)
 
-            lstMAENGEL.Add(gMNGid, Maengel)
+            lstMAENGEL.Add(lfdnr, Maengel)
         Loop
 
         MArs.Close()
