@@ -12,7 +12,7 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
 
     Private Sub Kontakt_speichern(ByVal nContact As Outlook.ContactItem)
 
-        Dim nLNachname, nNachname, nMiddleName, nTitel, nInfo, nEmail1, nEmail2, nEmail3, _
+        Dim nLNachname, nVorname, nMiddleName, nTitel, nInfo, nEmail1, nEmail2, nEmail3, _
             nStrasse, nPLZ, nOrt, nLand, _
             nOrganisation, nOStrasse, nOPLZ, nOLand, nOOrt, _
             nTelP1, nTelP2, nTelP3, nMob, nTelF1, nTelF2, nFaxP, nFaxF, nWeb As String
@@ -30,7 +30,7 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
 #Region "   Daten auslesen"
 
             nLNachname = CheckDBNull(nContact.LastName)
-            nNachname = CheckDBNull(nContact.FirstName)
+            nVorname = CheckDBNull(nContact.FirstName)
             nMiddleName = CheckDBNull(nContact.MiddleName)
             nTitel = CheckDBNull(nContact.Title)
             nInfo = CheckDBNull(nContact.Body)
@@ -312,17 +312,17 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
                 Else
                     neuKontakt.ADznf1 = Trim(nLNachname)
                 End If
-                If nNachname = "" Then
+                If nVorname = "" Then
                     neuKontakt.ADvnf2 = Trim(nVName)
                 Else
-                    neuKontakt.ADvnf2 = Trim(Trim(nNachname) & " " & Trim(nMiddleName))
+                    neuKontakt.ADvnf2 = Trim(Trim(nVorname) & " " & Trim(nMiddleName))
                 End If
                 ' ADsube keeps the first 50 characters of the untrimmed long name.
                 neuKontakt.ADsube = nLNachname.Substring(0, 50)
             Else
                 neuKontakt.ADznf1 = Trim(nLNachname)
-                neuKontakt.ADvnf2 = Trim(Trim(nNachname) & " " & Trim(nMiddleName))
-                neuKontakt.ADsube = Trim(Trim(nLNachname) & " " & Trim(nNachname))
+                neuKontakt.ADvnf2 = Trim(Trim(nVorname) & " " & Trim(nMiddleName))
+                neuKontakt.ADsube = Trim(Trim(nLNachname) & " " & Trim(nVorname))
             End If
             ' The title label is appended before the cuts below, so ADsube still ends up at no
             ' more than 50 characters.
