@@ -50,7 +50,7 @@ ErrTrap:
 
     Public Function Update_MVERTRAG_ZA(ByVal mMVERTRAG_ZA As MVERTRAG_ZA) As String
         Dim cmdl As OleDb.OleDbCommand
-        Dim xMVERTRAG As String
+        Dim strSQL As String
         Dim mcMVERTRAG_ZA As New MVERTRAG_ZA
 
         On Error GoTo ErrTrap
@@ -59,7 +59,7 @@ ErrTrap:
 
         Call Replace_Az(mMVERTRAG_ZA)
 
-        xMVERTRAG = "UPDATE MVERTRAG_ZA " & _
+        strSQL = "UPDATE MVERTRAG_ZA " & _
         "set MVZvertragsnr = " & gAZ & mMVERTRAG_ZA.MVZvertragsnr & gAZ & ", " & _
         "MVZmonat  = " & gAZ & mMVERTRAG_ZA.MVZmonat & gAZ & ", " & _
         "MVZposnr = " & gAZ & mMVERTRAG_ZA.MVZposnr & gAZ & ", " & _
@@ -74,7 +74,7 @@ ErrTrap:
         " AND MVZmonat = " & xDate & _
         " AND MVZposnr = " & mMVERTRAG_ZA.MVZposnr
 
-        cmdl = New OleDb.OleDbCommand(xMVERTRAG, gCnn)
+        cmdl = New OleDb.OleDbCommand(strSQL, gCnn)
         cmdl.Parameters.AddWithValue("@MVZbeleg", mMVERTRAG_ZA.MVZbeleg & "")
         cmdl.Parameters.AddWithValue("@MVZbemerkungen", mMVERTRAG_ZA.MVZbemerkungen & "")
         cmdl.Parameters.AddWithValue("@MVZaeuser", gWinUser & "")
@@ -131,14 +131,14 @@ ErrTrap:
         Dim mcMVERTRAG_ZA As New MVERTRAG_ZA
         Dim cmdl As OleDb.OleDbCommand
         Dim rdr As OleDb.OleDbDataReader
-        Dim xMVERTRAG As String
+        Dim strSQL As String
 
         On Error GoTo ErrTrap
 
         xDate = "'" & nMVZmonat.ToShortDateString & "'"
 
-        xMVERTRAG = "SELECT * FROM MVERTRAG_ZA WHERE MVZvertragsnr = " & nMVZvertragsnr & " AND MVZmonat = " & xDate & " AND MVZposnr = " & nMVZposnr
-        cmdl = New OleDb.OleDbCommand(xMVERTRAG, gCnn)
+        strSQL = "SELECT * FROM MVERTRAG_ZA WHERE MVZvertragsnr = " & nMVZvertragsnr & " AND MVZmonat = " & xDate & " AND MVZposnr = " & nMVZposnr
+        cmdl = New OleDb.OleDbCommand(strSQL, gCnn)
         rdr = cmdl.ExecuteReader
         rdr.Read()
 
