@@ -20,11 +20,11 @@ Public Class MVERTRAG_ZAListe
 
         On Error GoTo ErrTrap
 
-        Dim MVERTRAG_ZA As String
+        Dim strSQL As String
 
-        MVERTRAG_ZA = "SELECT " & gSQLlimit & " * FROM MVERTRAG_ZA " & gSQLwhere
+        strSQL = "SELECT " & gSQLlimit & " * FROM MVERTRAG_ZA " & gSQLwhere
 
-        cmdl = New OleDb.OleDbCommand(MVERTRAG_ZA, gCnn)
+        cmdl = New OleDb.OleDbCommand(strSQL, gCnn)
         Rdr = cmdl.ExecuteReader
 
         Do While Rdr.Read
