@@ -1,7 +1,7 @@
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
 ''' <summary>
-''' One test per job of the add-in (shared/gaps/syrerix.md J1-J13), each through Connect as
+''' One test per job of the add-in, each through Connect as
 ''' Outlook calls it: start, user actions on the Outlook stand-in, folder events, shutdown.
 ''' </summary>
 Public Class AddInTests
