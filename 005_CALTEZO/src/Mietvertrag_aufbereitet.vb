@@ -211,7 +211,7 @@ Public Class Mietvertrag_aufbereitet
     ''' </summary>
     Sub New(ByVal nVERTRAGSNR As Long)
         Dim cnt As Integer
-        Dim asTopLines(3) As String
+        Dim asAnschrift(3) As String
         kaFname2 = ""
 
         rMVK = rMVK.Read_MVERTRAG(nVERTRAGSNR)
@@ -277,28 +277,28 @@ Public Class Mietvertrag_aufbereitet
         End If
         kaEmail1 = rAD.ADemail
         kaHomepage1 = rAD.ADinternet
-        ' asTopLines is used from index 1 to 3, and index 0 stays unused. Only the street goes in
+        ' asAnschrift is used from index 1 to 3, and index 0 stays unused. Only the street goes in
         ' without a leading line feed. If the street is empty, the address therefore starts with a
         ' line feed.
         cnt = 1
         If rAD.ADstrasse <> "" Then
-            asTopLines(1) = Trim(rAD.ADstrasse)
+            asAnschrift(1) = Trim(rAD.ADstrasse)
             cnt = 2
         End If
         If rAD.ADstrobjekt <> "" Then
-            asTopLines(cnt) = Chr(10) & Trim(rAD.ADstrobjekt)
+            asAnschrift(cnt) = Chr(10) & Trim(rAD.ADstrobjekt)
             cnt += 1
         End If
         If rAD.ADort <> "" Then
             ' The country code goes before the postcode only for addresses outside gUSRland.
             If rAD.ADland <> gUSRland Then
-                asTopLines(cnt) = Chr(10) & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
+                asAnschrift(cnt) = Chr(10) & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
             Else
-                asTopLines(cnt) = Chr(10) & Trim(rAD.ADplz & " " & rAD.ADort)
+                asAnschrift(cnt) = Chr(10) & Trim(rAD.ADplz & " " & rAD.ADort)
             End If
         End If
         For cnt = 1 To 3
-            If asTopLines(cnt) <> "" Then kaAnschrift1 = kaAnschrift1 & asTopLines(cnt)
+            If asAnschrift(cnt) <> "" Then kaAnschrift1 = kaAnschrift1 & asAnschrift(cnt)
         Next
 
         Dim rTitel1 As New CALTEZO.CODE_POS
@@ -364,25 +364,25 @@ Public Class Mietvertrag_aufbereitet
             kaHomepage2 = rAD.ADinternet
             ' The array is cleared so that address parts of the first tenant cannot carry over
             ' into kaAnschrift2.
-            ReDim asTopLines(3)
+            ReDim asAnschrift(3)
             cnt = 1
             If rAD.ADstrasse <> "" Then
-                asTopLines(1) = Trim(rAD.ADstrasse)
+                asAnschrift(1) = Trim(rAD.ADstrasse)
                 cnt = 2
             End If
             If rAD.ADstrobjekt <> "" Then
-                asTopLines(cnt) = Chr(10) & Trim(rAD.ADstrobjekt)
+                asAnschrift(cnt) = Chr(10) & Trim(rAD.ADstrobjekt)
                 cnt += 1
             End If
             If rAD.ADort <> "" Then
                 If rAD.ADland <> gUSRland Then
-                    asTopLines(cnt) = Chr(10) & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
+                    asAnschrift(cnt) = Chr(10) & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
                 Else
-                    asTopLines(cnt) = Chr(10) & Trim(rAD.ADplz & " " & rAD.ADort)
+                    asAnschrift(cnt) = Chr(10) & Trim(rAD.ADplz & " " & rAD.ADort)
                 End If
             End If
             For cnt = 1 To 3
-                If asTopLines(cnt) <> "" Then kaAnschrift2 = kaAnschrift2 & asTopLines(cnt)
+                If asAnschrift(cnt) <> "" Then kaAnschrift2 = kaAnschrift2 & asAnschrift(cnt)
             Next
 
             Dim rTitel2 As New CALTEZO.CODE_POS
