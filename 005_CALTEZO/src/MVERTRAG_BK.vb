@@ -85,7 +85,7 @@ ErrLabel:
         ' order as the placeholders: text, loek, aeuser, eruser.
         gCMD.Parameters.AddWithValue("?", If(mMVERTRAG_BK.MVBtext, ""))
         gCMD.Parameters.AddWithValue("?", If(mMVERTRAG_BK.MVBloek, ""))
-        gCMD.Parameters.AddWithValue("?", If(CStr(gWinUser), ""))
+        gCMD.Parameters.AddWithValue("?", If(gWinUser, ""))
         gCMD.Parameters.AddWithValue("?", If(mMVERTRAG_BK.MVBeruser, ""))
 
         If OleCommand(gCMD, "MVERTRAG_BK") = False Then Return False
@@ -125,8 +125,8 @@ ErrLabel:
         ' list.
         gCMD.Parameters.AddWithValue("?", If(mMVERTRAG_BK.MVBtext, ""))
         gCMD.Parameters.AddWithValue("?", If(mMVERTRAG_BK.MVBloek, ""))
-        gCMD.Parameters.AddWithValue("?", If(CStr(gWinUser), ""))
-        gCMD.Parameters.AddWithValue("?", If(CStr(gWinUser), ""))
+        gCMD.Parameters.AddWithValue("?", If(gWinUser, ""))
+        gCMD.Parameters.AddWithValue("?", If(gWinUser, ""))
 
         If OleCommand(gCMD, "MVERTRAG_BK") = False Then Return False
         Return True
