@@ -97,7 +97,7 @@ L0:
         cmd.Parameters.AddWithValue("@MVIvpi", If(mMVERTRAG_IDX.mMVIvpi, String.Empty))
         ' The last-change user is always the current Windows user, never the value held in the
         ' object.
-        cmd.Parameters.AddWithValue("@MVIaeuser", If(CStr(gWinUser), String.Empty))
+        cmd.Parameters.AddWithValue("@MVIaeuser", If(gWinUser, String.Empty))
         cmd.Parameters.AddWithValue("@MVIeruser", If(mMVERTRAG_IDX.mMVIeruser, String.Empty))
 
         If OleCommand(cmd, "MVERTRAG_IDX") = False Then Return False
@@ -145,8 +145,8 @@ L0:
             "?)", gCnn)
         ' Same positional order as the placeholders: MVIvpi, MVIaeuser, MVIeruser.
         cmd.Parameters.AddWithValue("@MVIvpi", If(mMVERTRAG_IDX.mMVIvpi, String.Empty))
-        cmd.Parameters.AddWithValue("@MVIaeuser", If(CStr(gWinUser), String.Empty))
-        cmd.Parameters.AddWithValue("@MVIeruser", If(CStr(gWinUser), String.Empty))
+        cmd.Parameters.AddWithValue("@MVIaeuser", If(gWinUser, String.Empty))
+        cmd.Parameters.AddWithValue("@MVIeruser", If(gWinUser, String.Empty))
 
         If OleCommand(cmd, "MVERTRAG_IDX") = False Then Return False
         Return True
