@@ -1299,36 +1299,36 @@ Public Class Kaufvertrag_aufbereitet
             kaKontaktStrasseOrt = aA3.aaStrasseOrt
             kaKontaktBriefanrede = aA3.aaAnredeP
             kaKontaktTelEmail = aA3.aaMobil1
-            Dim tmpi As Int64 = 1
+            Dim lCnt As Int64 = 1
             If kaKontaktTelEmail = "" Then
                 kaKontaktTelEmail = aA3.aaMobil2
-                tmpi = 1
+                lCnt = 1
             Else
                 If aA3.aaMobil2 <> "" Then
                     kaKontaktTelEmail = kaKontaktTelEmail & vbCrLf & aA3.aaMobil2
-                    tmpi = 2
+                    lCnt = 2
                 End If
             End If
             If kaKontaktTelEmail = "" Then
                 kaKontaktTelEmail = aA3.aaTelp
-                tmpi = 1
+                lCnt = 1
             Else
-                ' tmpi counts the phone numbers already listed. At most two numbers are shown, in
+                ' lCnt counts the phone numbers already listed. At most two numbers are shown, in
                 ' the order mobile 1, mobile 2, private, business. The e-mail is always added
                 ' after them. For example, with both mobiles and a private phone set, the text is
                 ' mobile 1, mobile 2 and the e-mail.
-                If aA3.aaTelp <> "" And tmpi < 2 Then
+                If aA3.aaTelp <> "" And lCnt < 2 Then
                     kaKontaktTelEmail = kaKontaktTelEmail & vbCrLf & aA3.aaTelp
-                    tmpi = tmpi + 1
+                    lCnt = lCnt + 1
                 End If
             End If
             If kaKontaktTelEmail = "" Then
                 kaKontaktTelEmail = aA3.aaTelf
-                tmpi = 1
+                lCnt = 1
             Else
-                If aA3.aaTelf <> "" And tmpi < 2 Then
+                If aA3.aaTelf <> "" And lCnt < 2 Then
                     kaKontaktTelEmail = kaKontaktTelEmail & vbCrLf & aA3.aaTelf
-                    tmpi = tmpi + 1
+                    lCnt = lCnt + 1
                 End If
             End If
             If kaKontaktTelEmail = "" Then
