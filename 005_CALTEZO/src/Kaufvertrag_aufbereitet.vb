@@ -310,7 +310,7 @@ Public Class Kaufvertrag_aufbereitet
 
     Sub New(ByVal nVERTRAGSNR As Long, Optional nKontoWahl As String = "TH")
 
-        Dim aNamen(3) As String
+        Dim aAnschrift(3) As String
         Dim i As Integer
         Dim rCP As CODE_POS
         Dim rKVP As KVERTRAG_POS
@@ -422,23 +422,23 @@ Public Class Kaufvertrag_aufbereitet
         i = 1
 
         If rAD.ADstrasse <> "" Then
-            aNamen(1) = Trim(rAD.ADstrasse)
+            aAnschrift(1) = Trim(rAD.ADstrasse)
             i = 2
         End If
         If rAD.ADstrobjekt <> "" Then
-            aNamen(i) = vbLf & Trim(rAD.ADstrobjekt)
+            aAnschrift(i) = vbLf & Trim(rAD.ADstrobjekt)
             i = i + 1
         End If
         If rAD.ADort <> "" Then
             If rAD.ADland <> gUSRland Then
-                aNamen(i) = vbLf & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
+                aAnschrift(i) = vbLf & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
             Else
-                aNamen(i) = vbLf & Trim(rAD.ADplz & " " & rAD.ADort)
+                aAnschrift(i) = vbLf & Trim(rAD.ADplz & " " & rAD.ADort)
             End If
         End If
         ' Anschrift mehrzeilig
         For i = 1 To 3
-            If aNamen(i) <> "" Then kaAnschrift1 = kaAnschrift1 & aNamen(i)
+            If aAnschrift(i) <> "" Then kaAnschrift1 = kaAnschrift1 & aAnschrift(i)
         Next
 
         ' Anschrift einzeilig
@@ -549,23 +549,23 @@ Public Class Kaufvertrag_aufbereitet
             i = 1
 
             If rAD.ADstrasse <> "" Then
-                aNamen(1) = Trim(rAD.ADstrasse)
+                aAnschrift(1) = Trim(rAD.ADstrasse)
                 i = 2
             End If
             If rAD.ADstrobjekt <> "" Then
-                aNamen(i) = vbLf & Trim(rAD.ADstrobjekt)
+                aAnschrift(i) = vbLf & Trim(rAD.ADstrobjekt)
                 i = i + 1
             End If
             If rAD.ADort <> "" Then
 
                 If rAD.ADland <> gUSRland Then
-                    aNamen(i) = vbLf & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
+                    aAnschrift(i) = vbLf & Trim(rAD.ADland & " " & rAD.ADplz & " " & rAD.ADort)
                 Else
-                    aNamen(i) = vbLf & Trim(rAD.ADplz & " " & rAD.ADort)
+                    aAnschrift(i) = vbLf & Trim(rAD.ADplz & " " & rAD.ADort)
                 End If
             End If
             For i = 1 To 3
-                If aNamen(i) <> "" Then kaAnschrift2 = kaAnschrift2 & aNamen(i)
+                If aAnschrift(i) <> "" Then kaAnschrift2 = kaAnschrift2 & aAnschrift(i)
             Next
 
             rC = New CODE_POS
