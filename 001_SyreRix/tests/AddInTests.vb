@@ -17,7 +17,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J13_Start_und_Ende_verbinden_und_trennen()
+    Public Sub Start_und_Ende_verbinden_und_trennen()
         Assert.Equal("Pelvetor", Knopf.Caption)
         Assert.True(Knopf.Visible)
         Dim lSperre = Programm & "OutlookAddIn_" & Environment.MachineName & ".MailIn"
@@ -30,7 +30,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J13_Start_ohne_aktives_Fenster_haengt_nur_die_Ordner_an()
+    Public Sub Start_ohne_aktives_Fenster_haengt_nur_die_Ordner_an()
         Starten(nOhneFenster:=True)
         Assert.Null(App.Explorers(1).CommandBars("Standard").FindControl(Tag:="891"))
         Assert.Empty(Unerwartet)
@@ -47,7 +47,7 @@ Public Class AddInTests
     End Function
 
     <Fact>
-    Public Sub J1_Knopf_legt_empfangene_Mail_als_Geschaeftsfall_ab()
+    Public Sub Knopf_legt_empfangene_Mail_als_Geschaeftsfall_ab()
         Dim lMail = Mail("J1 Anfrage " & Now.Ticks, "karla@kunde.test", "office@firma.test")
         lMail.ReceivedByName = "Test"
         lMail.ReceivedTime = Now
@@ -85,7 +85,7 @@ Public Class AddInTests
     End Function
 
     <Fact>
-    Public Sub J2_Knopf_legt_Termin_einmal_ab()
+    Public Sub Knopf_legt_Termin_einmal_ab()
         Dim lTermin = Termin("J2 HS Begehung Keller " & Now.Ticks)
         Dim lTitel = "J2 HS Kellerbegehung Nord " & Now.Ticks
         Bedienen(Drücken("OK"),
@@ -110,7 +110,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J3_Knopf_legt_Kontakt_als_Adresse_an()
+    Public Sub Knopf_legt_Kontakt_als_Adresse_an()
         Dim lName = "Muster" & Now.Ticks Mod 1000000
         Dim lKontakt As Outlook.ContactItem = App.CreateItem(Outlook.OlItemType.olContactItem)
         lKontakt.Title = "Herrn"
@@ -134,7 +134,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J4_Weiterleiten_bereitet_Pelvetor_Mail_vor()
+    Public Sub Weiterleiten_bereitet_Pelvetor_Mail_vor()
         Dim lMail = Mail("J4 Rechnung " & Now.Ticks, "karla@kunde.test", "office@firma.test")
         lMail.ReceivedByName = "Test"
         lMail.Move(Ordner(Outlook.OlDefaultFolders.olFolderInbox))
@@ -157,7 +157,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J5_Mangelmeldung_nach_dem_Ablegen()
+    Public Sub Mangelmeldung_nach_dem_Ablegen()
         SQL("Pelvetor", "DELETE FROM BENUTZER WHERE USRbenutzer = ?", "maengel")
         SQL("Pelvetor", "INSERT INTO BENUTZER (USRbenutzer, USRemail) VALUES (?, ?)", "maengel", "mangel@firma.test")
         SQL("Pelvetor", "DELETE FROM MAENGEL WHERE MNGid = ?", 940301)
@@ -199,7 +199,7 @@ Public Class AddInTests
     End Function
 
     <Fact>
-    Public Sub J6_gesendete_Pelvetor_Mail_wird_abgelegt()
+    Public Sub gesendete_Pelvetor_Mail_wird_abgelegt()
         Dim lMail = Gesendet("J6 Angebot " & Now.Ticks, 940101)
 
         Dim lFall = Zeilen("SELECT * FROM GFALL WHERE GFgfnummer = ?", 940101).Single
@@ -212,7 +212,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J7_andere_gesendete_Mail_nach_Rueckfrage_abgelegt()
+    Public Sub andere_gesendete_Mail_nach_Rueckfrage_abgelegt()
         Dim lMail = Mail("J7 Frage " & Now.Ticks, "office@firma.test", "bernd@berater.test")
         Bedienen(Drücken("Yes"), Drücken("OK"))
         lMail.Send()
@@ -228,7 +228,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J8_abgelegte_Mail_wird_markiert_und_geloescht()
+    Public Sub abgelegte_Mail_wird_markiert_und_geloescht()
         GCON.syKonstanten.gDeleteMailOut = True
         Try
             Dim lMail = Gesendet("J8 Auftrag " & Now.Ticks, 940102)
@@ -243,7 +243,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J9_neuer_Pelvetor_Termin_wird_Geschaeftsfall()
+    Public Sub neuer_Pelvetor_Termin_wird_Geschaeftsfall()
         Dim lTermin As Outlook.AppointmentItem = App.CreateItem(Outlook.OlItemType.olAppointmentItem)
         lTermin.Subject = "J9 Übergabe " & Now.Ticks
         lTermin.Start = Today.AddDays(5).AddHours(14)
@@ -260,7 +260,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J10_geaenderter_Termin_aendert_den_Geschaeftsfall()
+    Public Sub geaenderter_Termin_aendert_den_Geschaeftsfall()
         Dim lTermin = Termin("J10 Termin " & Now.Ticks, "94|940003|0")
         Dim lNummer = Fall(lTermin.Subject)("GFgfnummer")
 
@@ -289,7 +289,7 @@ Public Class AddInTests
     End Function
 
     <Fact>
-    Public Sub J11_geaenderte_Aufgabe_aendert_die_Wiedervorlage()
+    Public Sub geaenderte_Aufgabe_aendert_die_Wiedervorlage()
         Dim lAufgabe = Aufgabe(940201)
         lAufgabe.Subject = "Nachfassen erledigt"
         lAufgabe.Body = "angerufen"
@@ -306,7 +306,7 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub J12_geloeschter_Termin_und_Aufgabe_loeschen_Fall_und_Wiedervorlage()
+    Public Sub geloeschter_Termin_und_Aufgabe_loeschen_Fall_und_Wiedervorlage()
         Dim lTermin = Termin("J12 Termin " & Now.Ticks, "94|940003|0")
         Dim lNummer = Fall(lTermin.Subject)("GFgfnummer")
         Dim lAbgelegt = Termin("J12 abgelegt " & Now.Ticks)
