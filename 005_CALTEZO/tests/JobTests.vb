@@ -1,12 +1,12 @@
 ''' <summary>
-''' One test per job of the library (C1..C21): each runs through CALTEZO's own entry methods on
+''' One test per job of the library: each runs through CALTEZO's own entry methods on
 ''' rows it makes, and reads the result back from the database.
 ''' </summary>
 <Collection("DB")>
 Public Class JobTests
 
     <Fact>
-    Public Sub C01_Adresse_anlegen_Dublette_aufbereiten_DSGVO()
+    Public Sub Adresse_anlegen_Dublette_aufbereiten_DSGVO()
         Dim xAD = NeueAdresse("Oberleitner", "Anna")
         Assert.Equal(xAD.ADadnr, ADRESSE.Dublette_prüfen("Oberleitner", "Anna", "A", "1010"))
         Dim xText As New Adresse_aufbereitet(xAD.ADadnr, "P")
@@ -22,7 +22,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C02_Projekt_Baulos_Gewerke_Gruppensummen()
+    Public Sub Projekt_Baulos_Gewerke_Gruppensummen()
         Code("GEWGRUPPE", "2", "Rohbau")
         Dim xPJ = NeuesProjekt("Seeblick")
         Assert.Equal("Seeblick", New PROJEKT().Read_PROJEKT(xPJ.PJprojektnr).PJname)
@@ -43,7 +43,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C03_Einheit_Status_und_Summen()
+    Public Sub Einheit_Status_und_Summen()
         Dim xPJ = NeuesProjekt()
         NeueEinheit(xPJ, "1", 240000)
         Dim xInteressent = NeueAdresse("Interessent")
@@ -64,7 +64,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C04_Mietvertrag_Vorschreibung_Zahlung_Mahnung()
+    Public Sub Mietvertrag_Vorschreibung_Zahlung_Mahnung()
         Dim xPJ = NeuesProjekt()
         NeueEinheit(xPJ, "M1")
         Dim xMV = NeuerMietvertrag(xPJ, NeueAdresse("Mieter"), "M1", 800, Today.AddYears(1))
@@ -94,7 +94,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C05_Kaufvertrag_neu_berechnen_Status_Garantie_Sonderwunsch()
+    Public Sub Kaufvertrag_neu_berechnen_Status_Garantie_Sonderwunsch()
         Dim xKV = NeuerKaufvertrag(120000)
         Assert.True(A_BO.Kaufvertrag_neu_berechnen(xKV.KVKvertragsnr))
         Dim xP1 = New KVERTRAG_POS().Read_KVERTRAG_POS(xKV.KVKvertragsnr, 1)
@@ -126,7 +126,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C06_Werkvertrag_Nachtrag_Einbehalt_Prognose_Garantie()
+    Public Sub Werkvertrag_Nachtrag_Einbehalt_Prognose_Garantie()
         Dim xPJ = NeuesProjekt()
         Dim xWV = NeuerWerkvertrag(xPJ, NeueAdresse("Baufirma"), 10000)
         Dim xEA As New WVERTRAG_EA
@@ -163,7 +163,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C07_Eingangsrechnung_Eingangsbuch_Aufteilung_ELO_Kurs_PDF()
+    Public Sub Eingangsrechnung_Eingangsbuch_Aufteilung_ELO_Kurs_PDF()
         Dim xPJ = NeuesProjekt()
         Dim xWV = NeuerWerkvertrag(xPJ, NeueAdresse("Lieferant"), 5000)
         Dim xER = NeueEingangsrechnung(xWV, 1200)
@@ -218,7 +218,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C08_Ausgangsrechnung_Zahlung_offen_Belegnummer_Kontoauszug_FIBU()
+    Public Sub Ausgangsrechnung_Zahlung_offen_Belegnummer_Kontoauszug_FIBU()
         Dim xPJ = NeuesProjekt()
         Dim xAD = NeueAdresse("Käuferin")
         Dim xAR = NeueAusgangsrechnung(xPJ, xAD, 1000)
@@ -264,7 +264,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C09_ERechnung_ZUGFeRD_Ausgang_und_Eingang()
+    Public Sub ERechnung_ZUGFeRD_Ausgang_und_Eingang()
         Dim xPJ = NeuesProjekt()
         Code("LAND", "A", "1")
         Dim xBauherr = NeueAdresse("Bauherr")
@@ -286,7 +286,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C10_Mangel_anlegen_Status_lesen()
+    Public Sub Mangel_anlegen_Status_lesen()
         Dim xPJ = NeuesProjekt()
         Dim xM As New MAENGEL
         xM.MNGid = A_BO.GetNewRecordID("MNG")
@@ -307,7 +307,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C11_Dokumente_Ablage_laden_verknuepfen_loeschen()
+    Public Sub Dokumente_Ablage_laden_verknuepfen_loeschen()
         Dim xPJ = NeuesProjekt()
         Dim xQuelle = Path.Combine(Path.GetTempPath(), "plan-" & xPJ.PJprojektnr & ".txt")
         File.WriteAllText(xQuelle, "Grundriss")
@@ -330,7 +330,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C12_Geschäftsfall_anlegen_verknuepfen_kopieren_loeschen()
+    Public Sub Geschäftsfall_anlegen_verknuepfen_kopieren_loeschen()
         Dim xPJ = NeuesProjekt()
         Dim xGF = NeuerGeschäftsfall(xPJ.PJprojektnr, "Übergabe Top 3")
         Dim xAD = NeueAdresse("Empfänger")
@@ -359,7 +359,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C13_Wiedervorlage_anlegen_aendern_loeschen()
+    Public Sub Wiedervorlage_anlegen_aendern_loeschen()
         Dim xWV As New WIEDERVORLAGE
         xWV.TMNid = A_BO.GetNewRecordID("TMN")
         xWV.TMNbenutzer = gWinUser
@@ -378,7 +378,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C14_Benutzer_Gruppe_Rechte_Anmeldung()
+    Public Sub Benutzer_Gruppe_Rechte_Anmeldung()
         Dim xName = "U" & A_BO.GetNewRecordID("USR")
         Dim xU = NeuerBenutzer(xName, "geheim")
         Assert.Equal("0", A_BO.ChkPassword(xName, "geheim"))
@@ -408,7 +408,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C15_Codes_Parameter_Nummern()
+    Public Sub Codes_Parameter_Nummern()
         Code("TESTCODE", "7", "Sieben", "Zwei", "Drei", "Vier", 7.5D)
         Assert.Equal("Sieben", A_BO.LadeCodebezeichnung("TESTCODE", "7"))
         Assert.Equal("Zwei", A_BO.LadeCodebezeichnung_2("TESTCODE", "7"))
@@ -434,7 +434,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C16_Berichtstabelle_fuellen_leeren()
+    Public Sub Berichtstabelle_fuellen_leeren()
         Dim xZ As New ZREPORT10
         xZ.Benutzer = gWinUser
         xZ.Projektnr = 4711
@@ -448,7 +448,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C17_Protokolle_Fehlertexte_Version()
+    Public Sub Protokolle_Fehlertexte_Version()
         A_BO.PelvetorLog("Testlauf gestartet", "TEST")
         Assert.Equal("Testlauf gestartet", Wert("SELECT LOGentry FROM PGMLOG WHERE LOGfunction = 'TEST'"))
         Dim xAD = NeueAdresse("Leserin")
@@ -482,7 +482,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C18_Webportal_Einheit_veroeffentlichen()
+    Public Sub Webportal_Einheit_veroeffentlichen()
         Dim xPJ = NeuesProjekt()
         Dim xTOP = NeueEinheit(xPJ, "W1", 300000)
         Call New WWW().Init_WWW(xTOP.Read_TOPS(xPJ.PJprojektnr, "W1"), "W1")
@@ -501,7 +501,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C19_Kampagne_und_Rueckmeldung()
+    Public Sub Kampagne_und_Rueckmeldung()
         Dim xK As New KAMP
         xK.KPkid = A_BO.GetNewRecordID("KP")
         xK.KPbezeichnung = "Frühjahr"
@@ -523,7 +523,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C20_Liquiditaetsplan_bucht_Rate_ins_Fertigstellungsquartal()
+    Public Sub Liquiditaetsplan_bucht_Rate_ins_Fertigstellungsquartal()
         Dim xPJ = LiquiditätsProjekt(4, 7)
         Dim xLQ As New Liquidität
         Assert.True(xLQ.Liquidität_Berechnen(xPJ, False), xLQ.xMsg)
@@ -532,7 +532,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub C21_Projektcontrolling_in_Auswertung_kopieren()
+    Public Sub Projektcontrolling_in_Auswertung_kopieren()
         Ausfuehren("INSERT INTO Pelvetor_Auswertung.dbo.Projektcontrolling VALUES (4711, 'Seeblick', 1000, 800), (4712, 'Lendplatz', 2000, 2500)")
         For xLauf = 1 To 2
             Assert.Equal("", New ZREPORT18().Copy_Projektcontrolling_View())
