@@ -9,7 +9,7 @@ Partial Public Class ER
         'Fremdwährung
         mER.ERwkurs = A_BO.GetWährungskurs(gPJwcd, mER.ERwcode, mER.EReindat)
 
-        Dim network As Double = Convert.ToDouble(mER.ERwkurs)
+        Dim wkurs As Double = Convert.ToDouble(mER.ERwkurs)
         If mER.ERnetto2 <> 0 Then
             ' Implied rate from gross and net, e.g. 119 / 100 * 100 - 100 = 19. It stays unchanged
             ' when net is zero.
@@ -26,16 +26,16 @@ Partial Public Class ER
         If mER.ERrevCharge <> "J" Then
             If mER.ERnavs = 0 Then
                 ' Removes tax from the payment, e.g. 119 at 19% gives 100.
-                netto = Runden(MathRound(mER.ERzahlbetrag / (100 + mER.ERustfikt) * 100 * network, 2))
+                netto = Runden(MathRound(mER.ERzahlbetrag / (100 + mER.ERustfikt) * 100 * wkurs, 2))
             Else
-                netto = Runden(MathRound((mER.ERzahlbetrag - mER.ERust4) * network, 2))
+                netto = Runden(MathRound((mER.ERzahlbetrag - mER.ERust4) * wkurs, 2))
             End If
-            brutto = Runden(MathRound(mER.ERzahlbetrag * network, 2))
+            brutto = Runden(MathRound(mER.ERzahlbetrag * wkurs, 2))
         Else
             ' With reverse charge the payment is the net amount, and tax at the implied rate is
             ' added on top.
-            netto = Runden(MathRound(mER.ERzahlbetrag * network, 2))
-            brutto = Runden(MathRound(mER.ERzahlbetrag + mER.ERzahlbetrag * mER.ERustfikt / 100 * network, 2))
+            netto = Runden(MathRound(mER.ERzahlbetrag * wkurs, 2))
+            brutto = Runden(MathRound(mER.ERzahlbetrag + mER.ERzahlbetrag * mER.ERustfikt / 100 * wkurs, 2))
         End If
         ' Tax is taken as the difference so that net plus tax always equals the booked gross after
         ' rounding.
