@@ -83,7 +83,7 @@ Err_Delete_DOK_KV:
         ' OleDb binds "?" markers by position and ignores the parameter names, so these must be
         ' added in the order the markers appear in the SQL.
         db.Parameters.AddWithValue("@DVKloek", If(CStr(mDOK_KV.DVKloek), ""))
-        db.Parameters.AddWithValue("@DVKaeuser", If(CStr(gWinUser), ""))
+        db.Parameters.AddWithValue("@DVKaeuser", If(gWinUser, ""))
         db.Parameters.AddWithValue("@DVKeruser", If(CStr(mDOK_KV.DVKeruser), ""))
         If Not OleCommand(db, "DOK_KV") Then
             Return False
@@ -121,8 +121,8 @@ Err_Update_DOK_KV:
         ' These parameters follow the "?" order: flag, change user, creator. A missing value is
         ' sent as an empty string.
         db.Parameters.AddWithValue("@DVKloek", If(CStr(nDOK_KV.DVKloek), ""))
-        db.Parameters.AddWithValue("@DVKaeuser", If(CStr(gWinUser), ""))
-        db.Parameters.AddWithValue("@DVKeruser", If(CStr(gWinUser), ""))
+        db.Parameters.AddWithValue("@DVKaeuser", If(gWinUser, ""))
+        db.Parameters.AddWithValue("@DVKeruser", If(gWinUser, ""))
         If Not OleCommand(db, "DOK_KV") Then
             Return False
         End If
