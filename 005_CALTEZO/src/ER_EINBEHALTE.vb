@@ -134,7 +134,7 @@ PROC_ERR:
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREstatus, ""))
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREloek, ""))
         ' The change user is always the current Windows user, never the object's EREaeuser.
-        oCmd.Parameters.AddWithValue("?", If(CStr(gWinUser), ""))
+        oCmd.Parameters.AddWithValue("?", If(gWinUser, ""))
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREeruser, ""))
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREeavorlagenr, ""))
 
@@ -199,8 +199,8 @@ PROC_ERR:
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREberbas, ""))
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREstatus, ""))
         oCmd.Parameters.AddWithValue("?", If(mER_EINBEHALTE.EREloek, ""))
-        oCmd.Parameters.AddWithValue("?", If(CStr(gWinUser), ""))
-        oCmd.Parameters.AddWithValue("?", If(CStr(gWinUser), ""))
+        oCmd.Parameters.AddWithValue("?", If(gWinUser, ""))
+        oCmd.Parameters.AddWithValue("?", If(gWinUser, ""))
 
         ' When OleCommand reports failure, Exit Function returns False. This method shows no
         ' message of its own in that case.
