@@ -57,7 +57,7 @@ Public Class GFALL_verlinken_AR
         ' The address part is capped at 40 characters and the whole subject at 100. For example,
         ' "Rechnung 4711 | " plus a 40-character name plus " | 2031" gives 63 characters.
         nSubject = Left(nSubject, 100)
-        nQuelle = CStr(syKonstanten.gDokPath) & "\" & nVorlagedok
+        nQuelle = syKonstanten.gDokPath & "\" & nVorlagedok
 
         ' This check runs before any record IDs are drawn, so a missing template uses up no ST or
         ' GF numbers. The early exit leaves all aa fields unset.
@@ -441,11 +441,11 @@ Public Class GFALL_verlinken_MV
             nSubject = Trim(nSubject) & " | " & CStr(nPROJEKT_BO.PJprojektnr)
         End If
         nSubject = Left(nSubject, 100)
-        nQuelle = CStr(syKonstanten.gDokPath) & "\" & nCODE_POS.CTPtxt1
+        nQuelle = syKonstanten.gDokPath & "\" & nCODE_POS.CTPtxt1
         ' A template passed by the caller always overrides the one chosen through CODE_POS or
         ' DOKVL.
         If Len(nVorlagedok) > 0 Then
-            nQuelle = CStr(syKonstanten.gDokPath) & "\" & nVorlagedok
+            nQuelle = syKonstanten.gDokPath & "\" & nVorlagedok
         End If
         If syFunktionen.FileExists(nQuelle) = False Then
             MessageBox.Show("Vorlagedokument » " & nQuelle & " « nicht gefunden !", "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -761,7 +761,7 @@ Public Class GFALL_verlinken_NT
             nSubject = Trim(nSubject) & " | " & nPROJEKT_BO.PJprojektnr
         End If
         nSubject = Left(nSubject, 100)
-        nQuelle = CStr(syKonstanten.gDokPath) & "\" & nVorlagedok
+        nQuelle = syKonstanten.gDokPath & "\" & nVorlagedok
 
         If syFunktionen.FileExists(nQuelle) = False Then
             MessageBox.Show("Vorlagedokument » " & nQuelle & " « nicht gefunden !", "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
