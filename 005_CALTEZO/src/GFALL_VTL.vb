@@ -101,9 +101,9 @@ MyErrorHandler:
         AddTextParameter(mOCMD, mGFALL_VTL.GFVwvertragsnr)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVsort)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVzuskennz)
-        mOCMD.Parameters.AddWithValue("?", CInt(mGFALL_VTL.GFVkopie))
-        mOCMD.Parameters.AddWithValue("?", CInt(mGFALL_VTL.GFVnomail))
-        mOCMD.Parameters.AddWithValue("?", CInt(mGFALL_VTL.GFVkaeufer))
+        mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVkopie)
+        mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVnomail)
+        mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVkaeufer)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVprojektnrTST)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVeinheitenTST)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVerstdat)
@@ -118,8 +118,8 @@ MyErrorHandler:
         AddTextParameter(mOCMD, mGFALL_VTL.GFVerda)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVeruser)
         ' The WHERE keys are bound as Long, while the SET copies of the same keys go as text.
-        mOCMD.Parameters.AddWithValue("?", CLng(mGFALL_VTL.GFVgfnummer))
-        mOCMD.Parameters.AddWithValue("?", CLng(mGFALL_VTL.GFVadnr))
+        mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVgfnummer)
+        mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVadnr)
         If GCON.syfunktionen.OleCommand(mOCMD, "GFALL_VTL") = False Then Return False
 
         Return True
