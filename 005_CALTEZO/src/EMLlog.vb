@@ -136,8 +136,8 @@ Fehlerbehandlung:
     End Function
 
     Private Function Replace_Az(ByVal mEMLlog) As EMLlog
-        mEMLlog.EMLid = Replace(mEMLlog.EMLid, CChar(Chr(34)), "'")
-        mEMLlog.EMLfolder = Replace(mEMLlog.EMLfolder, CChar(Chr(34)), "'")
+        mEMLlog.EMLid = Replace(mEMLlog.EMLid, Chr(34), "'")
+        mEMLlog.EMLfolder = Replace(mEMLlog.EMLfolder, Chr(34), "'")
 
         Replace_Az = mEMLlog
     End Function
