@@ -12,7 +12,7 @@ Public Class DOK_KVListe
         ' Fehlerbehandlung - Routine
         On Error GoTo L0
         '
-        Dim mya As DOK_KV
+        Dim myDOK_KV As DOK_KV
         Dim mycmd As OleDbCommand
         Dim myReader As OleDbDataReader
 
@@ -24,18 +24,18 @@ Public Class DOK_KVListe
         myReader = mycmd.ExecuteReader()
         While myReader.Read()
             nCount = nCount + 1
-            mya = New DOK_KV
-            mya.DVKvertragsnr = CheckDBNull(myReader("DVKvertragsnr"), enumObjectType.trNumericType)
-            mya.DVKstoreid = CheckDBNull(myReader("DVKstoreid"), enumObjectType.trNumericType)
-            mya.DVKloek = CheckDBNull(myReader("DVKloek"), enumObjectType.trStringType)
-            mya.DVKaeda = CheckDBNull(myReader("DVKaeda"), enumObjectType.trDateType)
-            mya.DVKaeuser = CheckDBNull(myReader("DVKaeuser"), enumObjectType.trStringType)
-            mya.DVKerda = CheckDBNull(myReader("DVKerda"), enumObjectType.trDateType)
-            mya.DVKeruser = CheckDBNull(myReader("DVKeruser"), enumObjectType.trStringType)
+            myDOK_KV = New DOK_KV
+            myDOK_KV.DVKvertragsnr = CheckDBNull(myReader("DVKvertragsnr"), enumObjectType.trNumericType)
+            myDOK_KV.DVKstoreid = CheckDBNull(myReader("DVKstoreid"), enumObjectType.trNumericType)
+            myDOK_KV.DVKloek = CheckDBNull(myReader("DVKloek"), enumObjectType.trStringType)
+            myDOK_KV.DVKaeda = CheckDBNull(myReader("DVKaeda"), enumObjectType.trDateType)
+            myDOK_KV.DVKaeuser = CheckDBNull(myReader("DVKaeuser"), enumObjectType.trStringType)
+            myDOK_KV.DVKerda = CheckDBNull(myReader("DVKerda"), enumObjectType.trDateType)
+            myDOK_KV.DVKeruser = CheckDBNull(myReader("DVKeruser"), enumObjectType.trStringType)
 
-            mya._STtitel = CheckDBNull(myReader("STtitel"), enumObjectType.trStringType)
-            mya._STdescription = CheckDBNull(myReader("STdescription"), enumObjectType.trStringType)
-            lstDOK_KV.Add(nCount, mya)
+            myDOK_KV._STtitel = CheckDBNull(myReader("STtitel"), enumObjectType.trStringType)
+            myDOK_KV._STdescription = CheckDBNull(myReader("STdescription"), enumObjectType.trStringType)
+            lstDOK_KV.Add(nCount, myDOK_KV)
         End While
         myReader.Close()
         '
