@@ -93,7 +93,7 @@ Public Class PGMLOGListe
         '08-04-19
         '============================================================================================
         Dim sql As String
-        Dim acc As PGMLOG
+        Dim nPGMLOG As PGMLOG
         Dim lngCount As Long
         Dim cmd As OleDb.OleDbCommand
         Dim rd As OleDb.OleDbDataReader
@@ -111,13 +111,13 @@ Public Class PGMLOGListe
         While rd.Read()
             ' Keys are 1-based row numbers in read order.
             lngCount = lngCount + 1
-            acc = New PGMLOG
-            acc.LOGuser = CheckDBNull(rd.Item("LOGuser"), enumObjectType.StrType)
-            acc.LOGtime = CheckDBNull(rd.Item("LOGtime"), enumObjectType.DateType)
-            acc.LOGfunction = CheckDBNull(rd.Item("LOGfunction"), enumObjectType.StrType)
-            acc.LOGentry = CheckDBNull(rd.Item("LOGentry"), enumObjectType.StrType)
+            nPGMLOG = New PGMLOG
+            nPGMLOG.LOGuser = CheckDBNull(rd.Item("LOGuser"), enumObjectType.StrType)
+            nPGMLOG.LOGtime = CheckDBNull(rd.Item("LOGtime"), enumObjectType.DateType)
+            nPGMLOG.LOGfunction = CheckDBNull(rd.Item("LOGfunction"), enumObjectType.StrType)
+            nPGMLOG.LOGentry = CheckDBNull(rd.Item("LOGentry"), enumObjectType.StrType)
 
-            lstPGMLOG.Add(lngCount, acc)
+            lstPGMLOG.Add(lngCount, nPGMLOG)
 
         End While
         rd.Close()
