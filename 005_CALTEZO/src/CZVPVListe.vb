@@ -20,9 +20,9 @@ Public Class ZVPVListe
 
         On Error GoTo Fehler
 
-        Dim gname As String = "SELECT " & gSQLlimit & " * FROM ZVPV " & gSQLwhere
+        Dim strSQL As String = "SELECT " & gSQLlimit & " * FROM ZVPV " & gSQLwhere
 
-        Dim sqlc As New OleDbCommand(gname, gCnn)
+        Dim sqlc As New OleDbCommand(strSQL, gCnn)
         Dim dr As OleDbDataReader = sqlc.ExecuteReader
 
         Do While dr.Read()
