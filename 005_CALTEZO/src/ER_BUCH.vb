@@ -63,7 +63,7 @@ Public Class ER_BUCH
         Return True
         Exit Function
 Delete_ER_BUCH_Error:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Delete_ER_BUCH")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete_ER_BUCH")
         Return False
     End Function
 
@@ -138,7 +138,7 @@ Delete_ER_BUCH_Error:
         Return True
         Exit Function
 UpdateER_BUCH_Error:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update ER_BUCH")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update ER_BUCH")
 
     End Function
 	
@@ -202,9 +202,9 @@ UpdateER_BUCH_Error:
         Exit Function
 InsertER_BUCH_Error:
         If DupKeyError(Err.Description) Then
-            MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", 16, "Fehler in Insert ER_BUCH")
+            MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", MsgBoxStyle.Critical, "Fehler in Insert ER_BUCH")
         Else
-            MsgBox("Fehler: " & Err.Number & " - " & Err.Description, 16, "Fehler in Insert ER_BUCH")
+            MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, "Fehler in Insert ER_BUCH")
         End If
         Return False
 
@@ -260,7 +260,7 @@ InsertER_BUCH_Error:
         Return objER_BUCH
         Exit Function
 ER_BUCH_Error:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Read_ER_BUCH")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER_BUCH")
         objER_BUCH = Nothing
 
     End Function
@@ -306,7 +306,7 @@ ER_BUCH_Error:
         Return objER_BUCH
         Exit Function
 ER_BUCH_Error:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Read_ER_BUCH")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER_BUCH")
         objER_BUCH = Nothing
 
     End Function
@@ -350,7 +350,7 @@ ER_BUCH_Error:
         Return objER_BUCH
         Exit Function
 ER_BUCH_Error:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Read_ER_BUCH")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER_BUCH")
         objER_BUCH = Nothing
 
     End Function
