@@ -240,7 +240,7 @@ ErrorHandler:
 			mGFALL_AKT.GFAerda = GCON.syFunktionen.CheckDBNull(row.Item("GFAerda"), GCON.syKonstanten.enumObjectType.LoDate)
 			mGFALL_AKT.GFAeruser = GCON.syFunktionen.CheckDBNull(row.Item("GFAeruser"), GCON.syKonstanten.enumObjectType.LoString)
 		Else
-			mGFALL_AKT = CType(Nothing, GFALL_AKT)
+			mGFALL_AKT = Nothing
 		End If
 		
 		row.Close()
@@ -289,7 +289,7 @@ ErrorHandler:
 			mGFALL_AKT.GFAerda = GCON.syFunktionen.CheckDBNull(row.Item("GFAerda"), GCON.syKonstanten.enumObjectType.LoDate)
 			mGFALL_AKT.GFAeruser = GCON.syFunktionen.CheckDBNull(row.Item("GFAeruser"), GCON.syKonstanten.enumObjectType.LoString)
 		Else
-			mGFALL_AKT = CType(Nothing, GFALL_AKT)
+			mGFALL_AKT = Nothing
 		End If
 		
 		row.Close()
