@@ -156,7 +156,7 @@ Partial Public Class ER
         Dim oleread4 As OleDbDataReader = olecmd4.ExecuteReader
         oleread4.Read()
         Dim alterNettoIst As Double
-        Dim alterbrutto4 As Double
+        Dim alterNetto4 As Double
         Dim alterust4 As Double
         Dim alterNettoSchluss As Double
         Dim neuEaNetto As Double
@@ -175,9 +175,9 @@ Partial Public Class ER
             gfnr = CheckDBNull(oleread4("ERgfnummer"), enumObjectType.StrucLong)
             gfnr2 = CheckDBNull(oleread4("ERgfnummer2"), enumObjectType.StrucLong)
             rartvor = CheckDBNull(oleread4("ERrechnungsart"), enumObjectType.StrTrimType)
-            ' alterbrutto4 takes ERnetto4; it is the unconverted net later subtracted from the
+            ' alterNetto4 takes ERnetto4; it is the unconverted net later subtracted from the
             ' contract's invoiced net.
-            alterbrutto4 = CheckDBNull(oleread4("ERnetto4"), enumObjectType.StrucCurr)
+            alterNetto4 = CheckDBNull(oleread4("ERnetto4"), enumObjectType.StrucCurr)
             alterust4 = CheckDBNull(oleread4("ERust4"), enumObjectType.StrucCurr)
             alterNavs = CheckDBNull(oleread4("ERnavs"), enumObjectType.StrucCurr)
             If CheckDBNull(oleread4("ERrevCharge"), enumObjectType.StrTrimType) <> "J" Then
@@ -262,8 +262,8 @@ Partial Public Class ER
             If rartvor <> "HR" Then
                 ' Contract totals are reduced by the unconverted amounts; ERwkurs is not applied
                 ' here.
-                rWV.WVre_netto = rWV.WVre_netto - alterbrutto4
-                rWV.WVre_brutto = rWV.WVre_brutto - (alterbrutto4 + alterust4)
+                rWV.WVre_netto = rWV.WVre_netto - alterNetto4
+                rWV.WVre_brutto = rWV.WVre_brutto - (alterNetto4 + alterust4)
                 ' Deleting an SR sets retention and withholdings to zero rather than restoring
                 ' earlier values.
                 If rartvor = "SR" Then
