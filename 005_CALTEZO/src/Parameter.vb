@@ -336,167 +336,167 @@ Public Class Parameter
             ' value skips only that slot. Empty slots keep the previous value: "A||C" sets
             ' gCustOpt01 to "A" and gCustOpt03 to "C", and leaves gCustOpt02 and 04 to 10
             ' unchanged.
-            Dim Laenger As String() = Programmoptionen.PAROPT.x1.Split("|"c)
+            Dim arrOpt As String() = Programmoptionen.PAROPT.x1.Split("|"c)
             Try
-                If Laenger(0).Length > 0 Then syKonstanten.gCustOpt01 = Laenger(0)
+                If arrOpt(0).Length > 0 Then syKonstanten.gCustOpt01 = arrOpt(0)
             Catch
             End Try
             Try
-                If Laenger(1).Length > 0 Then syKonstanten.gCustOpt02 = Laenger(1)
+                If arrOpt(1).Length > 0 Then syKonstanten.gCustOpt02 = arrOpt(1)
             Catch
             End Try
             Try
-                If Laenger(2).Length > 0 Then syKonstanten.gCustOpt03 = Laenger(2)
+                If arrOpt(2).Length > 0 Then syKonstanten.gCustOpt03 = arrOpt(2)
             Catch
             End Try
             Try
-                If Laenger(3).Length > 0 Then syKonstanten.gCustOpt04 = Laenger(3)
+                If arrOpt(3).Length > 0 Then syKonstanten.gCustOpt04 = arrOpt(3)
             Catch
             End Try
             Try
-                If Laenger(4).Length > 0 Then syKonstanten.gCustOpt05 = Laenger(4)
+                If arrOpt(4).Length > 0 Then syKonstanten.gCustOpt05 = arrOpt(4)
             Catch
             End Try
             Try
-                If Laenger(5).Length > 0 Then syKonstanten.gCustOpt06 = Laenger(5)
+                If arrOpt(5).Length > 0 Then syKonstanten.gCustOpt06 = arrOpt(5)
             Catch
             End Try
             Try
-                If Laenger(6).Length > 0 Then syKonstanten.gCustOpt07 = Laenger(6)
+                If arrOpt(6).Length > 0 Then syKonstanten.gCustOpt07 = arrOpt(6)
             Catch
             End Try
             Try
-                If Laenger(7).Length > 0 Then syKonstanten.gCustOpt08 = Laenger(7)
+                If arrOpt(7).Length > 0 Then syKonstanten.gCustOpt08 = arrOpt(7)
             Catch
             End Try
             Try
-                If Laenger(8).Length > 0 Then syKonstanten.gCustOpt09 = Laenger(8)
+                If arrOpt(8).Length > 0 Then syKonstanten.gCustOpt09 = arrOpt(8)
             Catch
             End Try
             Try
                 ' The tenth slot is converted to a number; text that is not numeric leaves
                 ' gCustOpt10 unchanged.
-                If Laenger(9).Length > 0 Then syKonstanten.gCustOpt10 = CDbl(Laenger(9))
+                If arrOpt(9).Length > 0 Then syKonstanten.gCustOpt10 = CDbl(arrOpt(9))
             Catch
             End Try
         End If
         If Programmoptionen.PAROPT.x2 <> "" Then
             ' x2 fills gCustOpt11 to 20 the same way.
-            Dim Laenger As String() = Programmoptionen.PAROPT.x2.Split("|"c)
+            Dim arrOpt As String() = Programmoptionen.PAROPT.x2.Split("|"c)
             Try
-                If Laenger(0).Length > 0 Then syKonstanten.gCustOpt11 = Laenger(0)
+                If arrOpt(0).Length > 0 Then syKonstanten.gCustOpt11 = arrOpt(0)
             Catch
             End Try
             Try
-                If Laenger(1).Length > 0 Then syKonstanten.gCustOpt12 = Laenger(1)
+                If arrOpt(1).Length > 0 Then syKonstanten.gCustOpt12 = arrOpt(1)
             Catch
             End Try
             Try
-                If Laenger(2).Length > 0 Then syKonstanten.gCustOpt13 = Laenger(2)
+                If arrOpt(2).Length > 0 Then syKonstanten.gCustOpt13 = arrOpt(2)
             Catch
             End Try
             Try
-                If Laenger(3).Length > 0 Then syKonstanten.gCustOpt14 = Laenger(3)
+                If arrOpt(3).Length > 0 Then syKonstanten.gCustOpt14 = arrOpt(3)
             Catch
             End Try
             Try
-                If Laenger(4).Length > 0 Then syKonstanten.gCustOpt15 = Laenger(4)
+                If arrOpt(4).Length > 0 Then syKonstanten.gCustOpt15 = arrOpt(4)
             Catch
             End Try
             Try
-                If Laenger(5).Length > 0 Then syKonstanten.gCustOpt16 = Laenger(5)
+                If arrOpt(5).Length > 0 Then syKonstanten.gCustOpt16 = arrOpt(5)
             Catch
             End Try
             Try
-                If Laenger(6).Length > 0 Then syKonstanten.gCustOpt17 = Laenger(6)
+                If arrOpt(6).Length > 0 Then syKonstanten.gCustOpt17 = arrOpt(6)
             Catch
             End Try
             Try
-                If Laenger(7).Length > 0 Then syKonstanten.gCustOpt18 = Laenger(7)
+                If arrOpt(7).Length > 0 Then syKonstanten.gCustOpt18 = arrOpt(7)
             Catch
             End Try
             Try
-                If Laenger(8).Length > 0 Then syKonstanten.gCustOpt19 = Laenger(8)
+                If arrOpt(8).Length > 0 Then syKonstanten.gCustOpt19 = arrOpt(8)
             Catch
             End Try
             Try
-                If Laenger(9).Length > 0 Then syKonstanten.gCustOpt20 = Laenger(9)
+                If arrOpt(9).Length > 0 Then syKonstanten.gCustOpt20 = arrOpt(9)
             Catch
             End Try
         End If
         If Programmoptionen.PAROPT.x3 <> "" Then
             ' x3 fills gCustOpt21 to 30 the same way.
-            Dim Laenger As String() = Programmoptionen.PAROPT.x3.Split("|"c)
+            Dim arrOpt As String() = Programmoptionen.PAROPT.x3.Split("|"c)
             Try
-                If Laenger(0).Length > 0 Then syKonstanten.gCustOpt21 = Laenger(0)
+                If arrOpt(0).Length > 0 Then syKonstanten.gCustOpt21 = arrOpt(0)
             Catch
             End Try
             Try
-                If Laenger(1).Length > 0 Then syKonstanten.gCustOpt22 = Laenger(1)
+                If arrOpt(1).Length > 0 Then syKonstanten.gCustOpt22 = arrOpt(1)
             Catch
             End Try
             Try
-                If Laenger(2).Length > 0 Then syKonstanten.gCustOpt23 = Laenger(2)
+                If arrOpt(2).Length > 0 Then syKonstanten.gCustOpt23 = arrOpt(2)
             Catch
             End Try
             Try
-                If Laenger(3).Length > 0 Then syKonstanten.gCustOpt24 = Laenger(3)
+                If arrOpt(3).Length > 0 Then syKonstanten.gCustOpt24 = arrOpt(3)
             Catch
             End Try
             Try
-                If Laenger(4).Length > 0 Then syKonstanten.gCustOpt25 = Laenger(4)
+                If arrOpt(4).Length > 0 Then syKonstanten.gCustOpt25 = arrOpt(4)
             Catch
             End Try
             Try
-                If Laenger(5).Length > 0 Then syKonstanten.gCustOpt26 = Laenger(5)
+                If arrOpt(5).Length > 0 Then syKonstanten.gCustOpt26 = arrOpt(5)
             Catch
             End Try
             Try
-                If Laenger(6).Length > 0 Then syKonstanten.gCustOpt27 = Laenger(6)
+                If arrOpt(6).Length > 0 Then syKonstanten.gCustOpt27 = arrOpt(6)
             Catch
             End Try
             Try
-                If Laenger(7).Length > 0 Then syKonstanten.gCustOpt28 = Laenger(7)
+                If arrOpt(7).Length > 0 Then syKonstanten.gCustOpt28 = arrOpt(7)
             Catch
             End Try
             Try
-                If Laenger(8).Length > 0 Then syKonstanten.gCustOpt29 = Laenger(8)
+                If arrOpt(8).Length > 0 Then syKonstanten.gCustOpt29 = arrOpt(8)
             Catch
             End Try
             Try
-                If Laenger(9).Length > 0 Then syKonstanten.gCustOpt30 = Laenger(9)
+                If arrOpt(9).Length > 0 Then syKonstanten.gCustOpt30 = arrOpt(9)
             Catch
             End Try
         End If
         If Programmoptionen.PAROPT.x4 <> "" Then
             ' x4 fills gCustOpt31 to 40 the same way.
-            Dim Laenger As String() = Programmoptionen.PAROPT.x4.Split("|"c)
+            Dim arrOpt As String() = Programmoptionen.PAROPT.x4.Split("|"c)
             Try
-                If Laenger(0).Length > 0 Then syKonstanten.gCustOpt31 = Laenger(0)
+                If arrOpt(0).Length > 0 Then syKonstanten.gCustOpt31 = arrOpt(0)
             Catch
             End Try
             Try
-                If Laenger(1).Length > 0 Then syKonstanten.gCustOpt32 = Laenger(1)
+                If arrOpt(1).Length > 0 Then syKonstanten.gCustOpt32 = arrOpt(1)
             Catch
             End Try
             Try
-                If Laenger(2).Length > 0 Then syKonstanten.gCustOpt33 = Laenger(2)
+                If arrOpt(2).Length > 0 Then syKonstanten.gCustOpt33 = arrOpt(2)
             Catch
             End Try
             Try
-                If Laenger(3).Length > 0 Then syKonstanten.gCustOpt34 = Laenger(3)
+                If arrOpt(3).Length > 0 Then syKonstanten.gCustOpt34 = arrOpt(3)
             Catch
             End Try
             Try
-                If Laenger(4).Length > 0 Then syKonstanten.gCustOpt35 = Laenger(4)
+                If arrOpt(4).Length > 0 Then syKonstanten.gCustOpt35 = arrOpt(4)
             Catch
             End Try
             Try
-                If Laenger(5).Length > 0 Then syKonstanten.gCustOpt36 = Laenger(5)
+                If arrOpt(5).Length > 0 Then syKonstanten.gCustOpt36 = arrOpt(5)
             Catch
             End Try
             Try
-                If Laenger(6).Length > 0 Then syKonstanten.gCustOpt37 = Laenger(6)
+                If arrOpt(6).Length > 0 Then syKonstanten.gCustOpt37 = arrOpt(6)
             Catch
             End Try
             Try
@@ -508,51 +508,51 @@ Public Class Parameter
                 syKonstanten.gCustOpt37 = "NNN"
             End Try
             Try
-                If Laenger(7).Length > 0 Then syKonstanten.gCustOpt38 = Laenger(7)
+                If arrOpt(7).Length > 0 Then syKonstanten.gCustOpt38 = arrOpt(7)
             Catch
             End Try
             Try
-                If Laenger(8).Length > 0 Then syKonstanten.gCustOpt39 = Laenger(8)
+                If arrOpt(8).Length > 0 Then syKonstanten.gCustOpt39 = arrOpt(8)
             Catch
             End Try
             Try
-                If Laenger(9).Length > 0 Then syKonstanten.gCustOpt40 = Laenger(9)
+                If arrOpt(9).Length > 0 Then syKonstanten.gCustOpt40 = arrOpt(9)
             Catch
             End Try
         End If
         If Programmoptionen.PAROPT.x5 <> "" Then
             ' x5 has only six slots, filling gCustOpt41 to 46.
-            Dim Laenger As String() = Programmoptionen.PAROPT.x5.Split("|"c)
+            Dim arrOpt As String() = Programmoptionen.PAROPT.x5.Split("|"c)
             Try
-                If Laenger(0).Length > 0 Then syKonstanten.gCustOpt41 = Laenger(0)
+                If arrOpt(0).Length > 0 Then syKonstanten.gCustOpt41 = arrOpt(0)
             Catch
             End Try
             Try
-                If Laenger(1).Length > 0 Then syKonstanten.gCustOpt42 = Laenger(1)
+                If arrOpt(1).Length > 0 Then syKonstanten.gCustOpt42 = arrOpt(1)
             Catch
             End Try
             Try
-                If Laenger(2).Length > 0 Then syKonstanten.gCustOpt43 = Laenger(2)
+                If arrOpt(2).Length > 0 Then syKonstanten.gCustOpt43 = arrOpt(2)
             Catch
             End Try
             Try
-                If Laenger(3).Length > 0 Then syKonstanten.gCustOpt44 = Laenger(3)
+                If arrOpt(3).Length > 0 Then syKonstanten.gCustOpt44 = arrOpt(3)
             Catch
             End Try
             Try
-                If Laenger(4).Length > 0 Then syKonstanten.gCustOpt45 = Laenger(4)
+                If arrOpt(4).Length > 0 Then syKonstanten.gCustOpt45 = arrOpt(4)
             Catch
             End Try
             Try
-                If Laenger(5).Length > 0 Then syKonstanten.gCustOpt46 = Laenger(5)
+                If arrOpt(5).Length > 0 Then syKonstanten.gCustOpt46 = arrOpt(5)
             Catch
             End Try
         End If
         If Programmoptionen.PAROPT.x6 <> "" Then
             ' x6 fills only gCustOpt51.
-            Dim Laenger As String() = Programmoptionen.PAROPT.x6.Split("|"c)
+            Dim arrOpt As String() = Programmoptionen.PAROPT.x6.Split("|"c)
             Try
-                If Laenger(0).Length > 0 Then syKonstanten.gCustOpt51 = Laenger(0)
+                If arrOpt(0).Length > 0 Then syKonstanten.gCustOpt51 = arrOpt(0)
             Catch
             End Try
         End If
