@@ -86,7 +86,7 @@ Public Class Parameter
             Try
                 ' The stored month count is negated, e.g. "6" gives -6. Text that does not parse
                 ' gives -2, as does a missing SY1 record.
-                syKonstanten.gParGFseitMonate = CType(Long.Parse(PARSY1.CTPtxt2) * -1, Long)
+                syKonstanten.gParGFseitMonate = Long.Parse(PARSY1.CTPtxt2) * -1
             Catch ex As Exception
                 syKonstanten.gParGFseitMonate = -2
             End Try
@@ -231,7 +231,7 @@ Public Class Parameter
             Try
                 ' Same negation as for SY1. A user value that does not parse sets -2 even when SY1
                 ' held a valid count.
-                syKonstanten.gParGFseitMonate = CType(Long.Parse(neueBenutzerOption.USOcrm2) * -1, Long)
+                syKonstanten.gParGFseitMonate = Long.Parse(neueBenutzerOption.USOcrm2) * -1
             Catch ex As Exception
                 syKonstanten.gParGFseitMonate = -2
             End Try
@@ -585,7 +585,7 @@ Public Class Parameter
         PARSY1 = PARSY1.Read_CODE_POS("*PAR", "SY1")
         If Not PARSY1 Is Nothing Then
             Try
-                syKonstanten.gParGFseitMonate = CType(Long.Parse(PARSY1.CTPtxt2) * -1, Long)
+                syKonstanten.gParGFseitMonate = Long.Parse(PARSY1.CTPtxt2) * -1
             Catch ex As Exception
                 syKonstanten.gParGFseitMonate = -2
             End Try
@@ -636,7 +636,7 @@ Public Class Parameter
         neueBenutzerOption = neueBenutzerOption.Read_BENUTZER_OPT(syKonstanten.gWinUser)
         If Not neueBenutzerOption Is Nothing Then
             Try
-                syKonstanten.gParGFseitMonate = CType(Long.Parse(neueBenutzerOption.USOcrm2) * -1, Long)
+                syKonstanten.gParGFseitMonate = Long.Parse(neueBenutzerOption.USOcrm2) * -1
             Catch ex As Exception
                 syKonstanten.gParGFseitMonate = -2
             End Try
