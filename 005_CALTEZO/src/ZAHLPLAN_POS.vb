@@ -174,7 +174,7 @@ Public Class ZAHLPLAN_POS
         Return True
 
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Delete_ZAHLPLAN_POS")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete_ZAHLPLAN_POS")
         Return False
 
     End Function
@@ -233,7 +233,7 @@ L0:
 
         Return True
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update ZAHLPLAN_POS")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update ZAHLPLAN_POS")
         Return False
 
     End Function
@@ -288,10 +288,10 @@ L0:
         ' German driver message. A driver reporting in another language falls through to the
         ' generic message.
         If Err.Number = 5 And Left(Err.Description, 100) = "Die von Ihnen vorgenommenen Änderungen an der Tabelle konnten nicht vorgenommen werden, da der Index" Then
-            MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", 16, "Fehler in Insert ZAHLPLAN_POS")
+            MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", MsgBoxStyle.Critical, "Fehler in Insert ZAHLPLAN_POS")
             Return False
         End If
-        MsgBox("Fehler: " & Err.Number & " - " & Err.Description, 16, "Fehler in Insert ZAHLPLAN_POS")
+        MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, "Fehler in Insert ZAHLPLAN_POS")
         Return False
 
     End Function
@@ -335,7 +335,7 @@ L0:
         Ret.Close()
         Return mZAHLPLAN_POS
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Read_ZAHLPLAN_POS")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ZAHLPLAN_POS")
         Return Nothing
 
     End Function
