@@ -200,8 +200,8 @@ L0:
     ''' names. Callers ignore the return value.
     ''' </summary>
     Private Function Replace_Az(ByVal mWCODE) As WCODE
-        mWCODE.WCDaeuser = Replace(mWCODE.WCDaeuser, CStr(Chr(34)), "'")
-        mWCODE.WCDeruser = Replace(mWCODE.WCDeruser, CStr(Chr(34)), "'")
+        mWCODE.WCDaeuser = Replace(mWCODE.WCDaeuser, Chr(34), "'")
+        mWCODE.WCDeruser = Replace(mWCODE.WCDeruser, Chr(34), "'")
         Return mWCODE
 
     End Function
