@@ -27,7 +27,7 @@ Public Class Werkvertrag_Nachträge
             With nNachtrag
                .WVNustproz = nUstProz
                ' Rounds to cents first, then applies the currency rounding.
-               .WVNbrutto = Runden(CDbl(MathRound(.WVNnetto + ((.WVNnetto * .WVNustproz) / 100), 2)))
+               .WVNbrutto = Runden(MathRound(.WVNnetto + ((.WVNnetto * .WVNustproz) / 100), 2))
                .Update_WVERTRAG_NACHTRAG(nNachtrag)
             End With
          End If
