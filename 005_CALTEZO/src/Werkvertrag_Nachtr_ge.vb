@@ -40,12 +40,9 @@ Public Class Werkvertrag_Nachträge
    End Sub
 
    Private Function Runden(ByVal nWert As Double) As Double
-      Dim nErg As Double
-
       If gPJwcd = "CHF" Then
          ' Rounds to the nearest five centimes: 12.37 * 20 = 247.4, rounded to 247, / 20 = 12.35.
-         nErg = MathRound(nWert * 20, 0) / 20
-         Return nErg
+         Return MathRound(nWert * 20, 0) / 20
       Else
          Return nWert
       End If
