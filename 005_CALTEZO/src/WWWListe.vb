@@ -1,5 +1,4 @@
 Imports GCON
-Imports OleData = System.Data.OleDb
 
 Public Class WWWListe
 
@@ -36,8 +35,8 @@ Public Class WWWListe
         '----------------------------------------------------------------------------------
 
         Dim sqlstring, sqlwhere As String
-        Dim wwworeader As OleData.OleDbDataReader
-        Dim wwwocommand As OleData.OleDbCommand
+        Dim wwworeader As OleDb.OleDbDataReader
+        Dim wwwocommand As OleDb.OleDbCommand
 
         ' Any failure below shows a message box and ends the load; rows added before the failure
         ' stay in the list.
@@ -47,7 +46,7 @@ Public Class WWWListe
         ' carry its own WHERE or ORDER BY. Empty strings load every row.
         sqlstring = "SELECT " & gSQLlimit & " * FROM WWW " & gSQLwhere
 
-        wwwocommand = New OleData.OleDbCommand(sqlstring, gCnn)
+        wwwocommand = New OleDb.OleDbCommand(sqlstring, gCnn)
         wwworeader = wwwocommand.ExecuteReader
 
         While wwworeader.Read
@@ -145,8 +144,8 @@ Public Class WWW_Summen
         'Achtung, diese Routine liefert automatisch nach der Bereinigung der www, nicht den Vorher-stand 
         'leider läuft hier immer das Sicherheitskonzept mit
 
-        Dim mrec As OleData.OleDbCommand
-        Dim rs_rec As OleData.OleDbDataReader
+        Dim mrec As OleDb.OleDbCommand
+        Dim rs_rec As OleDb.OleDbDataReader
         Dim sqlstring As String
 
 
@@ -175,9 +174,9 @@ Public Class WWW_Summen
                 from WWW left join TOPS on WWW.WWprojektnr = TOPS.TOPprojektnr and WWW.WWeinheitennr = TOPS.TOPeinheitennr left join PROJEKT on WWW.WWprojektnr = PROJEKT.PJprojektnr WHERE TOPS.TOPweb <> 0 and PROJEKT.PJweb <> 0"
 
         Try
-            mrec = New OleData.OleDbCommand(sqlstring, gCnn)
+            mrec = New OleDb.OleDbCommand(sqlstring, gCnn)
             rs_rec = mrec.ExecuteReader()
-        Catch ex As OleData.OleDbException
+        Catch ex As OleDb.OleDbException
             ' On a database error, nAnz keeps its previous values, which are zeros on the first
             ' call.
             Exit Sub
