@@ -15,9 +15,9 @@ Public Class VPVListe
 
         On Error GoTo Fehler
 
-        Dim gname As String = "SELECT " & gSQLlimit & " * FROM VPV " & gSQLwhere
+        Dim strSQL As String = "SELECT " & gSQLlimit & " * FROM VPV " & gSQLwhere
 
-        Dim sqlc As New OleDbCommand(gname, gCnn)
+        Dim sqlc As New OleDbCommand(strSQL, gCnn)
         Dim dr As OleDbDataReader = sqlc.ExecuteReader
 
         Do While dr.Read()

@@ -14,9 +14,9 @@ Public Class WCODEListe
 
         On Error GoTo Fehler
 
-        Dim gname As String = "SELECT " & gSQLlimit & " * FROM WCODE " & gSQLwhere
+        Dim strSQL As String = "SELECT " & gSQLlimit & " * FROM WCODE " & gSQLwhere
 
-        Dim sqlc As New OleDbCommand(gname, gCnn)
+        Dim sqlc As New OleDbCommand(strSQL, gCnn)
         Dim dr As OleDbDataReader = sqlc.ExecuteReader
 
         Do While dr.Read()
