@@ -53,12 +53,12 @@ Err_Delete:
     ''' handler.
     ''' </summary>
     Public Function Change_WWW_LOG(ByVal mWL As WWW_LOG) As Boolean
-        Dim mWWW_ANHANG_a As New WWW_LOG
+        Dim mWL_A As New WWW_LOG
 
         On Error GoTo Err_Change
         ' Read returns Nothing when no row matches the key.
-        mWWW_ANHANG_a = mWWW_ANHANG_a.Read_WWW_LOG(mWL.WLprojektnr, mWL.WLeinheitennr, mWL.WLportal)
-        If mWWW_ANHANG_a Is Nothing Then
+        mWL_A = mWL_A.Read_WWW_LOG(mWL.WLprojektnr, mWL.WLeinheitennr, mWL.WLportal)
+        If mWL_A Is Nothing Then
             Call Insert_WWW_LOG(mWL)
         Else
             Call Delete_WWW_LOG(mWL)
