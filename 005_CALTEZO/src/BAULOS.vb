@@ -75,7 +75,7 @@ Public Class BAULOS
         Return True
 
 L0:
-        MsgBox(CStr(Err().Number) & " " & Err().Description, 16, "Fehler in Delete_BAULOS")
+        MsgBox(CStr(Err().Number) & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Delete_BAULOS")
         Return False
     End Function
     ''' <summary>
@@ -160,7 +160,7 @@ L0:
         End If
         Return True
 L0:
-        MsgBox(CStr(Err().Number) & " " & Err().Description, 16, "Fehler in Update BAULOS")
+        MsgBox(CStr(Err().Number) & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Update BAULOS")
         Return False
     End Function
 
@@ -322,7 +322,7 @@ L0:
 
 
 L0:
-        MsgBox(CStr(Err().Number) & " " & Err().Description, 16, "Fehler in Read_BAULOS")
+        MsgBox(CStr(Err().Number) & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Read_BAULOS")
         Return Nothing
     End Function
 
