@@ -102,7 +102,7 @@ Public Class BENUTZER
         Delete_BENUTZER = True
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Delete_BENUTZER")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete_BENUTZER")
         Delete_BENUTZER = False
     End Function
 
@@ -271,7 +271,7 @@ L0:
         Update_BENUTZER = True
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update BENUTZER")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update BENUTZER")
         Update_BENUTZER = False
     End Function
 
@@ -300,7 +300,7 @@ L0:
         Update_BENUTZER_login = True
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update BENUTZER_login")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update BENUTZER_login")
         Update_BENUTZER_login = False
     End Function
 
@@ -323,7 +323,7 @@ L0:
         Update_BENUTZER_reset = True
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update BENUTZER_reset")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update BENUTZER_reset")
         Update_BENUTZER_reset = False
     End Function
 
@@ -458,9 +458,9 @@ L0:
         Exit Function
 L0:
         If DupKeyError(Err.Description) = True Then
-            MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", 16, "Fehler in Insert BENUTZER")
+            MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", MsgBoxStyle.Critical, "Fehler in Insert BENUTZER")
         Else
-            MsgBox("Fehler: " & Err.Number & " - " & Err.Description, 16, "Fehler in Insert BENUTZER")
+            MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, "Fehler in Insert BENUTZER")
         End If
         Insert_BENUTZER = False
     End Function
@@ -1614,7 +1614,7 @@ L0:
 
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in GetF_USRname")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetF_USRname")
         GetF_USRname = False
     End Function
 
@@ -1641,7 +1641,7 @@ L0:
 
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in GetF_USRname")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetF_USRname")
         GetF_USRemail = False
     End Function
 
@@ -1668,7 +1668,7 @@ L0:
 
         Exit Function
 L0:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in GetF_USRname")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetF_USRname")
         GetF_USRbenutzer = False
     End Function
 
