@@ -96,12 +96,12 @@ ERR_LadeCodetabelle:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeCodetabelle")
-        ' The dialog answer 4 (Retry) runs the failing statement again, and 5 (Ignore) skips it.
+        ' Retry runs the failing statement again, and Ignore skips it.
         ' Abort falls through, so the function returns Nothing.
-        If rC = 4 Then
+        If rC = MsgBoxResult.Retry Then
             Resume
         End If
-        If rC = 5 Then Resume Next
+        If rC = MsgBoxResult.Ignore Then Resume Next
 
     End Function
 
@@ -155,10 +155,10 @@ ERR_LadeCodetabelle:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = 4 Then
+        If rC = MsgBoxResult.Retry Then
             Resume
         End If
-        If rC = 5 Then Resume Next
+        If rC = MsgBoxResult.Ignore Then Resume Next
 
     End Function
 
@@ -278,10 +278,10 @@ ERR_InitCodetabelle:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in CodeTabelle")
-        If rC = 4 Then
+        If rC = MsgBoxResult.Retry Then
             Resume
         End If
-        If rC = 5 Then Resume Next
+        If rC = MsgBoxResult.Ignore Then Resume Next
 
     End Function
 
@@ -356,10 +356,10 @@ ERR_RefreshCodetabelle:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in RefreshCodetabelle")
-        If rC = 4 Then
+        If rC = MsgBoxResult.Retry Then
             Resume
         End If
-        If rC = 5 Then Resume Next
+        If rC = MsgBoxResult.Ignore Then Resume Next
 
     End Function
 
