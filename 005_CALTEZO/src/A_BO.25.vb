@@ -253,11 +253,11 @@ ErrorHandler:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in CodeTabelle")
-        ' Retry (4) runs the failing statement again and Ignore (5) skips it. Abort falls through,
+        ' Retry runs the failing statement again and Ignore skips it. Abort falls through,
         ' so the function returns False.
-        If rC = 4 Then  'Retry
+        If rC = MsgBoxResult.Retry Then
             Resume
-        ElseIf rC = 5 Then  'Ignore
+        ElseIf rC = MsgBoxResult.Ignore Then
             Resume Next
         End If
 
