@@ -115,9 +115,9 @@ Public Class ELO
                             Exit While
                         Catch ex As System.IO.IOException
                             syKonstanten.rC = MsgBox("PDF-Konvertierung fehlgeschlagen" & vbCrLf & "Dokument ist noch geöffnet", MsgBoxStyle.RetryCancel + vbCritical, "Zahlungsfreigabe")
-                            ' 4 is the Retry result of the RetryCancel box. Any other answer
-                            ' aborts the approval before any file is written.
-                            If syKonstanten.rC = 4 Then
+                            ' Any answer other than Retry aborts the approval before any file
+                            ' is written.
+                            If syKonstanten.rC = MsgBoxResult.Retry Then
                                 'Wiederholen: erneut prüfen, ob das Dokument geschlossen ist
                                 Continue While
                             Else
