@@ -142,14 +142,14 @@ Public Class ELO
                         myword = documents.Open(pdfPath)
 
                         Try
-                            ' 3 switches to print layout before export. Documents that have no
+                            ' Switches to print layout before export. Documents that have no
                             ' active window throw here, and that error is deliberately ignored.
-                            myword.ActiveWindow.View.Type = 3
+                            myword.ActiveWindow.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
                         Catch
                         End Try
-                        ' 17 selects PDF as the export format. The PDF lands directly in the spool
-                        ' folder under the same GUID and time stamp as the attachment XML.
-                        myword.ExportAsFixedFormat(outPath & pdfFilename, 17, False, , , , , , , , , , , True)
+                        ' The PDF lands directly in the spool folder under the same GUID and time
+                        ' stamp as the attachment XML.
+                        myword.ExportAsFixedFormat(outPath & pdfFilename, Microsoft.Office.Interop.Word.WdExportFormat.wdExportFormatPDF, False, , , , , , , , , , , True)
                         myword.Close(False)
                         myword = Nothing
                         wordApplication.Quit
