@@ -94,7 +94,7 @@ Partial Public Class A_BO
 
 ErrorHandler:
         GCON.syKonstanten.rC = MsgBox("" & Err.Number & " - " & ErrorToString(), MsgBoxStyle.RetryCancel, "Fehler in GetNewRecordID")
-        If GCON.syKonstanten.rC = CStr(vbRetry) Then
+        If GCON.syKonstanten.rC = vbRetry Then
             ' Resume re-runs the statement that failed. Cancel rolls back the transaction and
             ' returns 0, which callers must treat as no ID.
             Resume
@@ -162,7 +162,7 @@ ErrorHandler:
 
 ErrorHandler:
         GCON.syKonstanten.rC = MsgBox("" & Err.Number & " - " & ErrorToString(), MsgBoxStyle.RetryCancel, "Fehler in GetNextBarcode")
-        If GCON.syKonstanten.rC = CStr(vbRetry) Then
+        If GCON.syKonstanten.rC = vbRetry Then
             Resume
         End If
 
@@ -203,7 +203,7 @@ ErrorHandler:
 
 ErrorHandler:
         GCON.syKonstanten.rC = MsgBox("" & Err.Number & " - " & ErrorToString(), MsgBoxStyle.RetryCancel, "Fehler in GetLastBarcode")
-        If GCON.syKonstanten.rC = CStr(vbRetry) Then
+        If GCON.syKonstanten.rC = vbRetry Then
             Resume
         End If
 
@@ -232,7 +232,7 @@ ErrorHandler:
 
 ErrorHandler:
         GCON.syKonstanten.rC = MsgBox("" & Err.Number & " - " & ErrorToString(), MsgBoxStyle.RetryCancel, "Fehler in PutLastBarcode")
-        If GCON.syKonstanten.rC = CStr(vbRetry) Then
+        If GCON.syKonstanten.rC = vbRetry Then
             Resume
         End If
 
