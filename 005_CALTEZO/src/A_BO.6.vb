@@ -92,15 +92,13 @@ Fehler:
         If Err.Number = 5 Or Err.Number = 13 Then
             Resume Next
         End If
-        ' rC holds the button as text, so the checks below compare it with CStr of the button
-        ' constants.
         rC = MsgBox(Err.Number & " - " & ErrorToString(), vbAbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = CStr(vbRetry) Then
+        If rC = vbRetry Then
             ' Retry runs the failing statement again. A lasting error brings the same box back
             ' each time.
             Resume
         End If
-        If rC = CStr(vbIgnore) Then
+        If rC = vbIgnore Then
             Resume Next
         End If
     End Function
@@ -148,10 +146,10 @@ Fehler:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), vbAbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = CStr(vbRetry) Then
+        If rC = vbRetry Then
             Resume
         End If
-        If rC = CStr(vbIgnore) Then
+        If rC = vbIgnore Then
             Resume Next
         End If
     End Function
@@ -234,10 +232,10 @@ Fehler:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), vbAbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = CStr(vbRetry) Then
+        If rC = vbRetry Then
             Resume
         End If
-        If rC = CStr(vbIgnore) Then
+        If rC = vbIgnore Then
             Resume Next
         End If
     End Function
@@ -302,10 +300,10 @@ Fehler:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), vbAbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = CStr(vbRetry) Then
+        If rC = vbRetry Then
             Resume
         End If
-        If rC = CStr(vbIgnore) Then
+        If rC = vbIgnore Then
             Resume Next
         End If
 
@@ -352,10 +350,10 @@ Fehler:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), vbAbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = CStr(vbRetry) Then
+        If rC = vbRetry Then
             Resume
         End If
-        If rC = CStr(vbIgnore) Then
+        If rC = vbIgnore Then
             Resume Next
         End If
 
@@ -388,10 +386,10 @@ Fehler:
             Resume Next
         End If
         rC = MsgBox(Err.Number & " - " & ErrorToString(), vbAbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = CStr(vbRetry) Then
+        If rC = vbRetry Then
             Resume
         End If
-        If rC = CStr(vbIgnore) Then
+        If rC = vbIgnore Then
             Resume Next
         End If
     End Function
