@@ -149,7 +149,7 @@ L0:
         cmdBAULOS.Parameters.AddWithValue("BLhwbklasse", If(mBAULOS.BLhwbklasse, ""))
         cmdBAULOS.Parameters.AddWithValue("BLloek", If(mBAULOS.BLloek, ""))
         ' The change user is always the current Windows user, whatever the object holds.
-        cmdBAULOS.Parameters.AddWithValue("BLaeuser", If(CStr(gWinUser), ""))
+        cmdBAULOS.Parameters.AddWithValue("BLaeuser", If(gWinUser, ""))
         ' The creator is kept as loaded from the object, together with BLerda above, so an update
         ' never resets who created the lot.
         cmdBAULOS.Parameters.AddWithValue("BLeruser", If(mBAULOS.BLeruser, ""))
@@ -248,8 +248,8 @@ L0:
         cmdBAULOS.Parameters.AddWithValue("BLanschrift", If(mBAULOS.BLanschrift, ""))
         cmdBAULOS.Parameters.AddWithValue("BLhwbklasse", If(mBAULOS.BLhwbklasse, ""))
         cmdBAULOS.Parameters.AddWithValue("BLloek", If(mBAULOS.BLloek, ""))
-        cmdBAULOS.Parameters.AddWithValue("BLaeuser", If(CStr(gWinUser), ""))
-        cmdBAULOS.Parameters.AddWithValue("BLeruser", If(CStr(gWinUser), ""))
+        cmdBAULOS.Parameters.AddWithValue("BLaeuser", If(gWinUser, ""))
+        cmdBAULOS.Parameters.AddWithValue("BLeruser", If(gWinUser, ""))
         If OleCommand(cmdBAULOS, "BAULOS") = False Then
             Return False
         End If
