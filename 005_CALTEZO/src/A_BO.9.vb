@@ -43,7 +43,7 @@ Partial Public Class A_BO
         rOleDbDataReader.Close()
         Return nxIndex
 L_ERR:
-        rC = CStr(MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "Fehler in CODE_POS_GetIndex"))
+        rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "Fehler in CODE_POS_GetIndex")
     End Function
 
     Public Shared Function CODE_POS_GetIndexByText(ByVal nCode As String, ByVal nText As String) As String
@@ -118,7 +118,7 @@ L_ERR:
         ' Errors 5 and 13 skip only the failing statement, so one bad field stays empty and
         ' loading continues. Retry repeats the statement, and Ignore goes on to the next one.
         If Err.Number = 5 Or Err.Number = 13 Then Resume Next
-        rC = CStr(MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in InitZusatzfelder"))
+        rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in InitZusatzfelder")
         If rC = System.Windows.Forms.DialogResult.Retry Then Resume
         If rC = System.Windows.Forms.DialogResult.Ignore Then Resume Next
     End Function
@@ -141,7 +141,7 @@ L_ERR:
         Return rDT
 L_ERR:
         If Err.Number = 5 Or Err.Number = 13 Then Resume Next
-        rC = CStr(MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeZusatzfelder"))
+        rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeZusatzfelder")
         If rC = System.Windows.Forms.DialogResult.Retry Then Resume
         If rC = System.Windows.Forms.DialogResult.Ignore Then Resume Next
     End Function
@@ -198,7 +198,7 @@ L_ERR:
         Return rDT
 L_ERR:
         If Err.Number = 5 Or Err.Number = 13 Then Resume Next
-        rC = CStr(MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeCodetabelle"))
+        rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeCodetabelle")
         If rC = System.Windows.Forms.DialogResult.Retry Then Resume
         If rC = System.Windows.Forms.DialogResult.Ignore Then Resume Next
     End Function
