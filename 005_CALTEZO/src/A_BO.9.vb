@@ -119,8 +119,8 @@ L_ERR:
         ' loading continues. Retry repeats the statement, and Ignore goes on to the next one.
         If Err.Number = 5 Or Err.Number = 13 Then Resume Next
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in InitZusatzfelder")
-        If rC = System.Windows.Forms.DialogResult.Retry Then Resume
-        If rC = System.Windows.Forms.DialogResult.Ignore Then Resume Next
+        If rC = MsgBoxResult.Retry Then Resume
+        If rC = MsgBoxResult.Ignore Then Resume Next
     End Function
 
     Public Shared Function LadeZusatzfelder() As DataTable
@@ -142,8 +142,8 @@ L_ERR:
 L_ERR:
         If Err.Number = 5 Or Err.Number = 13 Then Resume Next
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeZusatzfelder")
-        If rC = System.Windows.Forms.DialogResult.Retry Then Resume
-        If rC = System.Windows.Forms.DialogResult.Ignore Then Resume Next
+        If rC = MsgBoxResult.Retry Then Resume
+        If rC = MsgBoxResult.Ignore Then Resume Next
     End Function
 
     Public Shared Function LadeArbeitenGewerke(ByVal nPJ As PROJEKT) As DataTable
@@ -199,8 +199,8 @@ L_ERR:
 L_ERR:
         If Err.Number = 5 Or Err.Number = 13 Then Resume Next
         rC = MsgBox(Err.Number & " - " & ErrorToString(), MsgBoxStyle.AbortRetryIgnore, "Fehler in LadeCodetabelle")
-        If rC = System.Windows.Forms.DialogResult.Retry Then Resume
-        If rC = System.Windows.Forms.DialogResult.Ignore Then Resume Next
+        If rC = MsgBoxResult.Retry Then Resume
+        If rC = MsgBoxResult.Ignore Then Resume Next
     End Function
 
     Public Shared Function LadeDokvl(ByVal nProjekt As Long, ByVal nBereich As String) As DataTable
