@@ -142,7 +142,7 @@ Partial Public Class A_BO
                 If .ARKktext <> "" Then
                     ' Line breaks become " / " so the note stays on one line, e.g. "Zeile1" CRLF
                     ' "Zeile2" gives "Zeile1 / Zeile2".
-                    descriptor.AddNote(.ARKktext.Replace(Chr(13) & Chr(10), " / "), SubjectCodes.ABL, Nothing)
+                    descriptor.AddNote(.ARKktext.Replace(vbCrLf, " / "), SubjectCodes.ABL, Nothing)
                 End If
 
                 ' Positions take precedence over text lines; with neither, one lump-sum line is
@@ -182,7 +182,7 @@ Partial Public Class A_BO
                 End If
 
                 If .ARKftext <> "" Then
-                    descriptor.AddNote(.ARKftext.Replace(Chr(13) & Chr(10), " / "), SubjectCodes.AAK, Nothing)
+                    descriptor.AddNote(.ARKftext.Replace(vbCrLf, " / "), SubjectCodes.AAK, Nothing)
                 End If
 
                 If .ARKfaelligtext <> "" Then
