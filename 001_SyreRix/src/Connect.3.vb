@@ -175,6 +175,8 @@ Partial Public Class Connect
                 PrintLog("MailIn", "Name   : " & VTLCollect.GFVsort)
                 If VTLCollect.Insert_GFALL_VTL_nocheck(VTLCollect) = False Then
                     PrintLog("MailIn", "-Error bei Insert_GFALL_VTL (insert 1.Record)")
+                    Geschäftsfall_löschen(NewGFall.GFgfnummer, 0)
+                    lerrorerl = True
                     GoTo Next_MailItem
                 End If
                 Kopieverteiler_schreiben(VTLCollect)
@@ -244,6 +246,8 @@ Partial Public Class Connect
                             PrintLog("MailIn", "Name " & Format(i, "00") & ": " & VTLCollect.GFVsort)
                             If VTLCollect.Insert_GFALL_VTL_nocheck(VTLCollect) = False Then
                                 PrintLog("MailIn", "-Error bei Insert_GFALL_VTL (insert weitere)")
+                                Geschäftsfall_löschen(NewGFall.GFgfnummer, 0)
+                                lerrorerl = True
                                 GoTo Next_MailItem
                             End If
                             Kopieverteiler_schreiben(VTLCollect)
