@@ -122,7 +122,7 @@ Partial Public Class Connect : Implements Extensibility.IDTExtensibility2
                 ' A long postal code with no city is split on spaces. Example: "12345
                 ' Musterstadt" gives postal code "12345" and city "Musterstadt". Only the
                 ' second word is kept as the city.
-                If nPLZ.Length > 10 AndAlso nOrt = "" Then
+                If nPLZ.Length > 10 AndAlso nOrt = "" AndAlso nPLZ.Contains(" ") Then
                     nOrt = nPLZ.Split(New [Char]() {" "c}).GetValue(1)
                     nPLZ = nPLZ.Split(New [Char]() {" "c}).GetValue(0)
                 End If
