@@ -27,6 +27,7 @@ Partial Public Class Connect
         ' True only after complete filing, or through the dialog's choice in the manual path.
         CHKmaildelete = False
         Dim origMSGFilepath As String
+        Dim manualMailDelete As Boolean = False
 
         Dim MailToBeSend As Outlook.MailItem
         Try
@@ -512,8 +513,8 @@ MailOUTPelvetor:
                 GFx.GFgfnummer = A_BO.GetNewRecordID("GF")
                 'User-Verteiler:
                 Try
-                    ' Unknown recipients are skipped. A failed insert goes to MailIn without
-                    ' deleting the rows already written.
+                    ' Unknown recipients are skipped. A failed insert deletes the rows already
+                    ' written and goes to MailIn.
                     Dim i As Integer
                     For i = 1 To MailToBeSend.Recipients.Count
                         Dim rGFUSER As New GFALL_VTL
@@ -558,6 +559,7 @@ MailOUTPelvetor:
                             If rGFUSER.Insert_GFALL_VTL_nocheck(rGFUSER) Then
                             Else
                                 PrintLog("MailOut", "-Error bei Insert_GFALL_VTL (insert weitere)")
+                                A_BO.Geschäftsfall_löschen(GFx.GFgfnummer, 0)
                                 GoTo MailIn
                             End If
                             Kopieverteiler_schreiben(rGFUSER)
@@ -631,7 +633,7 @@ MailOUTPelvetor:
                 GFx.GFklasse = GFDTLx.GFXklasse
                 GFx.GFmangelId = GFDTLx.GFXmangelid
                 GFx.GFvertraulich = GFDTLx.GFXvertraulich
-                CHKmaildelete = GFDTLx.GFXmaildelete
+                manualMailDelete = GFDTLx.GFXmaildelete
                 CHKmailforward = GFDTLx.GFXforward
                 CHKmailreply = GFDTLx.GFXreply
 
@@ -708,7 +710,7 @@ MailOUTPelvetor:
                 If GFx.Insert_GFALL(GFx) Then
                 Else
                     PrintLog("MailOut", "-Error bei Insert_GFALL")
-                    A_BO.Delete_ALL("GFALL_VTL", "GFVgfnummer = " & GFx.GFgfnummer)
+                    A_BO.Geschäftsfall_löschen(GFx.GFgfnummer, 0)
                     GoTo MailIn
                 End If
             Catch ex As Exception
@@ -729,6 +731,7 @@ MailOUTPelvetor:
                     .GFAstoreid = storeid
                 End With
                 If GFAx.Insert_GFALL_AKT(GFAx) Then
+                    CHKmaildelete = manualMailDelete
                 Else
                     PrintLog("MailOut", "-Error bei Insert_GFALL_AKT")
                     A_BO.Geschäftsfall_löschen(GFx.GFgfnummer, 0)
