@@ -162,14 +162,18 @@ Partial Public Class Connect
                         ' only act on two fields, so they take it from here. For example, "2|15|0"
                         ' becomes "2|<new case number>", and the contact id is dropped.
                         Item.BillingInformation = CStr(lngSWITCHID) & "|" & CStr(lngGFnummer)
-                        ' Save persists the new tag on the Outlook item. If it is not reached, the
-                        ' case stays in the database while the appointment still carries its
-                        ' three-field "new" tag.
+                        ' Save persists the new tag on the Outlook item. If it fails, the case is
+                        ' deleted again below, and the appointment keeps its three-field "new" tag.
                         Item.Save()
 
                         mGFALL = Nothing
                     Catch ex As System.Exception
-                        PrintLog("Termin", "Pelvetor: FAILED")
+                        PrintLog("Termin", "Pelvetor: FAILED - " & ex.ToString)
+                        Try
+                            If lngGFnummer <> 0 Then CALTEZO.A_BO.Geschäftsfall_löschen(lngGFnummer, 0)
+                        Catch ex2 As System.Exception
+                            PrintLog("Termin", "* Except on Deleting GFALL - " & ex2.ToString)
+                        End Try
                     End Try
 
 ' Every path that passed the database switch arrives here, including the failure exits, so the
@@ -203,8 +207,13 @@ ExitHere:
 
         If Not arrData Is Nothing Then
             If arrData.Length = 2 Then
-                lngSWITCHID = CLng(arrData(0))
-                lngGFALLrecord = CLng(arrData(1))
+                Try
+                    lngSWITCHID = CLng(arrData(0))
+                    lngGFALLrecord = CLng(arrData(1))
+                Catch ex As System.Exception
+                    Trace.WriteLine(ex.ToString)
+                    GoTo exit_here
+                End Try
 
                 ' Jumping to exit_here skips ClosePelvetorDB, which is right because no database
                 ' switch has happened yet.
@@ -371,8 +380,13 @@ exit_here:
 
             If Not arrData Is Nothing Then
                 If arrData.Length = 2 Then
-                    lngSWITCHID = CLng(arrData(0))
-                    lngGFALLrecord = CLng(arrData(1))
+                    Try
+                        lngSWITCHID = CLng(arrData(0))
+                        lngGFALLrecord = CLng(arrData(1))
+                    Catch ex As System.Exception
+                        Trace.WriteLine(ex.ToString)
+                        GoTo exit_here
+                    End Try
 
                     ' A record number of 0 means nothing is linked, so no database is opened or
                     ' closed.
@@ -393,7 +407,12 @@ exit_here:
 
 
                     '  OutlookId aus Pelvetor löschen
-                    CALTEZO.A_BO.Geschäftsfall_löschen(lngGFALLrecord, 0)
+                    Try
+                        CALTEZO.A_BO.Geschäftsfall_löschen(lngGFALLrecord, 0)
+                    Catch ex As System.Exception
+                        MsgBox(ex.ToString, MsgBoxStyle.Exclamation, "Error: delete GFALL ...")
+                        PrintLog("Termin", "* Except on Deleting GFALL - " & ex.ToString)
+                    End Try
 ExitHere:
                     ClosePelvetorDB("Termin")
                     PrintLog("Termin", "Ende")
