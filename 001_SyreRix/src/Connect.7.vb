@@ -112,6 +112,10 @@ Partial Public Class Connect
 
         Dim sFirma As New FIRMA
         sFirma = sFirma.Read_FIRMA(gFirma)
+        If sFirma Is Nothing Then
+            PrintLog("MailOut", "* Firma " & gFirma & " nicht gefunden.")
+            Return False
+        End If
         gDokPath = sFirma.FIRdir_dokvl
         gFilePath = sFirma.FIRdir_dokabl
 
