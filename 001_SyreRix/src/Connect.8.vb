@@ -38,7 +38,7 @@ Partial Public Class Connect
                     ' same profile.
                     session.MAPIOBJECT = applicationObject.Session.MAPIOBJECT
                 Catch ex As Exception
-                    nBody = "Fehler bei Erstellen der MAPI-Umgebung:<br>" & ex.ToString & "<br>"
+                    nBody = nBody & "<br>Fehler bei Erstellen der MAPI-Umgebung:<br>" & ex.ToString & "<br>"
                 End Try
 
                 If nMSGfile <> "" Then
@@ -46,7 +46,7 @@ Partial Public Class Connect
                     Try
                         mailitem = applicationObject.CreateItemFromTemplate(nMSGfile)
                     Catch ex As Exception
-                        nBody = "Fehler bei Erstellen Mail aus Template:<br>" & ex.ToString & "<br>"
+                        nBody = nBody & "<br>Fehler bei Erstellen Mail aus Template:<br>" & ex.ToString & "<br>"
                     End Try
 
 
@@ -92,6 +92,9 @@ Partial Public Class Connect
             Catch ex As Exception
                 nBody = nBody & "<br>FEHLER bei der Aufbereitung eines eMails:<br><br>" & ex.ToString
                 nMSGfile = ""
+                If mailitem Is Nothing Then
+                    mailitem = applicationObject.CreateItem(Outlook.OlItemType.olMailItem)
+                End If
             End Try
 
             With mailitem
