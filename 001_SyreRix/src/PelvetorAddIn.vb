@@ -31,7 +31,7 @@ Partial Public NotInheritable Class PelvetorAddIn
                     Projektfolder_Add(CType(USFqueue.Dequeue(), Microsoft.Office.Interop.Outlook.MailItem))
                 Catch ex As Exception
                     ' A failed item is logged and dropped, and the loop goes on with the rest.
-                    Trace.WriteLine("Error in Projektfolder_Add")
+                    Trace.WriteLine("Error in Projektfolder_Add: " & ex.ToString())
                 End Try
             End While
             USFtimer.Start()
