@@ -262,6 +262,7 @@ Module BrasaRa
                                 Debug.WriteLine("Fehler:  " + ex.Message)
                             End Try
                         End Using
+                        xConnectionPelvetor.Dispose()
                         xConnectionPelvetor = Nothing
 
                         LIEFv = New ADRESSE
@@ -302,6 +303,7 @@ Module BrasaRa
                             Debug.WriteLine("Fehler: " + ex.Message)
                         End Try
                     End Using
+                    xConnectionPelvetor.Dispose()
                     xConnectionPelvetor = Nothing
 
                     LIEFv = New ADRESSE
@@ -385,6 +387,7 @@ Module BrasaRa
         End Try
 
         Try
+            Directory.CreateDirectory(xDirProcessed)
             File.Move(xXMLfile, xNamProcessed)
         Catch ex As Exception
             ' This matches the German and English Windows messages and Mono's message for a target
@@ -396,7 +399,7 @@ Module BrasaRa
                     File.Move(xXMLfile, xNamProcessed + ".Duplikat_" + Now.ToString("HHmmss"))
                 Catch ex2 As Exception
                     Logfill(String.Format("Fehler beim verschieben von {0} nach {1}", xXMLfile, xNamProcessed), xLogfile)
-                    Logfill(ex.ToString, xLogfile)
+                    Logfill(ex2.ToString, xLogfile)
                 End Try
             Else
                 Logfill(String.Format("Fehler beim verschieben von {0} nach {1}", xXMLfile, xNamProcessed), xLogfile)
