@@ -10,7 +10,7 @@ Partial Public Class ADRESSE
     Public Shared Function Read_ADRESSE(ByVal nADadnr As Long, Optional nMail23 As Boolean = False) As ADRESSE
         Dim oRead_ADRESSE As New ADRESSE
         Dim cmdADRESSE As OleDbCommand
-        Dim drADRESSE As OleDbDataReader
+        Dim drADRESSE As OleDbDataReader = Nothing
         Dim mySql As String
 
         On Error GoTo ErrHandler
@@ -139,6 +139,10 @@ Partial Public Class ADRESSE
         Return oRead_ADRESSE
 
 ErrHandler:
+
+        If Not drADRESSE Is Nothing AndAlso Not drADRESSE.IsClosed Then
+            drADRESSE.Close()
+        End If
 
         ' Every error, including a failed connection or a bad value conversion, is reported to the
         ' user here. The caller only sees Nothing and cannot tell this apart from a missing
