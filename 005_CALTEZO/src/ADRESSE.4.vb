@@ -120,6 +120,7 @@ Partial Public Class ADRESSE
 ' The error is only shown and not raised again. Read_ADRESSE is never assigned on this path, so
 ' the caller gets Nothing, the same as for a missing address.
 ErrorHandler:
+		If Not myReaderADRESSE Is Nothing AndAlso Not myReaderADRESSE.IsClosed Then myReaderADRESSE.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ADRESSE")
 
 	End Function
