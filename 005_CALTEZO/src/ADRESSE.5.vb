@@ -101,6 +101,7 @@ Err_Read_ADRESSE:
         ' Any runtime error in the method lands here, shows a message and returns Nothing instead
         ' of raising.
         MsgBox(Err().Number & " " & Err().Description, vbCritical, "Fehler in Read_ADRESSE_mail")
+        If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         Return Nothing
     End Function
 
