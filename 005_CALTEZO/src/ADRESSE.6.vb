@@ -7,7 +7,7 @@ Partial Public Class ADRESSE
     ''' </summary>
     Public Function Read_ADRESSE_IBAN(ByVal nADbankiban As String) As ADRESSE
         Dim cmd As OleDb.OleDbCommand
-        Dim reader As OleDb.OleDbDataReader
+        Dim reader As OleDb.OleDbDataReader = Nothing
         Dim sqlstr As String
         ' Fields are copied into this separate instance, not into Me, so callers must use the
         ' return value.
@@ -101,6 +101,7 @@ Partial Public Class ADRESSE
 ' The message box means this is meant to run with a user interface. Afterwards the caller gets the
 ' same Nothing as for "not found" and cannot tell the two cases apart.
 ErrExit:
+        If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ADRESSE_iban")
         Return Nothing
 
