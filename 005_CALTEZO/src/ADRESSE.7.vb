@@ -7,7 +7,7 @@ Partial Public Class ADRESSE
     Public Function Read_ADRESSE_KRED(nADkonto As String) As ADRESSE
         Dim r As New ADRESSE
         Dim cmd As OleDb.OleDbCommand
-        Dim Rdr As OleDb.OleDbDataReader
+        Dim Rdr As OleDb.OleDbDataReader = Nothing
         Dim dbStatement As String
         On Error GoTo debugNow
         ' A NULL in ADloek makes the comparison unknown, so such rows are excluded along with
@@ -98,6 +98,7 @@ debugNow:
         ' Every error ends here and returns Nothing, so callers cannot tell a failure from a
         ' missing supplier.
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_ADRESSE_kred")
+        If Rdr IsNot Nothing AndAlso Not Rdr.IsClosed Then Rdr.Close()
         Return Nothing
     End Function
 
