@@ -131,6 +131,7 @@ Partial Public Class ADRESSE
 ' Any runtime error in the body jumps here. A message box is shown and Nothing is returned, the
 ' same result as a missing record.
 Fehler:
+		If rst IsNot Nothing AndAlso Not rst.IsClosed Then rst.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ADRESSE_kred")
 		Return Nothing
 
@@ -951,6 +952,7 @@ Fehler:
 
 ' The error message box is titled Get_ADsube, while the method is named GetF_ADsube.
 Fehler:
+		If rst IsNot Nothing AndAlso Not rst.IsClosed Then rst.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_ADsube")
 		Return ""
 
@@ -996,10 +998,9 @@ Fehler:
 		Exit Function
 
 Fehler:
+		If rst IsNot Nothing AndAlso Not rst.IsClosed Then rst.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_ADemail")
-		' CStr(False) gives the string "False", so a caller checking only for "" or Nothing
-		' will take this as an e-mail address.
-		Return CStr(False)
+		Return Nothing
 
 	End Function
 
