@@ -323,14 +323,16 @@ ErrorHandler:
         Dim nOLEcommand As OleDbCommand
         Dim sSQL As String = ""
         sSQL = "UPDATE ADRESSE set " &
-        "ADbemerkung = " & gAZ & mADRESSE.ADbemerkung & gAZ & ", " &
+        "ADbemerkung = ?, " &
          "ADaeda = " & gAZ & Now & gAZ & ", " &
          "ADaeuser = " & gAZ & "NLT" & gAZ & ", " &
-         "ADemail = " & gAZ & mADRESSE.ADemail & gAZ & ", " &
+         "ADemail = ?, " &
          "ADnomail = " & gAZ & mADRESSE.ADnomail & gAZ &
          "  WHERE ADadnr = " & mADRESSE.ADadnr
 
         nOLEcommand = New OleDbCommand(sSQL, gCnn)
+        nOLEcommand.Parameters.AddWithValue("@ADbemerkung", If(mADRESSE.ADbemerkung, ""))
+        nOLEcommand.Parameters.AddWithValue("@ADemail", If(mADRESSE.ADemail, ""))
 
         If Not OleCommand(nOLEcommand, "ADRESSE") Then
             Return False
