@@ -90,6 +90,7 @@ errInsert_AD_FLD:
         Return myRead
 errRead_AD_FLD:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_AD_FLD")
+        If myDR IsNot Nothing AndAlso Not myDR.IsClosed Then myDR.Close()
         Return Nothing
     End Function
 
@@ -217,7 +218,8 @@ errRead_AD_FLD:
         Return myRead
 errGet_ADemail:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_ADemail")
-        Return False
+        If myDR IsNot Nothing AndAlso Not myDR.IsClosed Then myDR.Close()
+        Return "0"
     End Function
 
 End Class
