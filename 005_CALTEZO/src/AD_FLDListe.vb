@@ -55,6 +55,8 @@ Public Class AD_FLDListe
 
 Err_Handler:
 
+           If Not gRecReader Is Nothing AndAlso Not gRecReader.IsClosed Then gRecReader.Close()
+
            MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_AD_FLD")
 
        End Sub
@@ -75,8 +77,8 @@ Err_Handler:
            If xSelect = "" Then
                gSQLString = "SELECT " & gSQLlimit & " ADFadnr FROM AD_FLD " & gSQLwhere
                If xComboContain Then
-                   gSQLString = "SELECT " & gSQLlimit & " ADFadnr FROM AD_FLD left join FLDREF on AD_FLD.ADFnr = FLDREF.FLDnr " & _
-                       " left join CODE_POS on AD_FLD.ADFwert = CODE_POS.CTPindex " & gSQLwhere
+                   gSQLString = "SELECT " & gSQLlimit & " ADFadnr FROM (AD_FLD left join FLDREF on AD_FLD.ADFnr = FLDREF.FLDnr) " & _
+                       " left join CODE_POS on FLDREF.FLDcodeart = CODE_POS.CTPcodename and AD_FLD.ADFwert = CODE_POS.CTPindex " & gSQLwhere
                End If
                xSelFeld = "ADF"
            Else
@@ -115,6 +117,8 @@ Err_Handler:
            Exit Sub
 
 Err_Handler:
+
+           If Not gRecReader Is Nothing AndAlso Not gRecReader.IsClosed Then gRecReader.Close()
 
            MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_AD_FLD")
 
