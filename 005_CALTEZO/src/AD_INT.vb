@@ -297,6 +297,7 @@ ErrorHandler:
 ErrorHandler:
         ' After the message, Exit Function returns Nothing, which the caller cannot tell apart
         ' from a missing record.
+        If grdrOLE IsNot Nothing AndAlso Not grdrOLE.IsClosed Then grdrOLE.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_AD_INT")
         Exit Function
     End Function
