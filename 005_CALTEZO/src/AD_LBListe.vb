@@ -52,12 +52,15 @@ Public Class AD_LBListe
 		Loop 
 		
 		gRecReader.Close()
+		gRecSet.Dispose()
 		
 		Exit Sub
 		
 		Err_Load_AD_LB: 
 		
 		MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_AD_LB")
+		If Not gRecReader Is Nothing Then gRecReader.Close()
+		If Not gRecSet Is Nothing Then gRecSet.Dispose()
 		
 	End Sub
 	
