@@ -99,6 +99,7 @@ Public Class AD_SUCListe
 
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_AD_SUC")
+        If Not vReader Is Nothing Then vReader.Close()
 
     End Sub
 
