@@ -10,7 +10,7 @@ Public Class AR_POSXMLListe
     Public Sub Load_AR_POSXML_Liste(ByVal gSQLlimit As String, gSQLwhere As String)
 
         Dim cmdADO As System.Data.OleDb.OleDbCommand
-        Dim rstADO As System.Data.OleDb.OleDbDataReader
+        Dim rstADO As System.Data.OleDb.OleDbDataReader = Nothing
         Dim mSQLstring As String
         Dim cAR_POSXML As AR_POSXML
         Dim mKey As Long
@@ -55,6 +55,7 @@ Exit_Sub:
 Err_:
 
         ' The error is not passed on. Callers can only see the failure through Count_AR_POSXML.
+        If Not rstADO Is Nothing Then rstADO.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_AR_POSXML")
         GoTo Exit_Sub
 
