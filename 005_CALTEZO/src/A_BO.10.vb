@@ -502,9 +502,9 @@ ErrorHandler:
             MyCommand.CommandText = "SELECT * FROM EINBEHALTE ORDER BY EAKsort, EAKeavorlagenr"
         End If
         If Not nAlle Then
-            ' In SQL, NULL <> '*' is not true, so templates with an empty EAKloek are left out as
-            ' well.
-            MyCommand.CommandText = "SELECT * FROM EINBEHALTE WHERE EAKloek <> '*' ORDER BY EAKsort, EAKeavorlagenr"
+            ' In SQL, NULL <> '*' is not true, so templates with an empty EAKloek are tested
+            ' separately and kept.
+            MyCommand.CommandText = "SELECT * FROM EINBEHALTE WHERE (EAKloek IS NULL OR EAKloek <> '*') ORDER BY EAKsort, EAKeavorlagenr"
         End If
         MyCommand.Connection = gCnn
 
