@@ -374,6 +374,7 @@ Err_:
             cmd = New OleDbCommand(sql, gCnn)
             cmd.Parameters.AddWithValue("@ERfbUser", If(xUser2, String.Empty))
             If OleCommand(cmd, "ER") = False Then Return False
+            Return True
 
         Catch ex As Exception
             rC = MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in ER_ERfbUser_Update")
@@ -405,6 +406,7 @@ Err_:
             cmd = New OleDbCommand(sql, gCnn)
             cmd.Parameters.AddWithValue("@ERfbUser2", If(xUser2, String.Empty))
             If OleCommand(cmd, "ER") = False Then Return False
+            Return True
 
         Catch ex As Exception
             rC = MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in ER_ERfbUser2_Update")
