@@ -173,7 +173,7 @@ Partial Public Class A_BO
             ' with one position lacking it gives 3 - 2 = 1.
             If lngStatusIR = 0 And rKV.KVKstatusIR > 1 Then
                 rKV.KVKstatusIR = rKV.KVKstatusIR - 2
-            Else
+            ElseIf rKV.KVKstatusIR < 2 Then
                 rKV.KVKstatusIR += lngStatusIR
             End If
 
