@@ -48,6 +48,7 @@ Partial Public Class A_BO
         Return AdrSube
 
 Err_:
+        If myReader1 IsNot Nothing AndAlso Not myReader1.IsClosed Then myReader1.Close()
         Dim rCerr As String = MsgBox(Err.Number & " - " & ErrorToString(), vbCritical, "Fehler in TOPS_ReadInteressent")
 
     End Function
@@ -208,6 +209,8 @@ Err_:
 
 
         End If
+
+        Return True
 
     End Function
 #End Region
