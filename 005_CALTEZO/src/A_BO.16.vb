@@ -175,7 +175,8 @@ Partial Public Class A_BO
 
 ErrorHandler:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in GetErrId")
-        Return False
+        If Not myDataReader Is Nothing AndAlso Not myDataReader.IsClosed Then myDataReader.Close()
+        Return ""
 
     End Function
 
