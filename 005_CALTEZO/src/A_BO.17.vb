@@ -112,8 +112,9 @@ Exit_Function:
             rODBCcmd.Parameters.AddWithValue("@gewerknr", If(rGEW.GEWgewerknr, ""))
             rODBCdtr = rODBCcmd.ExecuteReader
         Catch myException As OleDb.OleDbException
+            Throw
         End Try
-        ' When the command failed, the function returns the Double default 0.
+        ' Without a reader the function returns the Double default 0.
         If rODBCdtr Is Nothing Then Exit Function
         If rODBCdtr.HasRows Then
             rODBCdtr.Read()
