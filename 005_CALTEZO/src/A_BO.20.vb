@@ -568,6 +568,7 @@ Partial Public Class A_BO
             End If
 
         Catch ex As Exception
+            Throw
         End Try
 
         ' Both updates run after all sums are final, including the VBK amounts.
@@ -597,6 +598,7 @@ Partial Public Class A_BO
             CMD = New OleDb.OleDbCommand(lSQL, GCON.syKonstanten.gCnn)
             DTR = CMD.ExecuteReader
         Catch ex As OleDb.OleDbException
+            Throw
         End Try
 
         ' SUM returns one row even when no invoice matches; its NULL value goes through
@@ -628,6 +630,7 @@ Partial Public Class A_BO
             CMD = New OleDb.OleDbCommand(lSQL, GCON.syKonstanten.gCnn)
             DTR = CMD.ExecuteReader
         Catch ex As OleDb.OleDbException
+            Throw
         End Try
 
         If DTR.HasRows Then
@@ -657,6 +660,7 @@ Partial Public Class A_BO
             CMD = New OleDb.OleDbCommand(lSQL, GCON.syKonstanten.gCnn)
             DTR = CMD.ExecuteReader
         Catch ex As OleDb.OleDbException
+            Throw
         End Try
 
         If DTR.HasRows Then
