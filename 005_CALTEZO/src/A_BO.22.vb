@@ -192,7 +192,7 @@ Partial Public Class A_BO
                         objPDFCreator.ReleaseCom()
 
                     Catch ex As Exception
-
+                        objWshNetwork.SetDefaultPrinter(Pr)
                     End Try
 
                 End If
@@ -532,6 +532,12 @@ Ende:
             Exit Try
         Catch ex As Exception
             ' Unexpected errors end here, and any entry already added stays in nATT.
+            ' The default printer is set back to Pr in case a route had switched it.
+            Try
+                If Pr <> "" Then CreateObject("WScript.Network").SetDefaultPrinter(Pr)
+            Catch exPr As Exception
+
+            End Try
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in Dokumentbereitstellung")
         End Try
         Return nATT
