@@ -41,15 +41,20 @@ Partial Public Class A_BO
             Thread.Sleep(300)
             ' Dokument öffnen und drucken
 
-            WordDoc = Word.Documents.Open(nFile)
+            Try
+                WordDoc = Word.Documents.Open(nFile)
 
-            ' Word prints to its active printer, so it has to be switched to the PDF printer
-            ' before PrintOut.
-            Word.ActivePrinter = PDFprinter
-            ' Range 0 prints the whole document.
-            WordDoc.PrintOut(, , 0)
-            ' False closes without saving, so the source file stays unchanged.
-            WordDoc.Close(False)
+                ' Word prints to its active printer, so it has to be switched to the PDF printer
+                ' before PrintOut.
+                Word.ActivePrinter = PDFprinter
+                ' Range 0 prints the whole document.
+                WordDoc.PrintOut(, , 0)
+                ' False closes without saving, so the source file stays unchanged.
+                WordDoc.Close(False)
+            Catch
+                Word.Quit()
+                Throw
+            End Try
             WordDoc = Nothing
             Word.Quit()
             Word = Nothing
@@ -74,12 +79,17 @@ Partial Public Class A_BO
             Thread.Sleep(300)
 
             ' Dokument öffnen und drucken
-            ExcelDoc = Excel.Workbooks.Open(nFile)
+            Try
+                ExcelDoc = Excel.Workbooks.Open(nFile)
 
-            ' The fifth argument selects the printer for this print job only.
-            ExcelDoc.PrintOut(, , , , PDFprinter)
+                ' The fifth argument selects the printer for this print job only.
+                ExcelDoc.PrintOut(, , , , PDFprinter)
 
-            ExcelDoc.Close(False)
+                ExcelDoc.Close(False)
+            Catch
+                Excel.Quit()
+                Throw
+            End Try
             ExcelDoc = Nothing
             Excel.Quit()
             Excel = Nothing
@@ -91,6 +101,12 @@ Partial Public Class A_BO
             Try
                 Outlook = GetObject(, "Outlook.Application")
             Catch
+                Try
+                    Outlook = CreateObject("Outlook.Application")
+                Catch ex As Exception
+                    MsgBox("Outlook kann nicht gestartet werden", MsgBoxStyle.Critical, "PDF-Konvertierung")
+                    Return False
+                End Try
             End Try
             ' Namespace holen
             OutlookNamespace = Outlook.GetNamespace("MAPI")
@@ -219,6 +235,8 @@ Partial Public Class A_BO
             MsgBox("Fehler beim Speichern als PDF." & vbNewLine & ex.ToString,
                            MsgBoxStyle.Critical,
                            "Dokument als PDF speichern")
+            If Word IsNot Nothing Then Word.Quit()
+            If Excel IsNot Nothing Then Excel.Quit()
         End Try
 
     End Function
@@ -256,23 +274,29 @@ Partial Public Class A_BO
                                                               New Vintasoft.Imaging.Pdf.PdfFormat("1.6",
                                                                                                   True,
                                                                                                   True))
-            Dim oDoc As Vintasoft.Imaging.Pdf.PdfDocument
+            Dim oDoc As Vintasoft.Imaging.Pdf.PdfDocument = Nothing
 
-            If Len(nFile1) > 0 Then
-                oDoc = New Vintasoft.Imaging.Pdf.PdfDocument(nFile1, True)
-                ' Pages are taken before the source is disposed. A missing or unreadable file
-                ' throws and ends in the message below.
-                aDoc.Pages.AddRange(oDoc.Pages.ToArray())
-                oDoc.Dispose()
-            End If
+            Try
+                If Len(nFile1) > 0 Then
+                    oDoc = New Vintasoft.Imaging.Pdf.PdfDocument(nFile1, True)
+                    ' Pages are taken before the source is disposed. A missing or unreadable file
+                    ' throws and ends in the message below.
+                    aDoc.Pages.AddRange(oDoc.Pages.ToArray())
+                    oDoc.Dispose()
+                End If
 
-            If Len(nFile2) > 0 Then
-                oDoc = New Vintasoft.Imaging.Pdf.PdfDocument(nFile2, True)
-                aDoc.Pages.AddRange(oDoc.Pages.ToArray())
-                oDoc.Dispose()
-            End If
+                If Len(nFile2) > 0 Then
+                    oDoc = New Vintasoft.Imaging.Pdf.PdfDocument(nFile2, True)
+                    aDoc.Pages.AddRange(oDoc.Pages.ToArray())
+                    oDoc.Dispose()
+                End If
 
-            aDoc.SaveChanges()
+                aDoc.SaveChanges()
+            Catch
+                If oDoc IsNot Nothing Then oDoc.Dispose()
+                aDoc.Dispose()
+                Throw
+            End Try
             aDoc.Dispose()
 
             Return pFile
