@@ -19,6 +19,7 @@ Partial Public Class A_BO
             If GCON.syKonstanten.gProjektSicherheit > "0" And CALTEZO.A_BO.gUSR.USRbersystem <> "2" Then
                 ' Überprüfen ob problem
                 If VB.Trim(nSQL).StartsWith("WHERE") = True Then
+                    nSQL = VB.Trim(nSQL)
                     If nSQL.IndexOf("ORDER BY") > 0 Then
                         ' Drops the leading "WHERE " (6 characters) and keeps the condition up to
                         ' ORDER BY. The caller's filter is then ANDed in parentheses and the ORDER
