@@ -158,7 +158,7 @@ Partial Public Class A_BO
                 End If
 
                 Dim CheckString As String = "SELECT ADRESSE.ADadnr, KVERTRAG.KVKadnr, KVERTRAG1.KVKadnr2, AR.ARKadnr, WVERTRAG.WVadnr, ER.ERadnr, " &
-                            "TOPS.TOPvkadnr, TOPS.TOPvkadnr2, PJA1.PJAadnr, PJA2.PJAadnr2, MAENGEL.MNGadnrWV, " &
+                            "TOPS.TOPvkadnr, TOPS1.TOPvkadnr2, PJA1.PJAadnr, PJA2.PJAadnr2, MAENGEL.MNGadnrWV, " &
                             "TOP_STATUS.TSTadnr, TOP_STATUS.TSTvkstatus " &
                             "FROM (((((((((((ADRESSE left join KVERTRAG on ADRESSE.ADadnr = KVERTRAG.KVKadnr) " &
                             "left join KVERTRAG as KVERTRAG1 on ADRESSE.ADadnr = KVERTRAG1.KVKadnr2) " &
@@ -214,8 +214,15 @@ Partial Public Class A_BO
 
                     ' A status row counts only when its TSTvkstatus is "4". Other status rows do
                     ' not block and are deleted further down.
-                    If syFunktionen.CheckDBNull(CheckRead("TSTadnr"), syKonstanten.enumObjectType.OTYPE_INTEGER) <> 0 And
-                       syFunktionen.CheckDBNull(CheckRead("TSTvkstatus"), syKonstanten.enumObjectType.OTYPE_STRING) = "4" Then
+                    ' Several status rows may exist, so every joined row is checked.
+                    Dim TstKaeufer As Boolean = False
+                    Do
+                        If syFunktionen.CheckDBNull(CheckRead("TSTadnr"), syKonstanten.enumObjectType.OTYPE_INTEGER) <> 0 And
+                           syFunktionen.CheckDBNull(CheckRead("TSTvkstatus"), syKonstanten.enumObjectType.OTYPE_STRING) = "4" Then
+                            TstKaeufer = True
+                        End If
+                    Loop While Not TstKaeufer AndAlso CheckRead.Read()
+                    If TstKaeufer Then
                         DelCheckstring = IIf(Len(DelCheckstring) = 0, "- Verkaufsstatus (Käufer)", DelCheckstring & vbCrLf & "- Verkaufsstatus (Käufer)")
                     End If
 
