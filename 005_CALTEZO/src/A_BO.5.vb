@@ -116,7 +116,7 @@ Fehler:
         Return cCodeName2
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in LadeCodebezeichnung")
-        Return False
+        Return ""
 
     End Function
     ''' <summary>
@@ -152,7 +152,7 @@ Fehler:
         Return cCodeName3
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in LadeCodebezeichnung")
-        Return False
+        Return ""
 
     End Function
     Public Shared Function LadeCodebezeichnung_4(nCodeName As String, nCodeIndex As String, Optional ByVal nLand As String = "A") As String
@@ -185,7 +185,7 @@ Fehler:
         Return cCodeName4
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in LadeCodebezeichnung")
-        Return False
+        Return ""
 
     End Function
     ''' <summary>
@@ -205,7 +205,7 @@ Fehler:
         Return cCodeName5
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in LadeCodebezeichnung_5")
-        Return False
+        Return ""
 
     End Function
     Public Shared Function LadeCodebezeichnung_6(nCodeName As String, nCodeIndex As String) As String
@@ -222,7 +222,7 @@ Fehler:
         Return cCodeName6
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in LadeCodebezeichnung_6")
-        Return False
+        Return ""
 
     End Function
 
