@@ -267,7 +267,7 @@ Fehler:
         For Each dr As DataRow In drsel
             ' An empty nLand lists every index. Otherwise only rows whose CodeText2 equals nLand
             ' are listed.
-            If nLand = "" Or (nLand <> "" And dr.Item("CodeText2") = nLand) Then
+            If nLand = "" Or (nLand <> "" And dr.Item("CodeText2").ToString() = nLand) Then
                 Dim drneu As DataRow
                 drneu = DTRet.NewRow
                 drneu.Item("Code") = dr.Item("CodeIndex")
