@@ -717,6 +717,9 @@ Public Class Adresse_aufbereitet
                             End If
                         End If
                     End If
+                    AnredeF(1) = AnredeZ(1)
+                    AnredeF(2) = AnredeZ(2)
+                    AnredeF(3) = AnredeZ(3)
                 End If
                 '
                 i = ir - 1
@@ -800,6 +803,7 @@ Public Class Adresse_aufbereitet
                     _CANz = New CODE_POS
                     _CANz = _CANz.Lade_CODE_POS("ANREDE", _ADf.ADanrede)
                 End If
+                If _CANz Is Nothing Then _CANz = New CODE_POS
                 '
                 ' Firma produzieren 
                 '
@@ -1130,7 +1134,7 @@ Public Class Adresse_aufbereitet
                 End If
                 aaPlz = _ADf.ADplz
                 aaOrt = Trim(_ADf.ADplz & " " & _ADf.ADort)
-                If _ADz.ADland <> gFirmaLand Then
+                If _ADf.ADland <> gFirmaLand Then
                     aaOrt = aaOrt.ToUpper & vbLf & LadeCodebezeichnung_2("LAND", _ADf.ADland, "A").ToUpper
                 End If
                 aaOrtsolo = Trim(_ADf.ADort)
@@ -1211,7 +1215,7 @@ Public Class Adresse_aufbereitet
 
                 ' The three tests exclude each other. When both numbers are empty no line is
                 ' written, and the empty slot is skipped when joining.
-                If logKzFirma = True Then
+                If logKzFirma = False Then
                     If _ADz.ADtelp <> "" And _ADz.ADfaxp <> "" Then
                         AnredeZV(ir) = vbLf & "T: " & _ADz.ADtelp & vbLf & "F: " & _ADz.ADfaxp
                     End If
