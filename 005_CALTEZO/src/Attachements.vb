@@ -12,6 +12,9 @@ Public Class Adresse_lesen
     Sub New(nADNR As Long)
         Dim ba As New ADRESSE
         ba = ba.Read_ADRESSE(nADNR, False)
+        If ba Is Nothing Then
+            Exit Sub
+        End If
         aaAdnr = ba.ADadnr
         aaSube = ba.ADsube
         aaZuskennz = ba.ADzuskennz
@@ -58,7 +61,7 @@ Public Class Telefon_aufbereitet
         If aaTelefonFirma = "" Then
             aaTelefonFirma = Trim(ba.ADmobil2)
         Else
-            If ba.ADmobil2.Length > 0 Then
+            If Len(ba.ADmobil2) > 0 Then
                 aaTelefonFirma += " | " & Trim(ba.ADmobil2)
             End If
         End If
@@ -126,9 +129,10 @@ Public Class ELO
                         End Try
                     End While
                     'PDF-Konvertierung anstossen
+                    Dim wordApplication As Object = Nothing
+                    Dim myword As Object = Nothing
                     Try
-                        Dim wordApplication = CreateObject("Word.Application")
-                        Dim myword
+                        wordApplication = CreateObject("Word.Application")
                         ' 0 suppresses Word dialogs so that automation is not blocked waiting for
                         ' input.
                         wordApplication.DisplayAlerts = 0
@@ -160,6 +164,14 @@ Public Class ELO
                         End Try
                     Catch ex As Exception
                         MsgBox("PDF-Dokument konnte nicht erstellt werden" & vbCrLf & ex.ToString, MsgBoxStyle.Critical, "Zahlungsfreigabe")
+                        Try
+                            If myword IsNot Nothing Then myword.Close(False)
+                        Catch
+                        End Try
+                        Try
+                            If wordApplication IsNot Nothing Then wordApplication.Quit()
+                        Catch
+                        End Try
                         Return False
                     End Try
                 Else
@@ -247,8 +259,8 @@ Public Class ELO
                 If nER.EReindat <> nELO.ELOdatum Then
                     WriteELOindex(writer, "S_INVOICE_RECEIPT_DATE", nER.EReindat.ToString("yyyyMMdd"))
                 End If
-                If nER.ERdatbezahlt <> nELO.ELOfällig Then
-                    WriteELOindex(writer, "S_DUE_DATE", nER.ERdatbezahlt.ToString("yyyyMMdd"))
+                If nER.ERfaellig <> nELO.ELOfällig Then
+                    WriteELOindex(writer, "S_DUE_DATE", nER.ERfaellig.ToString("yyyyMMdd"))
                 End If
                 ' The invariant culture keeps "." as the decimal separator whatever the user's
                 ' locale is, e.g. 1234.5 rather than 1234,5.
@@ -290,8 +302,8 @@ Public Class ELO
                 If nER.EReindat <> nELO.ELOdatum Then
                     WriteELOindex(writer, "S_INVOICE_RECEIPT_DATE", nER.EReindat.ToString("yyyyMMdd"))
                 End If
-                If nER.ERdatbezahlt <> nELO.ELOfällig Then
-                    WriteELOindex(writer, "S_DUE_DATE", nER.ERdatbezahlt.ToString("yyyyMMdd"))
+                If nER.ERfaellig <> nELO.ELOfällig Then
+                    WriteELOindex(writer, "S_DUE_DATE", nER.ERfaellig.ToString("yyyyMMdd"))
                 End If
                 WriteELOindex(writer, "S_INVOICE_NETTO_AMOUNT", nER.ERnetto6.ToString(Globalization.CultureInfo.InvariantCulture))
                 WriteELOindex(writer, "S_AMOUNT_TO_BE_PAID", nER.ERzahlbetrag.ToString(Globalization.CultureInfo.InvariantCulture))
@@ -372,6 +384,7 @@ Public Class ELO
             .ELOstatus = "9"
             .Update_ER_ELO(nELO)
         End With
+        ret = True
         Return ret
     End Function
     Public Shared Function ERtoELOrunning(nERwvnr As Long, nERposnr As Long)
