@@ -250,7 +250,8 @@ Fehler_Read_Bank:
         Return GetF_BLZname1
 
 Fehler_Get_BLZname1:
+        If mOleReader IsNot Nothing AndAlso Not mOleReader.IsClosed Then mOleReader.Close()
         MsgBox((Err.Number & " " & Err.Description), MsgBoxStyle.Critical, "Fehler in Get_BLZname1")
-        Return False
+        Return Nothing
     End Function
 End Class
