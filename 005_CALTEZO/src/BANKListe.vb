@@ -48,6 +48,7 @@ Public Class BANKListe
 
         Exit Sub
 L0:
+        If rs IsNot Nothing Then rs.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_BANK")
 
     End Sub
