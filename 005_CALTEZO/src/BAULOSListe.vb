@@ -74,6 +74,7 @@ Public Class BAULOSListe
         your_Reader.Close()
         Exit Sub
 Err_Error:
+        If Not your_Reader Is Nothing AndAlso Not your_Reader.IsClosed Then your_Reader.Close()
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_BAULOS")
 
     End Sub
