@@ -112,8 +112,8 @@ L0:
         Dim tmpBENUTZER As New BENUTZER
         'On Error GoTo L0
 
-        tmpBENUTZER = tmpBENUTZER.Read_BENUTZER(mBENUTZER.USRbenutzer)
-        If CheckAEDA(tmpBENUTZER.mUSRaeda, mBENUTZER.USRaeda) = False Then Exit Function
+        tmpBENUTZER = tmpBENUTZER.Read_BENUTZER(mBENUTZER.USRbenutzer, True)
+        If tmpBENUTZER Is Nothing OrElse CheckAEDA(tmpBENUTZER.mUSRaeda, mBENUTZER.USRaeda) = False Then Exit Function
 
 
         If mBENUTZER.USRloek <> "*" Then mBENUTZER.USRloek = " "
@@ -1605,7 +1605,7 @@ L0:
         dr = CMD.ExecuteReader()
 
         While dr.Read()
-            rv = dr("USRname")
+            rv = CheckDBNull(dr("USRname"), enumObjectType.StrType)
             dr.Close()
             Return rv
         End While
@@ -1632,7 +1632,7 @@ L0:
         dr = CMD.ExecuteReader()
 
         While dr.Read()
-            rv = dr("USRemail")
+            rv = CheckDBNull(dr("USRemail"), enumObjectType.StrType)
             dr.Close()
             Return rv
         End While
