@@ -21,7 +21,7 @@ Public Class BENUTZERListe
 
         Dim BENUTZER As BENUTZER
         Dim OleDbCommand As OleDb.OleDbCommand
-        Dim OleDbDataReader As OleDb.OleDbDataReader
+        Dim OleDbDataReader As OleDb.OleDbDataReader = Nothing
         Dim nZeile As Long
         Try
             Dim gSQL As String
@@ -237,6 +237,10 @@ Public Class BENUTZERListe
             OleDbDataReader.Close()
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.Critical, "Fehler in Load_BENUTZER")
+        Finally
+            If OleDbDataReader IsNot Nothing AndAlso Not OleDbDataReader.IsClosed Then
+                OleDbDataReader.Close()
+            End If
         End Try
     End Sub
     ''' <summary>
