@@ -40,6 +40,7 @@ Public Class BENUTZER_ADListe
         myReader.Close()
         Exit Sub
 L0:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_BENUTZER_AD")
     End Sub
     ''' <summary>
