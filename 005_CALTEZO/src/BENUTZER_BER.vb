@@ -184,6 +184,7 @@ Err_Insert_BENUTZER_BER:
         Return (mBENUTZER_BER)
 
 Err_Read_BENUTZER_BER:
+        If gDBreader IsNot Nothing AndAlso Not gDBreader.IsClosed Then gDBreader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_BENUTZER_BER")
         Return Nothing
     End Function
