@@ -37,6 +37,7 @@ Public Class BENUTZER_BERListe
         Exit Sub
 Err_Load_BENUTZER_BER:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_BENUTZER_BER")
+        If Not gDBreader Is Nothing Then gDBreader.Close()
 
     End Sub
 
