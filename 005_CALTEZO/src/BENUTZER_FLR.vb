@@ -111,6 +111,7 @@ L0:    If DupKeyError(Err.Description) Then Return True
         myReader.Close()
         Return aBENUTZER_FLR
 L0:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_BENUTZER_FLR")
         Return Nothing
     End Function
