@@ -42,6 +42,7 @@ Public Class BENUTZER_FLRListe
         myReader.Close()
         Exit Sub
 L0:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_BENUTZER_FLR")
     End Sub
     ''' <summary>
