@@ -92,7 +92,7 @@ Public Class BENUTZER_GRP
 	Public Function Read_BENUTZER_GRP(ByVal nUSGbenutzer As String, ByVal nUSGprojektnr As Long, ByVal nUSGgruppe As String, ByVal nUSGhgruppe As String) As BENUTZER_GRP
 
 		Dim cmd As OleDb.OleDbCommand
-		Dim rsRead As OleDb.OleDbDataReader
+		Dim rsRead As OleDb.OleDbDataReader = Nothing
 		Dim mBENUTZER_GRP As New BENUTZER_GRP
 		Dim sql As String
 
@@ -122,6 +122,7 @@ Public Class BENUTZER_GRP
 		Exit Function
 
 		err_trap:
+		If rsRead IsNot Nothing AndAlso Not rsRead.IsClosed Then rsRead.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_BENUTZER_GRP")
 		Read_BENUTZER_GRP = Nothing
 
