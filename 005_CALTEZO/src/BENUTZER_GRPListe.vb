@@ -45,6 +45,7 @@ Public Class BENUTZER_GRPListe
         Exit Sub
 
 		err_trap:
+		If Not rsRead Is Nothing AndAlso Not rsRead.IsClosed Then rsRead.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_BENUTZER_GRP")
 	End Sub
 
