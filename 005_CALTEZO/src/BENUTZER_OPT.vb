@@ -280,6 +280,7 @@ db_BENUTZER_OPT_insert_err:
             Return DbRecBENUTZER_OPT
 
         Catch ex As Exception
+            If SqlRead IsNot Nothing AndAlso Not SqlRead.IsClosed Then SqlRead.Close()
             ' The message box is shown here, so callers should not report the same failure again.
             MsgBox(ex.Message, MsgBoxStyle.Critical, "Fehler in Read_BENUTZER_OPT")
             Return Nothing
