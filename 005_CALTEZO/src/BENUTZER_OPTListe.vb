@@ -16,7 +16,7 @@ Public Class BENUTZER_OPTListe
             Dim gSQL As String
             gSQL = "SELECT " & gSQLlimit & " * FROM BENUTZER_OPT LEFT JOIN BENUTZER on BENUTZER_OPT.USObenutzer = BENUTZER.USRbenutzer " & gSQLwhere
             Dim cmd = new OleDb.OleDbCommand(gSQL, GCON.syKonstanten.gCnn)
-            Dim dr = cmd.ExecuteReader
+            Using dr = cmd.ExecuteReader
             Dim itm As BENUTZER_OPT
             Dim l As Long
             Do While dr.Read
@@ -31,6 +31,7 @@ Public Class BENUTZER_OPTListe
                 lstBENUTZER_OPT.Add(l, itm)
             Loop
             dr.Close()
+            End Using
         Catch ex As Exception
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in Load_BENUTZER")
         End Try
