@@ -57,6 +57,7 @@ Public Class AR_POSListe
         Exit Sub
 errLbl:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_AR_POS")
+        If Not mRecSet Is Nothing AndAlso Not mRecSet.IsClosed Then mRecSet.Close()
     End Sub
 
 
@@ -200,6 +201,7 @@ Err_Insert:
         Return mAR_TXT
 Err_Read:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_AR_TXT")
+        If Not myReader Is Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         Read_AR_TXT = Nothing
         Exit Function
     End Function
@@ -292,6 +294,7 @@ Public Class AR_TXTListe
         Exit Sub
 errLbl:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_AR_TXT")
+        If Not mRecSet Is Nothing AndAlso Not mRecSet.IsClosed Then mRecSet.Close()
     End Sub
     Public Sub Load_AR_TXT_Liste_MWST(ByVal gSQLlimit As String, ByVal gSQLwhere As String)
         On Error GoTo errLbl
@@ -321,6 +324,7 @@ errLbl:
         Exit Sub
 errLbl:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_AR_TXT_Liste_MWST")
+        If Not mRecSet Is Nothing AndAlso Not mRecSet.IsClosed Then mRecSet.Close()
     End Sub
     Public Function Get_AR_TXT(ByVal mARTarechnungsnr As Long) As AR_TXT
         Try
