@@ -286,6 +286,7 @@ L0:
         dr.Close()
         Return mAR_POS
 L0:
+        If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_AR_POS")
         Return Nothing
     End Function
