@@ -166,7 +166,7 @@ End Function
 
 Public Function Read_ER_VERR(ByVal nERWid As Long) As ER_VERR
   Dim cmd As OleDb.OleDbCommand
-  Dim reader As OleDb.OleDbDataReader
+  Dim reader As OleDb.OleDbDataReader = Nothing
   Dim strSelect As String
   Dim aktER_VERR As New ER_VERR
   On Error GoTo Err_CALTEZO
@@ -208,6 +208,7 @@ Public Function Read_ER_VERR(ByVal nERWid As Long) As ER_VERR
   reader.Close()
   Return aktER_VERR
 Err_CALTEZO:
+  If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
   MsgBox(Err.Number & " " & Err.Description _
        , MsgBoxStyle.Critical, "Fehler in Read_ER_VERR")
   Return Nothing
