@@ -64,6 +64,7 @@ Public Class CLOUDListe
 
 L0:
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_CLOUD")
+        If mDR IsNot Nothing Then mDR.Close()
 
     End Sub
 
@@ -100,6 +101,7 @@ L0:
             Resume Next
         End If
         strSQL = MsgBox(Err().Number & " - " & ErrorToString(), vbOKOnly, "Fehler in Load_CLOUD_Projekte")
+        If dr IsNot Nothing Then dr.Close()
         Exit Function
 
     End Function
