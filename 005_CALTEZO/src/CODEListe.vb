@@ -49,6 +49,7 @@ Public Class CODEListe
         gDR.Close()
         Exit Sub
 ErrorLoad_CODE_Liste:
+        If Not gDR Is Nothing AndAlso Not gDR.IsClosed Then gDR.Close()
         ' The error is only shown, not passed on; callers notice it only through a smaller
         ' Count_CODE.
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_CODE")
