@@ -573,7 +573,7 @@ L0:
         'SQL-String
         SQLStr = "Select CTPindex from CODE_POS WHERE CTPtxt1 = ? AND CTPcodename = ?"
         Cmd = New OleDb.OleDbCommand(SQLStr, gCnn)
-        Cmd.Parameters.AddWithValue("@CTPtxt1", If(nTxt1, ""))
+        Cmd.Parameters.AddWithValue("@CTPtxt1", If(nTxt1, "").Replace(Chr(34), Chr(39)))
         Cmd.Parameters.AddWithValue("@CTPcodename", If(nCode, ""))
         dr = Cmd.ExecuteReader()
         ' When several entries have the same text, the index of the last row read is returned.
@@ -600,9 +600,10 @@ L0:
                 tmpCODE_POS.CTPcodeart = "B"
                 tmpCODE_POS.CTPtxt1 = nTxt1
                 tmpCODE_POS.CTPsort = 0
-                ' Any False from Insert_CODE_POS_quiet, whether from a duplicate key or another
-                ' error, moves on to the next index.
+                ' A False from Insert_CODE_POS_quiet moves on to the next index when the index is
+                ' taken. If the index is still free, the insert failed otherwise and "" is returned.
                 If tmpCODE_POS.Insert_CODE_POS_quiet(tmpCODE_POS) Then Exit While
+                If tmpCODE_POS.Read_CODE_POS(tmpCODE_POS.CTPcodename, tmpCODE_POS.CTPindex) Is Nothing Then Return ""
                 nidx += 1
             End While
             rc = tmpCODE_POS.CTPindex
@@ -610,7 +611,7 @@ L0:
         Return rc
 L0:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetPut_CODE_POS")
-        Return False
+        Return ""
     End Function
 
     ''' <summary>
@@ -632,8 +633,8 @@ L0:
         'SQL-String
         SQLStr = "Select CTPindex from CODE_POS WHERE CTPtxt2 = ? AND CTPtxt3 = ? AND CTPcodename = 'TITEL'"
         Cmd = New OleDb.OleDbCommand(SQLStr, gCnn)
-        Cmd.Parameters.AddWithValue("@CTPtxt2", If(nTv, ""))
-        Cmd.Parameters.AddWithValue("@CTPtxt3", If(nTn, ""))
+        Cmd.Parameters.AddWithValue("@CTPtxt2", If(nTv, "").Replace(Chr(34), Chr(39)))
+        Cmd.Parameters.AddWithValue("@CTPtxt3", Trim(If(nTn, "")).Replace(Chr(34), Chr(39)))
         dr = Cmd.ExecuteReader()
         While dr.Read
             rc = dr("CTPindex")
@@ -660,9 +661,10 @@ L0:
                 ' CTPtxt2 is stored as given, and CTPtxt3 is trimmed.
                 tmpCODE_POS.CTPtxt3 = Trim(nTn)
                 tmpCODE_POS.CTPsort = 0
-                ' A taken index or a failed insert moves on to the next index, as in
+                ' A taken index moves on to the next index and a failed insert returns "", as in
                 ' GetPut_CODE_POS.
                 If tmpCODE_POS.Insert_CODE_POS_quiet(tmpCODE_POS) Then Exit While
+                If tmpCODE_POS.Read_CODE_POS(tmpCODE_POS.CTPcodename, tmpCODE_POS.CTPindex) Is Nothing Then Return ""
                 nidx += 1
             End While
             rc = tmpCODE_POS.CTPindex
@@ -670,7 +672,7 @@ L0:
         Return rc
 L0:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetPut_CODE_POS")
-        Return False
+        Return ""
     End Function
 
 #End Region
