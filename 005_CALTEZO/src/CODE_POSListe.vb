@@ -61,6 +61,9 @@ Public Class CODE_POSListe
         Reader.Close()
         Exit Sub
 ErrHandler:
+        If Not Reader Is Nothing Then
+            If Not Reader.IsClosed Then Reader.Close()
+        End If
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_CODE_POS")
     End Sub
     ''' <summary>
