@@ -40,6 +40,7 @@ Public Class ZVPVListe
         Exit Sub
 
 Fehler:
+        If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_ZVPV")
     End Sub
     Public Function Get_ZVPV(ByVal mGuid As Long) As ZVPV
