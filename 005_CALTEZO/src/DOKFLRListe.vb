@@ -21,11 +21,11 @@ Public Class DOKFLRListe
         Dim strSQL As String
 
         ' Both aliases have the same column names, so gSQLwhere must qualify a column with DOKFLR
-        ' or DOKFLR1 where it would be ambiguous. The join matches the parent by FLRid alone, and
+        ' or DOKFLR1 where it would be ambiguous. The join matches the parent by FLRid within the same project, and
         ' a folder without a parent still appears.
         strSQL = "SELECT " & gSQLlimit & " DOKFLR.*, DOKFLR1.FLRid as FLR1id, DOKFLR1.FLRbezeichnung as FLR1bezeichnung" & "  " &
                   "FROM DOKFLR " &
-                  "LEFT JOIN DOKFLR as DOKFLR1 on DOKFLR.FLRparent = DOKFLR1.FLRid " & gSQLwhere
+                  "LEFT JOIN DOKFLR as DOKFLR1 on (DOKFLR.FLRparent = DOKFLR1.FLRid AND DOKFLR.FLRprojektnr = DOKFLR1.FLRprojektnr) " & gSQLwhere
 
         Cmd = New OleDb.OleDbCommand(strSQL, gCnn)
         Reader = Cmd.ExecuteReader()
