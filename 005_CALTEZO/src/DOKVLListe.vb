@@ -56,6 +56,7 @@ Public Class DOKVLListe
 
 L0:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_DOKVL")
+        If Not myReader Is Nothing Then myReader.Close()
         Exit Sub
 
 
