@@ -256,6 +256,10 @@ Err_Read_DOK_AD:
 
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_DOK_AD")
 
+        If Not rdr Is Nothing AndAlso Not rdr.IsClosed Then
+            rdr.Close()
+        End If
+
         Return Nothing
 
     End Function
