@@ -53,6 +53,7 @@ Public Class DOK_ADListe
         Exit Sub
 
 Load_DOK_AD_Liste_Error:
+        If gR IsNot Nothing Then gR.Close()
         MsgBox(Err.Number & " " & Err.Description,
                MsgBoxStyle.Critical, "Fehler in Load_DOK_AD")
         Exit Sub
