@@ -172,6 +172,7 @@ err_Insert_DOK_AR:
         Return sReadDOK_AR
 
 err_Read_DOK_AR:
+        If Not RecDBRead Is Nothing AndAlso Not RecDBRead.IsClosed Then RecDBRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_DOK_AR")
         Return Nothing
     End Function
@@ -204,6 +205,7 @@ err_Read_DOK_AR:
         Return sReadDOK_AR.DARstoreid
 
 err_Read_1st_DOK_AR:
+        If Not RecDBRead Is Nothing AndAlso Not RecDBRead.IsClosed Then RecDBRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_1st_DOK_AR")
         Return 0
     End Function
