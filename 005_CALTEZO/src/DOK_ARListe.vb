@@ -49,6 +49,7 @@ Public Class DOK_ARListe
         Exit Sub
 
 ErrorLoad_DOK_AR:
+        If LifeReader IsNot Nothing AndAlso Not LifeReader.IsClosed Then LifeReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_DOK_AR")
 
     End Sub
