@@ -59,6 +59,7 @@ Public Class DOK_GEWListe
         Exit Sub
 
 E_Handler:
+        If rsDOK_GEW IsNot Nothing AndAlso Not rsDOK_GEW.IsClosed Then rsDOK_GEW.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_DOK_GEW")
 
     End Sub
