@@ -189,6 +189,7 @@ L0:
 
         Return tDOK_GF
 L0:
+        If MyReader IsNot Nothing AndAlso Not MyReader.IsClosed Then MyReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_DOK_GF")
 
         Return Nothing
