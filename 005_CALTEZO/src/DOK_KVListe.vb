@@ -43,6 +43,7 @@ Public Class DOK_KVListe
         '
         ' Fehler - Behandlung
 L0:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_DOK_KV")
         '
     End Sub
