@@ -123,13 +123,13 @@ ErrorHandle:
         ' non-empty unit number. The result of Insert_DOK_TOP is not checked, so the link insert
         ' still returns True.
         Dim oMAENGEL As New MAENGEL
-        oMAENGEL = oMAENGEL.Read_MAENGEL(DMGmngid)
+        oMAENGEL = oMAENGEL.Read_MAENGEL(nDOK_MNG.DMGmngid)
         If Not oMAENGEL Is Nothing Then
             If Not oMAENGEL.MNGeinheitennr = "" Then
                 Dim oDocTop As New DOK_TOP
                 oDocTop.DTOprojektnr = oMAENGEL.MNGprojektnr
                 oDocTop.DTOeinheitennr = oMAENGEL.MNGeinheitennr
-                oDocTop.DTOstoreid = DMGstoreid
+                oDocTop.DTOstoreid = nDOK_MNG.DMGstoreid
                 oDocTop.Insert_DOK_TOP(oDocTop)
             End If
         End If
@@ -192,6 +192,7 @@ ErrorHandle:
         Return myRow
 
 ErrorHandle:
+        If objReader IsNot Nothing AndAlso Not objReader.IsClosed Then objReader.Close()
         MsgBox(Err.Number & " " & Err.Description, vbOKOnly + vbCritical, "Fehler in Read_DOK_MNG")
         Return Nothing
 
@@ -238,6 +239,7 @@ ErrorHandle:
         Return myRow
 
 ErrorHandle:
+        If objReader IsNot Nothing AndAlso Not objReader.IsClosed Then objReader.Close()
         MsgBox(Err.Number & " " & Err.Description, vbOKOnly + vbCritical, "Fehler in Read_DOK_MNG")
         Return Nothing
 
