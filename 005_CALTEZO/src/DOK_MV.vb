@@ -43,6 +43,11 @@ L0:
 
         m_DOK_MV = m_DOK_MV.Read_DOK_MV(mDOK_MV.DMVvertragsnr, mDOK_MV.DMVstoreid)
 
+        If m_DOK_MV Is Nothing Then
+            MsgBox("Satz wurde zwischenzeitlich von einem anderen Benutzer gelöscht", MsgBoxStyle.Critical, "Fehler in Update DOK_MV")
+            Return False
+        End If
+
         If syFunktionen.CheckAEDA(m_DOK_MV.mDMVaeda, mDOK_MV.DMVaeda) = False Then Return False
 
         If mDOK_MV.DMVloek <> "*" Then
