@@ -75,6 +75,7 @@ Public Class DOK_TOPListe
         Exit Sub
 
 err_:
+        If objReader IsNot Nothing AndAlso Not objReader.IsClosed Then objReader.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_DOK_TOP")
 
     End Sub
