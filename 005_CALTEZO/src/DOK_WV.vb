@@ -151,6 +151,7 @@ Err_Handler:
 Err_Handler:
         MsgBox(Err.Number & " " & Err.Description,
                MsgBoxStyle.Critical, "Fehler in Read_DOK_WV")
+        If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         Return Nothing
     End Function
 
