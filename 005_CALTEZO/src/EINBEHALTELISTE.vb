@@ -51,6 +51,7 @@ Public Class EINBEHALTEListe
 
 ERRORS:
                 MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_EINBEHALTE")
+        If rd IsNot Nothing AndAlso Not rd.IsClosed Then rd.Close()
 
 
     End Sub
