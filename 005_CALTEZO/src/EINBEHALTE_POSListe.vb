@@ -51,6 +51,7 @@ Public Class EINBEHALTE_POSListe
         Exit Sub
 
 Fehlerbehandlung:
+        If Not rs Is Nothing AndAlso Not rs.IsClosed Then rs.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_EINBEHALTE_POS")
     End Sub
 
