@@ -42,6 +42,7 @@ Public Class EMLlogListe
 
 Fehlerbehandlung:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_EMLlog")
+        If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
     End Sub
 
     Function Get_EMLlog(ByVal mEMLid As Long) As EMLlog
