@@ -209,7 +209,7 @@ Partial Public Class ER
                     End If
                 Else
                     gNeeu = Runden(MathRound(mER.ERzahlbetrag * wkurs, 2) - MathRound(tmpER.ERzahlbetrag * vorwkurs, 2))
-                    Vzahlbetrag = Runden(MathRound(mER.ERzahlbetrag + (mER.ERzahlbetrag * mER.ERustfikt) / 100 * wkurs, 2) - MathRound(tmpER.ERzahlbetrag + (tmpER.ERzahlbetrag * tmpER.ERustfikt) / 100 * vorwkurs, 2))
+                    Vzahlbetrag = Runden(MathRound((mER.ERzahlbetrag + (mER.ERzahlbetrag * mER.ERustfikt) / 100) * wkurs, 2) - MathRound((tmpER.ERzahlbetrag + (tmpER.ERzahlbetrag * tmpER.ERustfikt) / 100) * vorwkurs, 2))
 
                 End If
                 gNfreig = Vzahlbetrag - gNeeu
@@ -228,7 +228,7 @@ Partial Public Class ER
                         End If
                     Else
                         gNeeu = Runden(MathRound(mER.ERzahlbetrag * wkurs, 2))
-                        Vzahlbetrag = Runden(MathRound(mER.ERzahlbetrag + (mER.ERzahlbetrag * mER.ERustfikt) / 100 * wkurs, 2))
+                        Vzahlbetrag = Runden(MathRound((mER.ERzahlbetrag + (mER.ERzahlbetrag * mER.ERustfikt) / 100) * wkurs, 2))
                     End If
                 End If
                 If mER.Erbezahlt = 0 Then
@@ -244,7 +244,7 @@ Partial Public Class ER
                         End If
                     Else
                         gNeeu = Runden(MathRound(tmpER.ERzahlbetrag * wkurs, 2) * -1)
-                        Vzahlbetrag = Runden(MathRound(tmpER.ERzahlbetrag + (tmpER.ERzahlbetrag * tmpER.ERustfikt) / 100 * wkurs, 2) * -1)
+                        Vzahlbetrag = Runden(MathRound((tmpER.ERzahlbetrag + (tmpER.ERzahlbetrag * tmpER.ERustfikt) / 100) * wkurs, 2) * -1)
                     End If
                 End If
                 gNfreig = Vzahlbetrag - gNeeu
@@ -319,7 +319,7 @@ Partial Public Class ER
                     If mER.Erbezahlt = 0 Then
                         'Stornorechnung
                         If mER.ERrevCharge <> "J" Then
-                            If mER.ERnavs = 0 Then
+                            If tmpER.ERnavs = 0 Then
                                 tmp.WVza_netto = tmp.WVza_netto + Runden(MathRound(((tmpER.ERzahlbetrag / (100 + tmpER.ERustfikt)) * 100), 2) * -1)
                             Else
                                 tmp.WVza_netto = tmp.WVza_netto + Runden(MathRound(((tmpER.ERzahlbetrag - tmpER.ERust4)), 2) * -1)
