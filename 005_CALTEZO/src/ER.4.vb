@@ -225,10 +225,12 @@ Err_EXIT:
               & "ERfbDatum2 = " & gAZ & mER.ERfbDatum2 & gAZ & "  " _
               & "WHERE ERwvnr = " & mER.ERwvnr & " AND ERposnr = " & mER.ERposnr
             Dim cmd As OleDbCommand = New OleDbCommand(sql, gCnn)
-            ' A failing statement is not reported; the method returns True either way.
+            ' A failing statement is reported and the method returns False.
             Try
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
+                MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in Update ER_GF_only")
+                Return False
             End Try
 
 
