@@ -254,7 +254,7 @@ Partial Public Class ER
                                                       (100 + mER.ERustfikt) * 100), 2))
                         w.WVza_brutto = w.WVza_brutto + mER.ERzahlbetrag
                     Else
-                        w.WVza_netto = w.WVza_netto + mER.ERzahlbetrag - mER.ERnavs
+                        w.WVza_netto = w.WVza_netto + mER.ERzahlbetrag - mER.ERust4
                         w.WVza_brutto = w.WVza_brutto + mER.ERzahlbetrag
                     End If
                 Else
