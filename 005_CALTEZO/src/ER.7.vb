@@ -154,6 +154,7 @@ errExit:
         ' the error number and the description.
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER")
         ' On an error the caller gets Nothing, the same result as when no row matches.
+        If dtr IsNot Nothing AndAlso Not dtr.IsClosed Then dtr.Close()
         Read_ER = Nothing
 
     End Function
