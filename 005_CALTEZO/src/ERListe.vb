@@ -167,6 +167,7 @@ Public Class ERListe
 
 L0:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ER")
+        If Not dr Is Nothing Then dr.Close()
     End Sub
 
     Public Sub Load_ER_ListeEB(ByVal gSQLlimit As String, ByVal gSQLwhere As String)
@@ -319,6 +320,7 @@ L0:
 
 L0:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ER")
+        If Not dr Is Nothing Then dr.Close()
     End Sub
 #End Region
 
