@@ -78,6 +78,7 @@ Public Class ER_BUCHListe
 
         Exit Sub
 Loes:
+        If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ER_BUCH")
     End Sub
     Public Function Get_ER_BUCH(ByVal mERBwvnr As Long) As ER_BUCH
