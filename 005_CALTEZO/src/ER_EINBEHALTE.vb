@@ -273,6 +273,7 @@ PROC_ERR:
         Return mER_EINBEHALTE
 
 PROC_ERR:
+        If oDR IsNot Nothing Then oDR.Close()
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER_EINBEHALTE")
         Return Nothing
 
@@ -325,6 +326,7 @@ PROC_ERR:
         Return mER_EINBEHALTE
 
 PROC_ERR:
+        If oDR IsNot Nothing Then oDR.Close()
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER_EINBEHALTE_Skonto")
         Return Nothing
 
@@ -378,6 +380,7 @@ PROC_ERR:
         Return mER_EINBEHALTE
 
 PROC_ERR:
+        If oDR IsNot Nothing Then oDR.Close()
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ER_EINBEHALTE")
         Return Nothing
 
