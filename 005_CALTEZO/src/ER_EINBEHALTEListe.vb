@@ -20,7 +20,7 @@ Public Class ER_EINBEHALTEListe
 
         Dim cER_EINBEHALTE As ER_EINBEHALTE
         Dim cmd As OleDb.OleDbCommand
-        Dim rst As OleDb.OleDbDataReader
+        Dim rst As OleDb.OleDbDataReader = Nothing
 
         Dim gSQLString As String = "SELECT " & gSQLlimit & " * FROM ER_EINBEHALTE " & gSQLwhere
         cmd = New OleDb.OleDbCommand(gSQLString, GCON.syKonstanten.gCnn)
@@ -58,6 +58,7 @@ Public Class ER_EINBEHALTEListe
 
         Exit Sub
 errLoadER_EINBEHALTE:
+        If Not rst Is Nothing AndAlso Not rst.IsClosed Then rst.Close()
 
         MsgBox(CStr(Err.Number & " " & Err.Description), MsgBoxStyle.Critical, "Fehler in Load_ER_EINBEHALTE")
 
