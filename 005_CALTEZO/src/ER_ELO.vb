@@ -406,9 +406,9 @@ L0:
         If mER_ELO.ELOwvnr = 0 And mER_ELO.ELOposnr = 0 And mER_ELO.ELOstatus = "1" Then mER_ELO.ELOstatus = "0"
         ' ELOid appears in both SET and WHERE and is bound to the same value both times, so this
         ' method cannot change a record's key; it rewrites the key with itself. ELOkurzbezeichnung
-        ' is not in the SET list, so its stored value is left as it is.
+        ' is in the SET list and is written from the object.
         sql = "UPDATE ER_ELO set " &
-            "ELOid = ?, ELOdatum = ?, ELOablage = ?, ELObarcode = ?, " &
+            "ELOid = ?, ELOkurzbezeichnung = ?, ELOdatum = ?, ELOablage = ?, ELObarcode = ?, " &
             "ELOredat = ?, ELOrenr = ?, ELOnetto = ?, ELOwcd = ?, ELOfällig = ?, " &
             "ELOkommentar = ?, ELObenutzer = ?, ELOfirma = ?, ELOprojektnr = ?, " &
             "ELOadnr = ?, ELOsube = ?, ELOwvnr = ?, ELOposnr = ?, ELOstatus = ?, " &
@@ -422,6 +422,7 @@ L0:
         ' are only labels. Adding or moving a column means moving its parameter to the same
         ' position.
         Update.Parameters.AddWithValue("@ELOid", If(mER_ELO.ELOid, ""))
+        Update.Parameters.AddWithValue("@ELOkurzbezeichnung", If(mER_ELO.ELOkurzbezeichnung, ""))
         ' Date properties have no null state; an unset one holds Date.MinValue and is sent as
         ' that.
         Update.Parameters.AddWithValue("@ELOdatum", mER_ELO.ELOdatum)
@@ -633,6 +634,7 @@ L0:
 ' That is the same result as a missing id, so callers cannot tell the two apart from the return
 ' value.
 L0:
+        If SelECMDRead IsNot Nothing AndAlso Not SelECMDRead.IsClosed Then SelECMDRead.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_ER_ELO")
 
     End Function
@@ -725,6 +727,7 @@ L0:
 ' As in Read_ER_ELO, an error shows a message and the function returns Nothing, the same result as
 ' when no record matches.
 L0:
+        If SelECMDRead IsNot Nothing AndAlso Not SelECMDRead.IsClosed Then SelECMDRead.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_ER_ELO")
 
     End Function
