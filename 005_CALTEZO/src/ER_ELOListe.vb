@@ -20,7 +20,7 @@ Public Class ER_ELOListe
     Public Sub Load_ER_ELO_Liste(ByVal gSQLlimit As String, ByVal gSQLwhere As String)
         Dim _ER_ELO As ER_ELO
         Dim rstLst As OleDb.OleDbCommand
-        Dim rstREDA As OleDb.OleDbDataReader
+        Dim rstREDA As OleDb.OleDbDataReader = Nothing
         Dim strSQL As String
         Dim z As Long
 
@@ -98,6 +98,7 @@ Public Class ER_ELOListe
 Fehler_ER_ELO:
         ' Errors are shown here and not passed to the caller.
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ER_ELO")
+        If Not rstREDA Is Nothing AndAlso Not rstREDA.IsClosed Then rstREDA.Close()
     End Sub
 
     ''' <summary>
