@@ -84,6 +84,7 @@ Public Class ER_VERRListe
 
 Load_ER_VERR_Liste_Error:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_ER_VERR")
+        If rRec IsNot Nothing AndAlso Not rRec.IsClosed Then rRec.Close()
 
     End Sub
 
