@@ -504,6 +504,8 @@ Public Class Einheiten_Summen
         ' plus the whole actual revenue xxErlös.
         xxErlösLiq += xxErlös
 
+        If xxNWges = 0 Then xxNWges = xxGBges
+
         If Not NettoProjekt Then
             If xxErlösSoll <> 0 Then
                 K = TopListe.Count_TOPS
@@ -934,10 +936,6 @@ Public Class Einheiten_Summen
             End If
         End If
         If NettoProjekt Then xxUstProz = 0
-
-        ' This runs after the shares were computed, so a zero xxNWges was used there
-        ' unchanged.
-        If xxNWges = 0 Then xxNWges = xxGBges
 
         ' Projects whose type code is "N" keep area and revenue figures, but every cost figure
         ' is cleared after the queries have run.
