@@ -183,6 +183,7 @@ Public Class FIBUListe
 
         Exit Sub
 ErrorHandler:
+        If greader IsNot Nothing AndAlso Not greader.IsClosed Then greader.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_FIBU")
     End Sub
 
