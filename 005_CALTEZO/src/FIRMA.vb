@@ -196,8 +196,8 @@ errHandler:
 
         Dim ziel As New FIRMA
 
-        ' The XML path reads gPath & "\PelvetorMain.xml" on every call. It copies values without
-        ' DBNull checks and returns the first row whose FIRRid matches.
+        ' The XML path reads gPath & "\PelvetorMain.xml" on every call. It copies values through
+        ' CheckDBNull and returns the first row whose FIRRid matches.
         If gMainDbType = "XML" Then
             Dim ds As New DataSet
             ds.ReadXml(gPath & "\PelvetorMain.xml")
@@ -208,22 +208,22 @@ errHandler:
                 drow = ds.Tables("FIRMA").Rows(i - 1)
                 If nFIRRid = drow("FIRRid") Then
                     ziel.FIRRid = drow("FIRRid")
-                    ziel.FIRname1 = drow("FIRname1")
-                    ziel.FIRname2 = drow("FIRname2")
-                    ziel.FIRland = drow("FIRland")
-                    ziel.FIRplz = drow("FIRplz")
-                    ziel.FIRort = drow("FIRort")
-                    ziel.FIRuidnr = drow("FIRuidnr")
-                    ziel.FIRdir_db = drow("FIRdir_db")
-                    ziel.FIRdir_dokvl = drow("FIRdir_dokvl")
-                    ziel.FIRdir_dokabl = drow("FIRdir_dokabl")
-                    ziel.FIRloek = drow("FIRloek")
-                    ziel.FIRaeda = drow("FIRaeda")
-                    ziel.FIRaeuser = drow("FIRaeuser")
-                    ziel.FIRerda = drow("FIRerda")
-                    ziel.FIReruser = drow("FIReruser")
-                    ziel.FIRsql = drow("FIRsql")
-                    ziel.FIRsqlsvr = drow("FIRsqlsvr")
+                    ziel.FIRname1 = CheckDBNull(drow("FIRname1"), enumObjectType.StrType)
+                    ziel.FIRname2 = CheckDBNull(drow("FIRname2"), enumObjectType.StrType)
+                    ziel.FIRland = CheckDBNull(drow("FIRland"), enumObjectType.StrType)
+                    ziel.FIRplz = CheckDBNull(drow("FIRplz"), enumObjectType.StrType)
+                    ziel.FIRort = CheckDBNull(drow("FIRort"), enumObjectType.StrType)
+                    ziel.FIRuidnr = CheckDBNull(drow("FIRuidnr"), enumObjectType.StrType)
+                    ziel.FIRdir_db = CheckDBNull(drow("FIRdir_db"), enumObjectType.StrType)
+                    ziel.FIRdir_dokvl = CheckDBNull(drow("FIRdir_dokvl"), enumObjectType.StrType)
+                    ziel.FIRdir_dokabl = CheckDBNull(drow("FIRdir_dokabl"), enumObjectType.StrType)
+                    ziel.FIRloek = CheckDBNull(drow("FIRloek"), enumObjectType.StrType)
+                    ziel.FIRaeda = CheckDBNull(drow("FIRaeda"), enumObjectType.trDate)
+                    ziel.FIRaeuser = CheckDBNull(drow("FIRaeuser"), enumObjectType.StrType)
+                    ziel.FIRerda = CheckDBNull(drow("FIRerda"), enumObjectType.trDate)
+                    ziel.FIReruser = CheckDBNull(drow("FIReruser"), enumObjectType.StrType)
+                    ziel.FIRsql = CheckDBNull(drow("FIRsql"), enumObjectType.StrType)
+                    ziel.FIRsqlsvr = CheckDBNull(drow("FIRsqlsvr"), enumObjectType.StrType)
                     Exit For
                 End If
             Next
