@@ -46,6 +46,7 @@ Public Class FIRMAListe
 
 		Exit Sub
 L0:
+        If Not DR Is Nothing AndAlso Not DR.IsClosed Then DR.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_FIRMA")
     End Sub
     Public Function Get_FIRMA(ByVal mFIRRid As Int64) As FIRMA
