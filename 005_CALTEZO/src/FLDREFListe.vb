@@ -52,6 +52,7 @@ Public Class FLDREFListe
         '-----------------------------------------------------------------------
         ' die Fehlerbehandlung
 PROC_ERR:
+        If Not myReader Is Nothing Then myReader.Close()
 
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_FLDREF")
         Exit Sub
