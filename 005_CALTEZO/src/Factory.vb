@@ -40,7 +40,7 @@ Public Class Einheiten_Summen_2
 			End If
 			myReader.Close()
 		Catch ex As Exception
-			xxTops = 0
+			xxFLges = 0
 		End Try
 
 		'Summe Baukosten netto 
