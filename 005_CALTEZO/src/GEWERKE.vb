@@ -1179,7 +1179,7 @@ errohandle:
 
         Dim xUpdate As String
         xUpdate = "UPDATE GEWERKE set " & "GEWfstdate = " & gAZ & mGEWERKE.GEWfstdate & gAZ & ", " &
-            "GEWfstproz = " & gAZ & mGEWERKE.GEWfstproz & gAZ &
+            "GEWfstproz = " & gAZ & StrFld(mGEWERKE.GEWfstproz) & gAZ &
             " WHERE GEWprojektnr = " & mGEWERKE.GEWprojektnr & " AND GEWbaulos = ?" &
             " AND GEWgewgruppe = ?" &
             " AND GEWgewgruppeU = ?" &
@@ -1878,7 +1878,7 @@ errohandle:
         Exit Function
 errohandle:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_GEWbezeichnung")
-        Return False
+        Return Nothing
     End Function
 
 
