@@ -142,6 +142,7 @@ Public Class GEWERKEListe
         Exit Sub
 
 L0:
+        If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_GEWERKE")
     End Sub
 
