@@ -47,6 +47,7 @@ Public Class GEWERK_VORLAGEListe
 
     Exit Sub
 ErrorHandler:
+    If lReader IsNot Nothing AndAlso Not lReader.IsClosed Then lReader.Close()
     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GEWERK_VORLAGE")
   End Sub
 
