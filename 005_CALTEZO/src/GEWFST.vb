@@ -252,6 +252,7 @@ ErrorHandler:
 
 ErrorHandler:
         ' Fehlerbehandlung
+        If mDataReader IsNot Nothing AndAlso Not mDataReader.IsClosed Then mDataReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_GEWFST")
         Read_GEWFST = Nothing
 
@@ -297,6 +298,7 @@ ErrorHandler:
 
 ErrorHandler:
         ' Fehlerbehandlung
+        If mDataReader IsNot Nothing AndAlso Not mDataReader.IsClosed Then mDataReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_GEWFST_Datum")
         ' Nothing becomes 0 for a Decimal, the same value returned when no rate exists.
         Read_GEWFST_Datum = Nothing
