@@ -65,6 +65,7 @@ Loesch_Fehler:
         Dim rGewHst As New GEWHST()
         On Error GoTo Upd_Fehler
 
+        rGewHst = rGewHst.Read_GEWHST(mGEWHST.GWHid)
         Replace_Az(mGEWHST)
         mSql = "UPDATE GEWHST set " & _
                        "GWHid = ?, " & _
@@ -95,6 +96,9 @@ Loesch_Fehler:
             Return False
         End If
 
+        ' korrektur in kostenstelle: alter Satz zurück, neuer Satz dazu
+        If rGewHst IsNot Nothing Then Korr_KS(rGewHst, -1D)
+        Korr_KS(mGEWHST, 1D)
 
         Return True
 Upd_Fehler:
@@ -225,6 +229,30 @@ Read_Err:
             Runden = MathRound(nWert * 20, 0) / 20
         End If
     End Function
+    Private Sub Korr_KS(ByVal pGEWHST As GEWHST, ByVal nFaktor As Decimal)
+        ' korrigiert die Kostenstellen der Gewerke um nFaktor * Betrag
+        Dim rGEW As GEWERKE
+        rGEW = New GEWERKE()
+        rGEW = rGEW.Read_GEWERKE(pGEWHST.GWHprojektnr, pGEWHST.GWHbaulos, pGEWHST.GWHgewgruppe, pGEWHST.GWHgewerknr)
+        If rGEW IsNot Nothing Then
+            rGEW.GEWks_netto = rGEW.GEWks_netto + nFaktor * pGEWHST.GWHbetrag
+            rGEW.GEWks_ust = Runden(rGEW.GEWks_netto * rGEW.GEWustproz / 100)
+            rGEW.GEWks_brutto = rGEW.GEWks_netto + rGEW.GEWks_ust
+            rGEW.Update_GEWERKE_KS(rGEW)
+            rGEW.Update_GEWERKE_PRA(rGEW)
+        End If
+        If pGEWHST.GWHgewgruppe2 <> "" Then
+            rGEW = New GEWERKE()
+            rGEW = rGEW.Read_GEWERKE(pGEWHST.GWHprojektnr, pGEWHST.GWHbaulos, pGEWHST.GWHgewgruppe2, pGEWHST.GWHgewerknr2)
+            If rGEW IsNot Nothing Then
+                rGEW.GEWks_netto = rGEW.GEWks_netto - nFaktor * pGEWHST.GWHbetrag
+                rGEW.GEWks_ust = Runden(rGEW.GEWks_netto * rGEW.GEWustproz / 100)
+                rGEW.GEWks_brutto = rGEW.GEWks_netto + rGEW.GEWks_ust
+                rGEW.Update_GEWERKE_KS(rGEW)
+                rGEW.Update_GEWERKE_PRA(rGEW)
+            End If
+        End If
+    End Sub
 
     Public Property GWHid() As Long
         Get
