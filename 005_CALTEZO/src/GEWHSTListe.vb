@@ -59,6 +59,7 @@ Public Class GEWHSTListe
         Exit Sub
 
 L0:
+        If Not mDR Is Nothing Then mDR.Close()
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_GEWHST")
 
     End Sub
