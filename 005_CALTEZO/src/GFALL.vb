@@ -839,6 +839,7 @@ ErrorInsert:
 
 ErrorRead:
 
+        If rdrGFALL IsNot Nothing AndAlso Not rdrGFALL.IsClosed Then rdrGFALL.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_GFALL")
 
         Return Nothing
@@ -883,8 +884,9 @@ ErrorRead:
         rdrGFALL.Close()
         Exit Function
 ErrorGet:
+        If rdrGFALL IsNot Nothing AndAlso Not rdrGFALL.IsClosed Then rdrGFALL.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_GFbezeichnung")
-        Return False
+        Return Nothing
 
     End Function
 End Class
