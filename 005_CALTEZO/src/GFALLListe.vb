@@ -248,6 +248,7 @@ Public Class GFALLListe
         Exit Sub
 
 L1:
+        If daReader IsNot Nothing AndAlso Not daReader.IsClosed Then daReader.Close()
         MsgBox(Err().Number & " " & Err().Description, vbCritical, "Fehler in Load_GFALL")
 
     End Sub
@@ -462,6 +463,7 @@ L1:
 
         Exit Sub
 L1:
+        If daReader IsNot Nothing AndAlso Not daReader.IsClosed Then daReader.Close()
         MsgBox(Err().Number & " " & Err().Description, vbCritical, "Fehler in Load_GFALL_Liste_MNG")
     End Sub
 
@@ -674,6 +676,7 @@ L1:
         Exit Sub
 
 L1:
+        If daReader IsNot Nothing AndAlso Not daReader.IsClosed Then daReader.Close()
         MsgBox(Err().Number & " " & Err().Description, vbCritical, "Fehler in Load_GFALL_Liste_MVK")
     End Sub
     Public Function Get_GFALL(mGFgfnummer As Long) As GFALL
@@ -756,6 +759,7 @@ L1:
 
         Exit Sub
 L0:
+        If daReader IsNot Nothing AndAlso Not daReader.IsClosed Then daReader.Close()
         MsgBox(Err().Number & " " & Err().Description, vbCritical, "Fehler in Load_GFALL_Liste_PUR")
     End Sub
 
