@@ -41,6 +41,7 @@ Public Class GFALL_AKTListe
     idr.Close()
     Exit Sub
 Err_Load_GFALL_AKT_Liste:
+    If Not idr Is Nothing AndAlso Not idr.IsClosed Then idr.Close()
     Dim Msg As String
     Msg = CStr(Err.Number) & " " & Err.Description
     MsgBox(Msg, MsgBoxStyle.Critical, "Fehler in Load_GFALL_AKT")
