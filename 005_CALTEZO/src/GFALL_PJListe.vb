@@ -30,6 +30,7 @@ Public Class GFALL_PJListe
 Err_Load_GFALL_PJ_Liste:
     Dim Msg As String
     Msg = CStr(Err.Number) & " " & Err.Description
+    If Not idr Is Nothing AndAlso Not idr.IsClosed Then idr.Close()
     MsgBox(Msg, MsgBoxStyle.Critical, "Fehler in Load_GFALL_PJ")
   End Sub
   Public Function Get_GFALL_PJ(ByVal mGFPgfnummer As Long) As GFALL_PJ
