@@ -45,6 +45,7 @@ Public Class GFALL_VORLAGEListe
 		Exit Sub
 
 ErrorHandler:
+		If Not gDataReader Is Nothing AndAlso Not gDataReader.IsClosed Then gDataReader.Close()
 		MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_VORLAGE")
 	End Sub
 
