@@ -38,6 +38,7 @@ Public Class GFALL_VORLAGE_AKTListe
         Exit Sub
 
 fehlerhaft:
+        If Not myReader Is Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_VORLAGE_AKT")
     End Sub
 
