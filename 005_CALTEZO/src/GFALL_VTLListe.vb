@@ -124,6 +124,7 @@ LoopEnd:
 
         Exit Sub
 Err_Load:
+        If Not readerDB Is Nothing Then readerDB.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_VTL_Liste")
 
     End Sub
@@ -199,6 +200,7 @@ Err_Load:
 
         Exit Sub
 Err_Load:
+        If Not readerDB Is Nothing Then readerDB.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_VTL_Liste_OL")
 
     End Sub
@@ -249,6 +251,7 @@ Err_Load:
 
         Exit Sub
 Err_Load:
+        If Not readerDB Is Nothing Then readerDB.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_VTL_kurz")
 
     End Sub
