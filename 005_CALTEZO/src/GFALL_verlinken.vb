@@ -574,6 +574,9 @@ Abarbeiten:
                     code_BO = New CODE_POS
                     code_BO = code_BO.Lade_CODE_POS("VORLAGEN", "RE5")
                 End If
+                If code_BO Is Nothing Then
+                    code_BO = New CODE_POS
+                End If
                 If prj_BO.PJdokRE5.Length > 0 Then
                     code_BO.CTPtxt1 = prj_BO.PJdokRE5
                 End If
@@ -586,6 +589,9 @@ Abarbeiten:
                 If code_BO Is Nothing Then
                     code_BO = New CODE_POS
                     code_BO = code_BO.Lade_CODE_POS("VORLAGEN", "RE6")
+                End If
+                If code_BO Is Nothing Then
+                    code_BO = New CODE_POS
                 End If
                 If prj_BO.PJdokRE6.Length > 0 Then
                     code_BO.CTPtxt1 = prj_BO.PJdokRE6
@@ -608,7 +614,7 @@ Abarbeiten:
                 ' Any other type is itself the key in the VORLAGEN table. CTPtxt2 supplies the
                 ' title text, and the entry is stored as DZ.
                 code_BO = code_BO.Lade_CODE_POS("VORLAGEN", nDOKTYP)
-                nBez = code_BO.CTPtxt2 & " " & CStr(nREFNBR1)
+                If Not code_BO Is Nothing Then nBez = code_BO.CTPtxt2 & " " & CStr(nREFNBR1)
                 nDOKTYP = "DZ"
                 nREFNBR1 = 0
                 nREFNBR2 = 0
@@ -621,8 +627,8 @@ Abarbeiten:
         End If
 
         nBez = Left(nBez, 100)
-        ' A lookup without an empty fallback (ZAs, TR, TRE, SR) leaves code_BO Nothing when
-        ' neither table has the entry.
+        ' A lookup without an empty fallback (ZAs and the general VORLAGEN case) leaves code_BO
+        ' Nothing when neither table has the entry.
         If (code_BO Is Nothing) Then
             MessageBox.Show("Vorlagedokument für » " & nBez & " « nicht gefunden !", "Codetabelle VORLAGEN", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -863,7 +869,7 @@ Abarbeiten:
                 nDOKTYP = "SR"
             Case Else 'Codetabelle VORLAGEN
                 code_BO = code_BO.Lade_CODE_POS("VORLAGEN", nDOKTYP)
-                nBez = code_BO.CTPtxt2
+                If Not code_BO Is Nothing Then nBez = code_BO.CTPtxt2
                 nDOKTYP = "DZ"
         End Select
         If code_BO Is Nothing Then
