@@ -443,8 +443,9 @@ ErrorHandler:
         lDataReader.Close()
         Exit Function
 ErrorHandler:
+        If lDataReader IsNot Nothing AndAlso Not lDataReader.IsClosed Then lDataReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_GRPbezeichnung")
-        Return False
+        Return ""
     End Function
 
     ''' <summary>
@@ -470,8 +471,9 @@ ErrorHandler:
         lDataReader.Close()
         Exit Function
 ErrorHandler:
+        If lDataReader IsNot Nothing AndAlso Not lDataReader.IsClosed Then lDataReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_GRPgruppe")
-        Return False
+        Return ""
     End Function
 
 End Class
