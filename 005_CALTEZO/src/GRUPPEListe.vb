@@ -61,6 +61,7 @@ Public Class GRUPPEListe
 
 ' The list keeps any groups read before the error.
 Fehler:
+        If Not dc Is Nothing AndAlso Not dc.IsClosed Then dc.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GRUPPE")
     End Sub
 
