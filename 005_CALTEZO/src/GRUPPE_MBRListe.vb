@@ -105,6 +105,7 @@ Public Class GRUPPE_MBRListe
             gReader.Close()
             Exit Sub
         Catch ex As Exception
+            If gReader IsNot Nothing Then gReader.Close()
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in Load_GRUPPE_MBR")
 
         End Try
@@ -200,6 +201,7 @@ Public Class GRUPPE_MBRListe
         gReader.Close()
         Exit Sub
 L0:
+        If gReader IsNot Nothing Then gReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GRUPPE_MBR")
 
     End Sub
