@@ -128,17 +128,17 @@ L0:     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler
         ' Replace evtl. vorhandener Anführungszeichen mit Hochkommas
         Replace_Az(mKAMP)
 
-        ' There are 18 placeholders matched by position to the 18 parameters below. Changing the
+        ' There are 19 placeholders matched by position to the 19 parameters below. Changing the
         ' column list means changing both in the same order.
         cmdstring = "INSERT INTO KAMP " &
                     "(KPkid, KPbezeichnung, KPbemerkungen, KPprojektnr, KPgattung, " &
                     "KPmedium, KPrubrik, KPformat, KPtel, KPmail, " &
-                    "KPdatvon, KPdatbis, KPaktiv, KPinout, " &
+                    "KPkennwort, KPdatvon, KPdatbis, KPaktiv, KPinout, " &
                     "KPaeda, KPaeuser, KPerda, KPeruser) " &
                     "VALUES (" &
                     "?, ?, ?, ?, ?, " &
                     "?, ?, ?, ?, ?, " &
-                    "?, ?, ?, ?, " &
+                    "?, ?, ?, ?, ?, " &
                     "?, ?, ?, ?)"
 
         cmd = New OleDbCommand(cmdstring, gCnn)
@@ -152,6 +152,7 @@ L0:     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler
         cmd.Parameters.AddWithValue("@KPformat", If(mKAMP.KPformat, ""))
         cmd.Parameters.AddWithValue("@KPtel", If(mKAMP.KPtel, ""))
         cmd.Parameters.AddWithValue("@KPmail", If(mKAMP.KPmail, ""))
+        cmd.Parameters.AddWithValue("@KPkennwort", If(mKAMP.KPkennwort, ""))
         cmd.Parameters.AddWithValue("@KPdatvon", CStr(CDate(mKAMP.KPdatvon)))
         cmd.Parameters.AddWithValue("@KPdatbis", CStr(CDate(mKAMP.KPdatbis)))
         cmd.Parameters.AddWithValue("@KPaktiv", mKAMP.KPaktiv)
@@ -217,6 +218,7 @@ L0:     If DupKeyError(Err.Description) Then
 L0:
         ' The method also returns Nothing after an error, so callers cannot tell a missing row
         ' from a failed read.
+        If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(Str(Err.Number) + " " + Err.Description, MsgBoxStyle.Critical, "Fehler in Read_KAMP")
         Return Nothing
     End Function
@@ -253,6 +255,7 @@ L0:
             KAMP.KPdatvon = CheckDBNull(reader("KPdatvon"), enumObjectType.DateType)
             KAMP.KPdatbis = CheckDBNull(reader("KPdatbis"), enumObjectType.DateType)
             KAMP.KPaktiv = CheckDBNull(reader("KPaktiv"), enumObjectType.BoolType)
+            KAMP.KPinout = CheckDBNull(reader("KPinout"), enumObjectType.StrType)
             KAMP.KPaeda = CheckDBNull(reader("KPaeda"), enumObjectType.DateType)
             KAMP.KPaeuser = CheckDBNull(reader("KPaeuser"), enumObjectType.StrType)
             KAMP.KPerda = CheckDBNull(reader("KPerda"), enumObjectType.DateType)
@@ -263,6 +266,7 @@ L0:
         reader.Close()
         Return KAMP
 L0:
+        If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(Str(Err.Number) + " " + Err.Description, MsgBoxStyle.Critical, "Fehler in Read_KAMP_mail")
         Return Nothing
     End Function
@@ -499,6 +503,7 @@ L0:
         reader.Close()
         Return ""
 L0:
+        If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(Str(Err.Number) + " " + Err.Description, MsgBoxStyle.Critical, "Fehler in Get_KPbezeichnung")
         Return ""
     End Function
