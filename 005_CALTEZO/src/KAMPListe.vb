@@ -20,7 +20,7 @@ Public Class KAMPListe
 
 
         Dim mCommand As OleDb.OleDbCommand
-        Dim mReader As OleDb.OleDbDataReader
+        Dim mReader As OleDb.OleDbDataReader = Nothing
         Dim i As Long
 
         lstKAMP.Clear()
@@ -76,6 +76,10 @@ Public Class KAMPListe
             mReader.Close()
         Catch ex As Exception
             MsgBox(ex.ToString(), MsgBoxStyle.Critical, "Fehler in Load_KAMP")
+        Finally
+            If mReader IsNot Nothing AndAlso Not mReader.IsClosed Then
+                mReader.Close()
+            End If
         End Try
 
 
