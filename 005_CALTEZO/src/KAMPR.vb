@@ -291,7 +291,7 @@ Err_Update_KAMPR_GF:
         Dim rKAMPR As New KAMPR 'KAMPR-Datensatz
         Dim mySqlStr As String  'SQL-String
         Dim OLECmd As OleDbCommand  'OLE-Command für den Datenzugriff
-        Dim dbReader As OleDbDataReader 'Datareader 
+        Dim dbReader As OleDbDataReader = Nothing 'Datareader 
 
         mySqlStr = "SELECT * FROM KAMPR " & _
                     "WHERE KPRkid = " & nKPRkid & " AND KPRid = " & nKPRid
@@ -340,6 +340,7 @@ Exit_Read_KAMPR:
         Return rKAMPR
 
 Err_Read_KAMPR:
+        If dbReader IsNot Nothing AndAlso Not dbReader.IsClosed Then dbReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_KAMPR")
 
     End Function
