@@ -83,6 +83,7 @@ Public Class KAMPRListe
 
         Exit Sub
 Err_Load_KAMPR:
+        If Not gDBreader Is Nothing AndAlso Not gDBreader.IsClosed Then gDBreader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KAMPR")
 
     End Sub
