@@ -136,6 +136,7 @@ Public Class KONTOAZListe
         Return
 
 errlist:
+        If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then myOleDbDataReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KONTOAZ")
 
     End Sub
@@ -203,6 +204,7 @@ errlist:
 
 
         Catch ex As Exception
+            If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then myOleDbDataReader.Close()
             A_BO.PelvetorLog(gSQL & vbCrLf & ex.ToString, "NOTIFY")
             Try
                 MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in Load_KONTOAZ")
@@ -252,6 +254,7 @@ errlist:
         Return
 
 errlist:
+        If myOleDbDataReader IsNot Nothing AndAlso Not myOleDbDataReader.IsClosed Then myOleDbDataReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KONTOAZ")
 
     End Sub
