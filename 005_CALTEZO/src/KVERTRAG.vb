@@ -799,6 +799,7 @@ err_KVERTRAGInsert:
         Exit Function
 err_KVERTRAGRead:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_KVERTRAG")
+        If dr IsNot Nothing Then dr.Close()
         Read_KVERTRAG = Nothing
     End Function
     ''' <summary>
@@ -867,7 +868,7 @@ err_KVERTRAGRead:
         Exit Function
 err_ProjektFilter:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Sum_KVERTRAG")
-        dr.Close()
+        If dr IsNot Nothing Then dr.Close()
         Sum_KVERTRAG = 0
     End Function
 
@@ -1405,13 +1406,14 @@ err_ProjektFilter:
             GetF_Käufer = CheckDBNull(dr.Item("ADSUBE1"), enumObjectType.TypeString)
             If Len(CheckDBNull(dr.Item("ADSUBE2"), enumObjectType.TypeString)) > 0 Then GetF_Käufer = GetF_Käufer & vbCrLf _
                 & CheckDBNull(dr.Item("ADSUBE2"), enumObjectType.TypeString)
-            Exit Function
+            Exit Do
         Loop
         dr.Close()
         Exit Function
 err_GetF_Käufer:
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in GetF_Käufer")
-        GetF_Käufer = False
+        If dr IsNot Nothing Then dr.Close()
+        GetF_Käufer = Nothing
         Exit Function
     End Function
 
