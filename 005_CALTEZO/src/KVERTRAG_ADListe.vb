@@ -39,6 +39,7 @@ Public Class KVERTRAG_ADListe
         Exit Sub
 
 Fehler:
+        If Not reader Is Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_AD")
     End Sub
 
