@@ -76,6 +76,7 @@ Public Class KVERTRAG_BGListe
 
         Exit Sub
 Fehler:
+        If KVERTRAG_BGRead IsNot Nothing AndAlso Not KVERTRAG_BGRead.IsClosed Then KVERTRAG_BGRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_BG")
     End Sub
 
