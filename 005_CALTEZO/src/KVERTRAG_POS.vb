@@ -234,7 +234,7 @@ Error_Update_KVERTRAG_POS:
                     gAZ & StrFld(nKVERTRAG_POS.KVPpreis) & gAZ & ", " & _
                     gAZ & nKVERTRAG_POS.KVPmrechnungsnr & gAZ & ", " & _
                     "" & nKVERTRAG_POS.KVPaufZA & ", " & _
-                    gAZ & nKVERTRAG_POS.KVPeinbehalt & gAZ & ", " & _
+                    gAZ & StrFld(nKVERTRAG_POS.KVPeinbehalt) & gAZ & ", " & _
                     gAZ & nKVERTRAG_POS.KVPmmxls & gAZ & ", " & _
                     gAZ & nKVERTRAG_POS.KVPjahr & gAZ & ", " & _
                     gAZ & nKVERTRAG_POS.KVPthz & gAZ & ", " & _
