@@ -67,6 +67,7 @@ Public Class KVERTRAG_POSListe
         gSQLReader.Close()
         Exit Sub
 Err_:
+        If Not gSQLReader Is Nothing AndAlso Not gSQLReader.IsClosed Then gSQLReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_POS")
     End Sub
 
@@ -115,6 +116,7 @@ Err_:
         gSQLReader.Close()
         Exit Sub
 Err_:
+        If Not gSQLReader Is Nothing AndAlso Not gSQLReader.IsClosed Then gSQLReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_POS")
     End Sub
 
@@ -174,6 +176,7 @@ Err_:
         gSQLReader.Close()
         Exit Sub
 Err_:
+        If Not gSQLReader Is Nothing AndAlso Not gSQLReader.IsClosed Then gSQLReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_POS")
     End Sub
 
