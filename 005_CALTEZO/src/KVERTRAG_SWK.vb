@@ -278,7 +278,7 @@ Err_Insert:
             leseKVERTRAG_SWK.KSKstoreid = CheckDBNull(dbread.Item("KSKstoreid"), enumObjectType.TypeLong)
             leseKVERTRAG_SWK.KSKgfnummer = CheckDBNull(dbread.Item("KSKgfnummer"), enumObjectType.TypeLong)
             leseKVERTRAG_SWK.KSKgfnrpos = CheckDBNull(dbread.Item("KSKgfnrpos"), enumObjectType.TypeLong)
-            leseKVERTRAG_SWK.KSKkzth = CheckDBNull(dbread.Item("KSKkzth"), enumObjectType.TypeLong)
+            leseKVERTRAG_SWK.KSKkzth = CheckDBNull(dbread.Item("KSKkzth"), enumObjectType.TypeString)
             leseKVERTRAG_SWK.KSKaeda = CheckDBNull(dbread.Item("KSKaeda"), enumObjectType.TypeDate)
             leseKVERTRAG_SWK.KSKaeuser = CheckDBNull(dbread.Item("KSKaeuser"), enumObjectType.TypeString)
             leseKVERTRAG_SWK.KSKerda = CheckDBNull(dbread.Item("KSKerda"), enumObjectType.TypeDate)
@@ -291,6 +291,7 @@ Err_Insert:
         Return leseKVERTRAG_SWK
 
 Err_Read_KVERTRAG_SWK:
+        If dbread IsNot Nothing AndAlso Not dbread.IsClosed Then dbread.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_KVERTRAG_SWK")
         ' After an error this also returns Nothing, once the message box has been shown. To a
         ' caller, a missing record and a failed read look the same.
