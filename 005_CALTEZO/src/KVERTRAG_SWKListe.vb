@@ -27,7 +27,7 @@ Public Class KVERTRAG_SWKListe
             tmpKVERTRAG_SWK.KSKgfnummer = GCON.syFunktionen.CheckDBNull(rsds("KSKgfnummer"), GCON.syKonstanten.enumObjectType.tInteger)
             tmpKVERTRAG_SWK.KSKgfnrpos = GCON.syFunktionen.CheckDBNull(rsds("KSKgfnrpos"), GCON.syKonstanten.enumObjectType.tInteger)
             tmpKVERTRAG_SWK.KSKstoreid = GCON.syFunktionen.CheckDBNull(rsds("KSKstoreid"), GCON.syKonstanten.enumObjectType.tInteger)
-            tmpKVERTRAG_SWK.KSKkzth = GCON.syFunktionen.CheckDBNull(rsds("KSKkzth"), GCON.syKonstanten.enumObjectType.tInteger)
+            tmpKVERTRAG_SWK.KSKkzth = GCON.syFunktionen.CheckDBNull(rsds("KSKkzth"), GCON.syKonstanten.enumObjectType.tString)
             tmpKVERTRAG_SWK.KSKaeda = GCON.syFunktionen.CheckDBNull(rsds("KSKaeda"), GCON.syKonstanten.enumObjectType.tDate)
             tmpKVERTRAG_SWK.KSKaeuser = GCON.syFunktionen.CheckDBNull(rsds("KSKaeuser"), GCON.syKonstanten.enumObjectType.tString)
             tmpKVERTRAG_SWK.KSKerda = GCON.syFunktionen.CheckDBNull(rsds("KSKerda"), GCON.syKonstanten.enumObjectType.tDate)
@@ -37,6 +37,7 @@ Public Class KVERTRAG_SWKListe
         rsds.Close()
         Exit Sub
 Err_Form:
+        If rsds IsNot Nothing AndAlso Not rsds.IsClosed Then rsds.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_SWK")
         Exit Sub
     End Sub
