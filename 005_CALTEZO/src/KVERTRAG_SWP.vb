@@ -262,6 +262,7 @@ L0:
 L0:
         MsgBox(Err().Number & " " & Err().Description _
                , MsgBoxStyle.Critical, "Fehler in Read_KVERTRAG_SWP")
+        If Dr IsNot Nothing AndAlso Not Dr.IsClosed Then Dr.Close()
         Return Nothing
         '</EhFooter>
     End Function
