@@ -62,6 +62,7 @@ Public Class KVERTRAG_SWPListe
 
         Exit Sub
 err_:
+        If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description,
             MsgBoxStyle.Critical,
             "Fehler in Load_KVERTRAG_SWP")
@@ -108,6 +109,7 @@ err_:
 
         Exit Sub
 err_:
+        If r IsNot Nothing AndAlso Not r.IsClosed Then r.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical,
             "Fehler in Load_KVERTRAG_SWP")
     End Sub
