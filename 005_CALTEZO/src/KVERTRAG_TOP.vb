@@ -222,6 +222,7 @@ Fehler:
         Return nKVERTRAG_TOP
 
 Fehler:
+        If nSQLReader IsNot Nothing AndAlso Not nSQLReader.IsClosed Then nSQLReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_KVERTRAG_TOP")
         Return Nothing
     End Function
@@ -275,6 +276,7 @@ Fehler:
         Return nKVERTRAG_TOP
 
 Fehler:
+        If nSQLReader IsNot Nothing AndAlso Not nSQLReader.IsClosed Then nSQLReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_KVERTRAG_TOP")
         Return Nothing
     End Function
