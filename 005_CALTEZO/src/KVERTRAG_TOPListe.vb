@@ -78,6 +78,7 @@ Public Class KVERTRAG_TOPListe
         Exit Sub
 
 ErrExit: 
+        If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_KVERTRAG_TOP")
 
     End Sub
