@@ -546,6 +546,7 @@ Public Class Kaufvertrag_aufbereitet
             kaEmail2 = ab.aaEmail
             kaEmail2PEC = ab.aaEmailPEC
             kaHomepage2 = rAD.ADinternet
+            ReDim aAnschrift(3)
             i = 1
 
             If rAD.ADstrasse <> "" Then
@@ -602,7 +603,7 @@ Public Class Kaufvertrag_aufbereitet
             End If
             If kaQuelle = "" Then kaQuelle = LadeCodebezeichnung("ADRESSHERKUNFT", rAD.ADquelle, "A")
         End If
-        If kaKonto = "" Then
+        If kaKonto = "IBAN: " Then
             kaBank = Trim(rAD.ADbank)
             If rAD.ADbankbic <> "" Then
                 kaBank = Trim(rAD.ADbank) & "(BIC: " & rAD.ADbankbic & ")"
@@ -1214,7 +1215,11 @@ Public Class Kaufvertrag_aufbereitet
                 anredeZeile = "An"
             End If
             If kaAnrede1w <> kaAnrede2w And Trim(kaAnrede2w) <> "" Then
-                anredeZeile = anredeZeile & " und " & kaAnrede2w
+                If anredeZeile = "" Then
+                    anredeZeile = Trim(kaAnrede2w)
+                Else
+                    anredeZeile = anredeZeile & " und " & kaAnrede2w
+                End If
             End If
 
             If Programmoptionen.PARVK6.x2 = "F" Then anredeZeile = "Familie"
