@@ -27,6 +27,12 @@ Public Class MAENGEL
         ' neither the counter nor any table is touched.
         If mMAENGEL.MNGid = 0 Then Exit Function
 
+        mySQL = "DELETE FROM MAENGEL WHERE MNGid = " & mMAENGEL.MNGid
+        myCmd = New OleDb.OleDbCommand(mySQL, gCnn)
+        ' The defect row is deleted first. If that fails, nothing linked is removed and the caller
+        ' gets False. The results of the deletes that follow are not checked.
+        If Not syFunktionen.OleCommand(myCmd, "MAENGEL") Then Return False
+
         ' **** Pos nur löschen wenn auto++ *************************************************************************
         If PARMNG.x2 <> "J" Then
             ' The number counter is only stepped back when the deleted defect holds the most
@@ -40,12 +46,6 @@ Public Class MAENGEL
                 End If
             End If
         End If
-
-        mySQL = "DELETE FROM MAENGEL WHERE MNGid = " & mMAENGEL.MNGid
-        myCmd = New OleDb.OleDbCommand(mySQL, gCnn)
-        ' The defect row is deleted first. If that fails, nothing linked is removed and the caller
-        ' gets False. The results of the deletes that follow are not checked.
-        If Not syFunktionen.OleCommand(myCmd, "MAENGEL") Then Return False
 
         ' Rows in MAENGEL_AD are linked through MNAid, which holds the defect id.
         mySQL = "DELETE FROM MAENGEL_AD WHERE MNAid = " & mMAENGEL.MNGid
@@ -484,14 +484,15 @@ Err_Insert_MAENGEL:
                 "MAENGEL.MNGadnr = ADRESSE5.ADadnr " &
                 "WHERE MNGid = " & nMNGid
         Else
-            ' In this branch the GEWbaulos test is in WHERE. A defect with no matching trade still
-            ' comes back, because GEWbaulos is null for it. A defect whose only matching trades
-            ' have a non-empty GEWbaulos yields no row, and the function returns Nothing.
+            ' In this branch the GEWbaulos test filters the trades in a subquery before the join.
+            ' The defect row is therefore always returned, and GEWbezeichnung stays empty when no
+            ' trade with an empty or null GEWbaulos matches.
             mySQL = "SELECT " & gSQLlimit & " MAENGEL.*,  GEWERKE.GEWbezeichnung,  " &
                 "PROJEKT.PJname, PROJEKT.PJkurzzeichen , PROJEKT.PJbereich, PROJEKT.PJland,  " &
                 "ADRESSE.ADsube as AD1sube, ADRESSE2.ADsube as AD2sube, " &
                 "ADRESSE3.ADsube as AD3sube, ADRESSE4.ADsube as AD4sube, ADRESSE5.ADsube as AD5sube   FROM " &
-                "((((((MAENGEL LEFT JOIN ADRESSE ON MAENGEL.MNGadnrWV = ADRESSE.ADadnr) LEFT JOIN GEWERKE on " &
+                "((((((MAENGEL LEFT JOIN ADRESSE ON MAENGEL.MNGadnrWV = ADRESSE.ADadnr) LEFT JOIN " &
+                "(SELECT * FROM GEWERKE WHERE GEWbaulos='' or GEWbaulos is null) AS GEWERKE on " &
                 "MAENGEL.MNGprojektnr = GEWERKE.GEWprojektnr and MAENGEL.MNGgewgruppe = GEWERKE.GEWgewgruppe and " &
                 "MAENGEL.MNGgewerknr = GEWERKE.GEWgewerknr) LEFT JOIN PROJEKT on " &
                 "MAENGEL.MNGprojektnr = PROJEKT.PJprojektnr) LEFT JOIN ADRESSE as ADRESSE2 on " &
@@ -499,8 +500,7 @@ Err_Insert_MAENGEL:
                 "MAENGEL.MNGadnr2EH = ADRESSE3.ADadnr) LEFT JOIN ADRESSE as ADRESSE4 on " &
                 "MAENGEL.MNGadnrERL = ADRESSE4.ADadnr) LEFT JOIN ADRESSE as ADRESSE5 on " &
                 "MAENGEL.MNGadnr = ADRESSE5.ADadnr " &
-                "WHERE MNGid = " & nMNGid &
-                " AND (GEWERKE.GEWbaulos='' or GEWERKE.GEWbaulos is null)"
+                "WHERE MNGid = " & nMNGid
         End If
 
         myCmd = New OleDb.OleDbCommand(mySQL, gCnn)
@@ -612,6 +612,7 @@ Err_Insert_MAENGEL:
         Return myMAENGEL
 
 Err_Read_MAENGEL:
+        If Not myRead Is Nothing AndAlso Not myRead.IsClosed Then myRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_MAENGEL")
         Return Nothing
     End Function
