@@ -144,6 +144,7 @@ Public Class MAENGELListe
         MArs.Close()
         Exit Sub
 L0:
+        If Not MArs Is Nothing AndAlso Not MArs.IsClosed Then MArs.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MAENGEL")
     End Sub
 
