@@ -153,9 +153,9 @@ Err_Insert_ER_LIEF:
 Err_Insert_Update_ER_LIEF:
         ' A duplicate key here means a row for this ERLprojektnr and ERLadnr already exists, so
         ' the same values are written with Update_ER_LIEF. The message and the True result follow
-        ' the call in every case.
+        ' only a successful update.
         If DupKeyError(Err.Description) = True Then
-            Call Update_ER_LIEF(mER_LIEF)
+            If Update_ER_LIEF(mER_LIEF) = False Then Return False
             MsgBox("Konditionssatz wurde gespeichert", MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "Lieferantenkonditionen speichern")
             Return True
         End If
@@ -289,6 +289,7 @@ Public Class ER_LIEFListe
 Exit_Load_ER_LIEF_Liste:
         Exit Sub
 Err_Load_ER_LIEF_Liste:
+        If mOleReader IsNot Nothing Then mOleReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ER_LIEF")
         GoTo Exit_Load_ER_LIEF_Liste
     End Sub
@@ -487,6 +488,7 @@ Public Class GFALL_MGListe
 Exit_Load_GFALL_MG_Liste:
         Exit Sub
 Err_Load_GFALL_MG_Liste:
+        If mOleReader IsNot Nothing Then mOleReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_MG")
         GoTo Exit_Load_GFALL_MG_Liste
     End Sub
@@ -546,6 +548,7 @@ Public Class AD_INTListe
 Exit_Load_AD_INT_Liste:
         Exit Sub
 Err_Load_AD_INT_Liste:
+        If mOleReader IsNot Nothing Then mOleReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_AD_INT")
         GoTo Exit_Load_AD_INT_Liste
     End Sub
