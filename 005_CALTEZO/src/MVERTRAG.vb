@@ -205,6 +205,7 @@ Err_Delete_MVERTRAG:
             mMVERTRAG.MVKnetto2 = CheckDBNull(mySumVertrag("SumNetto2"), enumObjectType.IntType)
             mMVERTRAG.MVKbrutto2 = CheckDBNull(mySumVertrag("SumBrutto2"), enumObjectType.IntType)
         End If
+        mySumVertrag.Close()
 
         ' Numbers and dates are written into the text between gAZ delimiters, while every text
         ' column is a ? placeholder filled below. MVKaeda and MVKaeuser get Now and gWinUser.
@@ -493,6 +494,7 @@ Err_Update_MVERTRAG_TOPS:
             mMVERTRAG.MVKnetto2 = CheckDBNull(mySumVertrag("SumNetto2"), enumObjectType.IntType)
             mMVERTRAG.MVKbrutto2 = CheckDBNull(mySumVertrag("SumBrutto2"), enumObjectType.IntType)
         End If
+        mySumVertrag.Close()
 
         ' jetzt die INSERT-Sequenz
 
