@@ -139,6 +139,7 @@ Public Class MVERTRAGListe
 
 L0:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG")
+        If Not rst Is Nothing Then rst.Close()
     End Sub
 
     Public Function Get_MVERTRAG(mMVKvertragsnr As Long) As MVERTRAG
