@@ -20,7 +20,7 @@ Public Class MVERTRAG_ADListe
         On Error GoTo Err_LoadList
         Dim mMVERTRAG_AD As MVERTRAG_AD
         Dim command As OleDb.OleDbCommand
-        Dim reader As OleDb.OleDbDataReader
+        Dim reader As OleDb.OleDbDataReader = Nothing
         Dim sSql = "SELECT " & gSQLlimit & " MVERTRAG_AD.*, ADRESSE.ADsube as AD1sube " &
                     " FROM MVERTRAG_AD LEFT JOIN ADRESSE ON " &
                     "MVERTRAG_AD.MVAadnr = ADRESSE.ADadnr " & gSQLwhere
@@ -39,6 +39,7 @@ Public Class MVERTRAG_ADListe
         reader.Close()
         Exit Sub
 Err_LoadList:
+        If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, vbOKOnly + vbCritical +
             vbApplicationModal + vbDefaultButton1, "Fehler in Load_MVERTRAG_AD")
     End Sub
