@@ -180,6 +180,7 @@ ErrLabel:
         Return MVERTRAG_BK
 
 ErrLabel:
+        If gRead IsNot Nothing Then gRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_MVERTRAG_BK")
         Return Nothing
 
@@ -379,6 +380,7 @@ Public Class MVERTRAG_BKListe
         Exit Sub
 
 ErrLabel:
+        If gRead IsNot Nothing Then gRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_BK")
 
     End Sub
