@@ -208,6 +208,7 @@ L0:
         Return ret
 
 L0:
+        If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_MVERTRAG_IDX")
         Return Nothing
     End Function
@@ -252,6 +253,7 @@ L0:
         Return ret
 
 L0:
+        If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_MVERTRAG_IDX")
         Return Nothing
     End Function
