@@ -50,6 +50,7 @@ Public Class MVERTRAG_IDXListe
         Exit Sub
 
 Error_Handler:
+        If MVERTRAG_IDXReader IsNot Nothing Then MVERTRAG_IDXReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_IDX")
 
     End Sub
