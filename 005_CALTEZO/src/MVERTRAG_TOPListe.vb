@@ -71,6 +71,7 @@ Public Class MVERTRAG_TOPListe
     reader.Close() 'Datenbank
     Exit Sub
 Fehler:
+    If reader IsNot Nothing Then reader.Close() 'Datenbank
     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_TOP")
   End Sub
 
