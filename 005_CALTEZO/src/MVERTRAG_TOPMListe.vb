@@ -42,6 +42,7 @@ Public Class MVERTRAG_TOPMListe
         drSQL.Close()
         Exit Sub
 Error_Handler:
+        If Not drSQL Is Nothing AndAlso Not drSQL.IsClosed Then drSQL.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_TOPM")
     End Sub
 
