@@ -378,6 +378,7 @@ ReadExit:
         Return MVERTRAG_VS
 
 xError:
+        If sdr IsNot Nothing AndAlso Not sdr.IsClosed Then sdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_MVERTRAG_VS")
         Return Nothing
     End Function
