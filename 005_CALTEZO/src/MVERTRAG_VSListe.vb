@@ -89,6 +89,7 @@ Public Class MVERTRAG_VSListe
 
         Exit Sub
 Fehler:
+        If Not lmdr Is Nothing AndAlso Not lmdr.IsClosed Then lmdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_VS")
     End Sub
 
@@ -123,6 +124,7 @@ Fehler:
 
         Exit Sub
 Fehler:
+        If Not lmdr Is Nothing AndAlso Not lmdr.IsClosed Then lmdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_VS")
     End Sub
 
@@ -153,7 +155,7 @@ Fehler:
 
 
             auItem.MVVvertragsnr = CheckDBNull(lmdr.Item("MVKvertragsnr"), enumObjectType.VTLng)
-            auItem.MVVbruttoG = CheckDBNull(lmdr.Item("offen"), enumObjectType.VTLng)
+            auItem.MVVbruttoG = CheckDBNull(lmdr.Item("offen"), enumObjectType.VTCur)
 
 
             lstMVERTRAG_VS.Add(Liste_ID, auItem)
@@ -162,6 +164,7 @@ Fehler:
 
         Exit Sub
 Fehler:
+        If Not lmdr Is Nothing AndAlso Not lmdr.IsClosed Then lmdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_VS")
     End Sub
 
@@ -231,6 +234,7 @@ Fehler:
 
         Exit Sub
 Fehler:
+        If Not lmdr Is Nothing AndAlso Not lmdr.IsClosed Then lmdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_VS_Liste_Kontoauszug")
     End Sub
 
