@@ -72,6 +72,7 @@ Public Class MVERTRAG_VSTListe
         Exit Sub
 
 L0:
+		If Not myReader Is Nothing Then myReader.Close()
 		MsgBox( Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_VST")
     End Sub
     Public Sub Load_MVERTRAG_VST_Liste_Jahr(ByVal nMVK As MVERTRAG, ByVal nJahr As Long)
@@ -118,6 +119,7 @@ L0:
         Exit Sub
 
 L0:
+		If Not myReader Is Nothing Then myReader.Close()
 		MsgBox( Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_VST")
     End Sub
     Public Function Get_MVERTRAG_VST(ByVal mMVSvertragsnr As Long) As MVERTRAG_VST
