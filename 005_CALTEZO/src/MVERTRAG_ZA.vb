@@ -164,6 +164,7 @@ ErrTrap:
         Return mcMVERTRAG_ZA
 
 ErrTrap:
+        If Not rdr Is Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_MVERTRAG_ZA")
         Return Nothing
 
