@@ -51,6 +51,7 @@ Public Class MVERTRAG_ZAListe
         Exit Sub
 
 ErrTrap:
+        If Rdr IsNot Nothing AndAlso Not Rdr.IsClosed Then Rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_MVERTRAG_ZA")
 
     End Sub
