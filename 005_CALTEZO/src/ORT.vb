@@ -157,6 +157,6 @@ syErr:
         Return syFunction
 syErr:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetF_ORTort")
-        Return False
+        Return ""
     End Function
 End Class
