@@ -8,6 +8,7 @@ Partial Public Class PROJEKT
         Dim xPROJEKT As New CALTEZO.PROJEKT
         Dim tmSQL As String
         Dim tmCommand As OleDbCommand
+        Dim tmTrans As OleDbTransaction = Nothing
 
         On Error GoTo Err_Renamed
 
@@ -150,8 +151,10 @@ Partial Public Class PROJEKT
                 ", PJlogo = " & gAZ & mPROJEKT.PJlogo & gAZ &
                 ", PJdb1vj = " & gAZ & StrFld(mPROJEKT.PJdb1vj) & gAZ &
                 "  WHERE PJprojektnr = " & CStr(mPROJEKT.PJprojektnr)
+        tmTrans = gCnn.BeginTransaction()
         tmCommand = New OleDb.OleDbCommand(tmSQL, gCnn)
-        If OleCommand(tmCommand, "PROJEKT") = False Then Exit Function
+        tmCommand.Transaction = tmTrans
+        If OleCommand(tmCommand, "PROJEKT") = False Then tmTrans.Rollback() : Exit Function
 
         tmSQL = "UPDATE PROJEKT set PJfinanzierung = " & gAZ & mPROJEKT.PJfinanzierung & gAZ &
                 ", PJgarantie = " & gAZ & CStr(mPROJEKT.PJgarantie) & gAZ &
@@ -237,11 +240,14 @@ Partial Public Class PROJEKT
                 "  WHERE PJprojektnr = " & CStr(mPROJEKT.PJprojektnr)
 
         tmCommand = New OleDb.OleDbCommand(tmSQL, gCnn)
-        If OleCommand(tmCommand, "PROJEKT") = False Then Exit Function
+        tmCommand.Transaction = tmTrans
+        If OleCommand(tmCommand, "PROJEKT") = False Then tmTrans.Rollback() : Exit Function
 
+        tmTrans.Commit()
         Return True
 
 Err_Renamed:
+        If tmTrans IsNot Nothing Then tmTrans.Rollback()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update PROJEKT")
         Return False
 
