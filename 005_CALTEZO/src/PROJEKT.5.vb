@@ -298,6 +298,9 @@ Partial Public Class PROJEKT
         Read_PROJEKT = objPROJEKT
         Exit Function
 Fehler:
+        If oReader IsNot Nothing Then
+            oReader.Close()
+        End If
         ' The message shows the error number and description in a critical box titled with this
         ' function's name. The box is modal, so the caller waits until the user closes it.
         MsgBox(Err.Number & " " & Err.Description, _
