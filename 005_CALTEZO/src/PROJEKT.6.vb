@@ -282,6 +282,7 @@ bye:
         ' The error is shown and not rethrown. Because the return value is never assigned on this
         ' path, the caller gets Nothing, just as when no project matches. The caption names
         ' Read_PROJEKT, not this function.
+        If aDr IsNot Nothing AndAlso Not aDr.IsClosed Then aDr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Fehler in Read_PROJEKT")
     End Function
 End Class
