@@ -818,7 +818,7 @@ Partial Public Class PROJEKT
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJname")
-        GetF_PJname = False
+        GetF_PJname = ""
     End Function
 
     ''' <summary>
@@ -857,7 +857,7 @@ err_141:
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJname")
-        GetF_PJname4Docs = False
+        GetF_PJname4Docs = ""
     End Function
 
     ''' <summary>
@@ -911,7 +911,7 @@ err_141:
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJkurzzeichen")
-        GetF_PJkurzzeichen = False
+        GetF_PJkurzzeichen = ""
     End Function
 
 
@@ -949,7 +949,7 @@ err_141:
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJfotodir")
-        GetF_PJfotodir = False
+        GetF_PJfotodir = ""
     End Function
 
     ''' <summary>
@@ -1044,8 +1044,6 @@ err_141:
     ''' </summary>
     Public Shared Function GetF_PJprojektart(ByVal nPJprojektnr As Long) As String
 
-        Dim lngLeer As Long
-
         If nPJprojektnr = 0 Then Return ""
         On Error GoTo err_141
 
@@ -1068,12 +1066,12 @@ err_141:
 
         'kein Eintrag gefunden
         drProj.Close()
-        GetF_PJprojektart = lngLeer
+        GetF_PJprojektart = ""
         Exit Function
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJprojektart")
-        GetF_PJprojektart = False
+        GetF_PJprojektart = ""
 
     End Function
 
@@ -1082,8 +1080,6 @@ err_141:
     ''' query.
     ''' </summary>
     Public Shared Function GetF_PJbereich(ByVal nPJprojektnr As Long) As String
-
-        Dim lngLeer As Long
 
         If nPJprojektnr = 0 Then Return ""
 
@@ -1108,12 +1104,12 @@ err_141:
 
         'kein Eintrag gefunden
         drProj.Close()
-        GetF_PJbereich = lngLeer
+        GetF_PJbereich = ""
         Exit Function
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJbereich")
-        GetF_PJbereich = False
+        GetF_PJbereich = ""
     End Function
 
 
@@ -1149,7 +1145,7 @@ err_141:
 
 err_141:
         MsgBox("" & Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_PJlagen")
-        GetF_PJlagen = False
+        GetF_PJlagen = ""
     End Function
 
 
