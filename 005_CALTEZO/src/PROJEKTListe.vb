@@ -64,8 +64,8 @@ Public Class PROJEKTListe
                                     "AD4.ADsube as AD4sube, " &
                                     "AD5.ADsube as AD5sube, " &
                                     "AD6.ADsube as AD6sube, " &
-                                    "(SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G')) as EHges , " &
-                                    " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G') and TOPehstatus='4') as EHverk, " &
+                                    "(SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G', 'RH')) as EHges , " &
+                                    " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G', 'RH') and TOPehstatus='4') as EHverk, " &
                                     " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('AP','CP','EP','AU','DO','DU','MO','MM','MU')) as APges, " &
                                     " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('AP','CP','EP','AU','DO','DU','MO','MM','MU') and TOPehstatus='4') as APverk " &
                                     " FROM ((((((( PROJEKT INNER JOIN PROJEKT_USR ON PROJEKT.PJprojektnr = PROJEKT_USR.PJUprojektnr) " &
@@ -87,8 +87,8 @@ Public Class PROJEKTListe
                                     "AD4.ADsube as AD4sube, " &
                                     "AD5.ADsube as AD5sube, " &
                                     "AD6.ADsube as AD6sube, " &
-                                   "(SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G')) as EHges, " &
-                                    " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G') and TOPehstatus='4') as EHverk, " &
+                                   "(SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G', 'RH')) as EHges, " &
+                                    " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('W','D','E','FW','B','G', 'RH') and TOPehstatus='4') as EHverk, " &
                                     " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('AP','CP','EP','AU','DO','DU','MO','MM','MU')) as APges, " &
                                     " (SELECT COUNT(*) from TOPS where TOPprojektnr = PROJEKT.PJprojektnr and TOPeinheitenart in('AP','CP','EP','AU','DO','DU','MO','MM','MU') and TOPehstatus='4') as APverk " &
                       " FROM ((((((( PROJEKT INNER JOIN PROJEKT_USR ON PROJEKT.PJprojektnr = PROJEKT_USR.PJUprojektnr) " &
@@ -416,6 +416,7 @@ Public Class PROJEKTListe
         Exit Sub
 
 Err_:
+        If rs IsNot Nothing Then rs.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKT")
     End Sub
 
