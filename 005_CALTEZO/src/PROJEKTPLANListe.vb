@@ -41,6 +41,7 @@ Public Class PROJEKTPLANListe
         myReader.Close()
         Exit Sub
 Err_Handler:
+        If Not myReader Is Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKTPLAN")
     End Sub
 
