@@ -110,4 +110,21 @@ Public Class ImportTests
         Assert.Single(Directory.GetFiles(Path.Combine(xEin, "Processed"), "rechnung.xml.Duplikat_*"))
         xPC.Close()
     End Sub
+
+    <Fact>
+    Public Sub Ordner_Processed_wird_angelegt()
+        Dim xKenn = New Random().Next(10000, 99999).ToString()
+        Dim xExe = Programmlauf.Ordner()
+        File.WriteAllText(Path.Combine(xExe, "Pelvetor-ELO-Import.ini"), "<Pelvetor><Pelvetor-DB>localhost|" & Programmlauf.Datenbank & "</Pelvetor-DB></Pelvetor>")
+        Dim xEin = Path.Combine(xExe, "Eingang")
+        Directory.CreateDirectory(xEin)
+        Xml(Path.Combine(xEin, "neu.xml"), Obj("E" & xKenn, "20261205", "S_BARCODE", "4715", "S_INCOMING_INV_NO", "R-500"))
+
+        Programmlauf.Starten(xExe, "BrasaRa.exe", Path.Combine(xEin, "neu.xml"))
+
+        ' Without a Processed folder the file stayed and was imported again on every run.
+        Assert.Equal("R-500", New ER_ELO().Read_ER_ELO("E" & xKenn).ELOrenr)
+        Assert.True(File.Exists(Path.Combine(xEin, "Processed", "neu.xml")))
+        Assert.False(File.Exists(Path.Combine(xEin, "neu.xml")))
+    End Sub
 End Class
