@@ -34,6 +34,16 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Adresse_des_zweiten_Kaeufers_einer_Einheit_wird_nicht_geloescht()
+        Dim xAD = NeueAdresse("Zweitkaeufer")
+        Dim xPJ = NeuesProjekt()
+        NeueEinheit(xPJ, "Z1")
+        Ausfuehren("UPDATE TOPS SET TOPvkadnr2 = " & xAD.ADadnr & " WHERE TOPprojektnr = " & xPJ.PJprojektnr)
+        Assert.False(A_BO.Adresse_löschen(xAD.ADadnr))
+        Assert.NotEqual("*", Wert("SELECT ADloek FROM ADRESSE WHERE ADadnr = ?", xAD.ADadnr))
+    End Sub
+
+    <Fact>
     Public Sub Projektsicherheit_zeigt_nur_zugeordnete_Projekte()
         Dim xErlaubt = NeuesProjekt("Erlaubt")
         Dim xFremd = NeuesProjekt("Fremd")
