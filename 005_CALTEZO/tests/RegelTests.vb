@@ -44,6 +44,16 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Firmenanschrift_ohne_Anredecode_der_Firma_wird_aufbereitet()
+        Dim xFirma = NeueAdresse("Baufirma")
+        Dim xAD = NeueAdresse("Huber", "Karl")
+        Ausfuehren("UPDATE ADRESSE SET ADanrede = '99' WHERE ADadnr = " & xFirma.ADadnr)
+        Ausfuehren("UPDATE ADRESSE SET ADfadnr = " & xFirma.ADadnr & " WHERE ADadnr = " & xAD.ADadnr)
+        Dim xText As New Adresse_aufbereitet(xAD.ADadnr, "F")
+        Assert.StartsWith("Baufirma" & vbLf, xText.aaAnschrift)
+    End Sub
+
+    <Fact>
     Public Sub Projektsicherheit_zeigt_nur_zugeordnete_Projekte()
         Dim xErlaubt = NeuesProjekt("Erlaubt")
         Dim xFremd = NeuesProjekt("Fremd")
