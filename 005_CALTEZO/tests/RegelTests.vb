@@ -199,6 +199,15 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Kaufvertrag_Status_IR_bleibt_beim_wiederholten_Aktualisieren()
+        Dim xKV = NeuerKaufvertrag(120000)
+        Ausfuehren("UPDATE KVERTRAG_POS SET KVPirechnungsnr = 1 WHERE KVPvertragsnr = " & xKV.KVKvertragsnr)
+        A_BO.KVERTRAG_UpdateStatus(xKV.KVKvertragsnr)
+        A_BO.KVERTRAG_UpdateStatus(xKV.KVKvertragsnr)
+        Assert.Equal(2L, CLng(Wert("SELECT KVKstatusIR FROM KVERTRAG WHERE KVKvertragsnr = ?", xKV.KVKvertragsnr)))
+    End Sub
+
+    <Fact>
     Public Sub Geschaeftsfall_kopieren_ohne_Datei_wird_zurueckgenommen()
         Dim xGF = NeuerGeschäftsfall(0, "Datei fehlt")
         Dim xST = NeueDatei(xGF.GFgfnummer, "weg")
