@@ -408,6 +408,26 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Benutzer_eigener_veralteter_Stand_ueberschreibt_keine_Aenderung()
+        Dim xName = "U" & A_BO.GetNewRecordID("USR")
+        NeuerBenutzer(xName, "geheim")
+        Dim xAlt = gWinUser
+        Try
+            gWinUser = xName
+            Assert.True(A_BO.InitAppUser())
+            Threading.Thread.Sleep(1100)
+            Dim xAdmin = New BENUTZER().Read_BENUTZER(xName, True)
+            xAdmin.USRname = "Neu"
+            Assert.True(xAdmin.Update_BENUTZER(xAdmin))
+            A_BO.gUSR.USRname = "Alt"
+            Assert.False(A_BO.gUSR.Update_BENUTZER(A_BO.gUSR))
+            Assert.Equal("Neu", Wert("SELECT USRname FROM BENUTZER WHERE USRbenutzer = ?", xName))
+        Finally
+            gWinUser = xAlt
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Codes_Parameter_Nummern()
         Code("TESTCODE", "7", "Sieben", "Zwei", "Drei", "Vier", 7.5D)
         Assert.Equal("Sieben", A_BO.LadeCodebezeichnung("TESTCODE", "7"))
