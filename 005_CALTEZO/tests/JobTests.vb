@@ -428,6 +428,14 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Benutzer_ohne_Mailadresse_liefert_leere_Adresse()
+        Dim xName = "U" & A_BO.GetNewRecordID("USR")
+        NeuerBenutzer(xName, "geheim")
+        Ausfuehren("UPDATE BENUTZER SET USRemail = NULL WHERE USRbenutzer = '" & xName & "'")
+        Assert.Equal("", BENUTZER.GetF_USRemail(xName))
+    End Sub
+
+    <Fact>
     Public Sub Codes_Parameter_Nummern()
         Code("TESTCODE", "7", "Sieben", "Zwei", "Drei", "Vier", 7.5D)
         Assert.Equal("Sieben", A_BO.LadeCodebezeichnung("TESTCODE", "7"))
