@@ -35,7 +35,7 @@ Partial Public Class ER
             ' With reverse charge the payment is the net amount, and tax at the implied rate is
             ' added on top.
             netto = Runden(MathRound(mER.ERzahlbetrag * wkurs, 2))
-            brutto = Runden(MathRound(mER.ERzahlbetrag + mER.ERzahlbetrag * mER.ERustfikt / 100 * wkurs, 2))
+            brutto = Runden(MathRound((mER.ERzahlbetrag + mER.ERzahlbetrag * mER.ERustfikt / 100) * wkurs, 2))
         End If
         ' Tax is taken as the difference so that net plus tax always equals the booked gross after
         ' rounding.
