@@ -242,6 +242,30 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Eingangsrechnung_Reverse_Charge_rechnet_die_ganze_Zahlung_in_den_Kurs_um()
+        Dim xWV = NeuerWerkvertrag(NeuesProjekt(), NeueAdresse("Subunternehmer"), 5000)
+        Dim xER = NeueEingangsrechnung(xWV, 1200)
+        Dim xWCD As New WCODE
+        xWCD.WCDwcode = "USD"
+        xWCD.WCDdatum = Today.AddDays(-1)
+        xWCD.WCDwkurs = 0.8D
+        xWCD.WCDwkurs1 = 1.25D
+        Assert.True(xWCD.Insert_WCODE(xWCD))
+        Try
+            Assert.True(A_BO.InitWährungsKurse())
+            xER = xER.Read_ER(xWV.WVwvnr, xER.ERposnr)
+            xER.ERwcode = "USD"
+            xER.ERrevCharge = "J"
+            xER.ERzahlbetrag = 1000
+            Assert.True(xER.Update_ER(xER))
+        Finally
+            Ausfuehren("DELETE FROM WCODE WHERE WCDwcode = 'USD'")
+        End Try
+        ' (1000 net + 20 % tax) * 1.25
+        Assert.Equal(1500D, New GEWERKE().Read_GEWERKE(xWV.WVprojektnr, xWV.WVbaulos, xWV.WVgewgruppe, xWV.WVgewerknr).GEWza_brutto)
+    End Sub
+
+    <Fact>
     Public Sub Liquiditaet_Meilenstein_nach_dem_letzten_Quartal_landet_im_letzten()
         ' Plan of 4 quarters; completion lies in the 5th.
         Dim xPJ = LiquiditätsProjekt(4, 13)
