@@ -266,6 +266,24 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Eingangsrechnung_mit_NAVS_zaehlt_beim_Werkvertrag_netto_ohne_Steuer()
+        Dim xAlt = Programmoptionen.PARKM1.x6
+        Parameterwert("KM1", "CTPtxt6", "1")
+        Try
+            Dim xWV = NeuerWerkvertrag(NeuesProjekt(), NeueAdresse("Installateur"), 5000)
+            Dim xER = New ER().Read_ER(xWV.WVwvnr, NeueEingangsrechnung(xWV, 1200).ERposnr)
+            xER.ERposnr = A_BO.ER_GetPosnr(xWV.WVwvnr)
+            xER.ERnavs = 50
+            xER.ERzahlbetrag = 1200
+            Assert.True(xER.Insert_ER(xER))
+            ' 1200 paid less 200 tax
+            Assert.Equal(1000D, New WVERTRAG().Read_WVERTRAG(xWV.WVwvnr).WVza_netto)
+        Finally
+            Parameterwert("KM1", "CTPtxt6", If(xAlt, ""))
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Liquiditaet_Meilenstein_nach_dem_letzten_Quartal_landet_im_letzten()
         ' Plan of 4 quarters; completion lies in the 5th.
         Dim xPJ = LiquiditätsProjekt(4, 13)
