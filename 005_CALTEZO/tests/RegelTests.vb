@@ -284,6 +284,18 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Eingangsrechnung_ELO_Kurzbezeichnung_wird_geaendert()
+        Dim xELO As New ER_ELO
+        xELO.ELOid = "KURZ-" & A_BO.GetNewRecordID("ELO")
+        xELO.ELOkurzbezeichnung = "Alt"
+        Assert.True(xELO.Insert_ER_ELO(xELO))
+        xELO = xELO.Read_ER_ELO(xELO.ELOid)
+        xELO.ELOkurzbezeichnung = "Neu"
+        Assert.True(xELO.Update_ER_ELO(xELO))
+        Assert.Equal("Neu", New ER_ELO().Read_ER_ELO(xELO.ELOid).ELOkurzbezeichnung)
+    End Sub
+
+    <Fact>
     Public Sub Liquiditaet_Meilenstein_nach_dem_letzten_Quartal_landet_im_letzten()
         ' Plan of 4 quarters; completion lies in the 5th.
         Dim xPJ = LiquiditätsProjekt(4, 13)
