@@ -166,6 +166,16 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Einbehalt_mit_Dezimalkomma_wird_beim_Anlegen_der_Kaufvertragsposition_geschrieben()
+        Dim xP As New KVERTRAG_POS
+        xP.KVPvertragsnr = A_BO.GetNewRecordID("KV")
+        xP.KVPposnr = 1
+        xP.KVPeinbehalt = 1234.5D
+        Assert.True(xP.Insert_KVERTRAG_POS(xP))
+        Assert.Equal(1234.5D, New KVERTRAG_POS().Read_KVERTRAG_POS(xP.KVPvertragsnr, 1).KVPeinbehalt)
+    End Sub
+
+    <Fact>
     Public Sub Fehlgeschlagener_Befehl_meldet_False_und_die_Verbindung_bleibt_nutzbar()
         Assert.False(A_BO.RunSQL("UPDATE GIBTSNICHT SET x = 1", "GIBTSNICHT"))
         Assert.Equal(ConnectionState.Open, gCnn.State)
