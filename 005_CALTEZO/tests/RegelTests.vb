@@ -176,6 +176,26 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Kostenstellenumbuchung_aendern_korrigiert_beide_Gewerke()
+        Dim xPJ = NeuesProjekt()
+        NeuesGewerk(xPJ, "2", "01")
+        NeuesGewerk(xPJ, "2", "02")
+        Dim xHST As New GEWHST
+        xHST.GWHid = A_BO.GetNewRecordID("GWH")
+        xHST.GWHprojektnr = xPJ.PJprojektnr
+        xHST.GWHbaulos = "1"
+        xHST.GWHgewgruppe = "2" : xHST.GWHgewerknr = "01"
+        xHST.GWHgewgruppe2 = "2" : xHST.GWHgewerknr2 = "02"
+        xHST.GWHbetrag = 100
+        xHST.GWHaeda = Today
+        Assert.True(xHST.Insert_GEWHST(xHST))
+        xHST.GWHbetrag = 150
+        Assert.True(xHST.Update_GEWHST(xHST))
+        Assert.Equal(150D, New GEWERKE().Read_GEWERKE(xPJ.PJprojektnr, "1", "2", "01").GEWks_netto)
+        Assert.Equal(-150D, New GEWERKE().Read_GEWERKE(xPJ.PJprojektnr, "1", "2", "02").GEWks_netto)
+    End Sub
+
+    <Fact>
     Public Sub Fehlgeschlagener_Befehl_meldet_False_und_die_Verbindung_bleibt_nutzbar()
         Assert.False(A_BO.RunSQL("UPDATE GIBTSNICHT SET x = 1", "GIBTSNICHT"))
         Assert.Equal(ConnectionState.Open, gCnn.State)
