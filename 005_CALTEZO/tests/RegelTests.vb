@@ -196,6 +196,21 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Kampagne_behaelt_Kennwort_und_Richtung()
+        Dim xK As New KAMP
+        xK.KPkid = A_BO.GetNewRecordID("KP")
+        xK.KPmail = "kennwort" & xK.KPkid & "@example.org"
+        xK.KPkennwort = "geheim"
+        xK.KPinout = "I"
+        Assert.True(xK.Insert_KAMP(xK))
+        xK = KAMP.Read_KAMP_mail(xK.KPmail)
+        Assert.True(xK.Update_KAMP(xK))
+        xK = New KAMP().Read_KAMP(xK.KPkid)
+        Assert.Equal("geheim", xK.KPkennwort)
+        Assert.Equal("I", xK.KPinout)
+    End Sub
+
+    <Fact>
     Public Sub Fehlgeschlagener_Befehl_meldet_False_und_die_Verbindung_bleibt_nutzbar()
         Assert.False(A_BO.RunSQL("UPDATE GIBTSNICHT SET x = 1", "GIBTSNICHT"))
         Assert.Equal(ConnectionState.Open, gCnn.State)
