@@ -211,6 +211,12 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Dokument_ohne_Vorlage_meldet_nicht_gefunden()
+        Dim xGV As New GFALL_verlinken("XY", NeuesProjekt().PJprojektnr, 0, 0, 1, 0)
+        Assert.Equal(0L, xGV.aaGfnummer)
+    End Sub
+
+    <Fact>
     Public Sub Fehlgeschlagener_Befehl_meldet_False_und_die_Verbindung_bleibt_nutzbar()
         Assert.False(A_BO.RunSQL("UPDATE GIBTSNICHT SET x = 1", "GIBTSNICHT"))
         Assert.Equal(ConnectionState.Open, gCnn.State)
