@@ -89,6 +89,33 @@ Public Class RegelTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Projektliste_zaehlt_Reihenhaeuser_auch_fuer_zugeordnete_Benutzer()
+        Dim xPJ = NeuesProjekt("Reihenhaus")
+        NeueEinheit(xPJ, "R1")
+        Ausfuehren("UPDATE TOPS SET TOPeinheitenart = 'RH', TOPehstatus = '4' WHERE TOPprojektnr = " & xPJ.PJprojektnr)
+        Dim xName = "R" & A_BO.GetNewRecordID("USR")
+        NeuerBenutzer(xName, "x")
+        Dim xPJU As New PROJEKT_USR
+        xPJU.PJUprojektnr = xPJ.PJprojektnr
+        xPJU.PJUbenutzer = xName
+        Assert.True(xPJU.Insert_PROJEKT_USR(xPJU))
+
+        Dim xAltUser = gWinUser, xAltSicherheit = gProjektSicherheit
+        Try
+            gWinUser = xName
+            gProjektSicherheit = "1"
+            Assert.True(A_BO.InitAppUser())
+            Dim xListe As New PROJEKTListe
+            xListe.Load_PROJEKT_Liste("", "WHERE PJprojektnr = " & xPJ.PJprojektnr, False)
+            Assert.Equal(1L, xListe.Get_PROJEKT(1)._EHges)
+            Assert.Equal(1L, xListe.Get_PROJEKT(1)._EHverk)
+        Finally
+            gWinUser = xAltUser
+            gProjektSicherheit = xAltSicherheit
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(-1, True)>
     <InlineData(1, False)>
