@@ -262,6 +262,24 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Kaufvertrag_zweiter_Kaeufer_mit_eigener_Anschrift_und_Bank()
+        ' A one-character title text means no title.
+        Code("TITEL", "0", "-")
+        Dim xKV = NeuerKaufvertrag(50000)
+        Ausfuehren("UPDATE ADRESSE SET ADtitel = '0', ADstrobjekt = 'Stiege 2' WHERE ADadnr = " & xKV.KVKadnr)
+        Dim xAD2 = NeueAdresse("Zweitkaeufer")
+        Ausfuehren("UPDATE ADRESSE SET ADtitel = '0', ADstrasse = 'Ringstraße 5', ADplz = '8010', ADort = 'Graz', ADbankiban = 'AT611904300234573201' WHERE ADadnr = " & xAD2.ADadnr)
+        Ausfuehren("UPDATE KVERTRAG SET KVKadnr2 = " & xAD2.ADadnr & " WHERE KVKvertragsnr = " & xKV.KVKvertragsnr)
+
+        Dim xText As New Kaufvertrag_aufbereitet(xKV.KVKvertragsnr)
+        ' Buyer 1's address has three lines, buyer 2's two: none of buyer 1's is left in it.
+        Assert.StartsWith("Ringstraße 5" & vbLf, xText.kaAnschrift2)
+        Assert.EndsWith("8010 Graz", xText.kaAnschrift2)
+        ' Buyer 1 has no bank account, so buyer 2's is used.
+        Assert.Equal("IBAN: AT611904300234573201", xText.kaKonto)
+    End Sub
+
+    <Fact>
     Public Sub Kaufvertrag_loeschen_entlinkt_die_Geschaeftsfaelle_des_Vertrags()
         Dim xKV = NeuerKaufvertrag(50000)
         Dim xGFvertrag = NeuerGeschäftsfall(xKV.KVKprojektnr, "Kaufvertrag")
