@@ -879,7 +879,7 @@ Err_:
         Return Nothing
 Err_:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_STtitel")
-        Return False
+        Return Nothing
     End Function
     ''' <summary>
     ''' Same pattern as GetF_STtitel, for STdescription.
@@ -902,7 +902,7 @@ Err_:
         Return Nothing
 Err_:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_STdescription")
-        Return False
+        Return Nothing
     End Function
     ''' <summary>
     ''' Same pattern as GetF_STtitel, for STfilename.
@@ -925,7 +925,7 @@ Err_:
         Return Nothing
 Err_:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_STfilename")
-        Return False
+        Return Nothing
     End Function
 
     ''' <summary>
