@@ -425,8 +425,7 @@ Error_Handler:
 
 Error_Handler:
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_ZPKbezeichnung")
-        ' After an error the caller gets the text "False" instead of a description.
-        Return CStr(False)
+        Return Nothing
 
     End Function
 
