@@ -18,9 +18,7 @@ Public Class GEWHST
     Public Function Delete_GEWHST(ByVal mGEWHST As GEWHST) As Boolean
         Dim cmd As OleDb.OleDbCommand
         Dim mSql As String
-        Dim rGEW As GEWERKE
         Dim b As Boolean
-        Dim a As Boolean
 
         On Error GoTo Loesch_Fehler
         mSql = "DELETE FROM GEWHST WHERE GWHid = " & CStr(mGEWHST.GWHid)
@@ -28,30 +26,8 @@ Public Class GEWHST
         b = OleCommand(cmd, "GEWHST")
         If b = False Then Return False
 
-        rGEW = New GEWERKE()
-        ' 1. Gewerk korr
-        rGEW = rGEW.Read_GEWERKE(mGEWHST.GWHprojektnr, mGEWHST.GWHbaulos, mGEWHST.GWHgewgruppe, mGEWHST.GWHgewerknr)
-        If rGEW IsNot Nothing Then
-            rGEW.GEWks_netto = rGEW.GEWks_netto - mGEWHST.GWHbetrag
-            rGEW.GEWks_ust = Runden(rGEW.GEWks_netto * rGEW.GEWustproz / 100)
-            rGEW.GEWks_brutto = rGEW.GEWks_netto + rGEW.GEWks_ust
-            a = rGEW.Update_GEWERKE_KS(rGEW)
-            rGEW.Update_GEWERKE_PRA(rGEW)
-        End If
-
-
-        ' 2. GEWerk korr
-        If mGEWHST.GWHgewgruppe2 <> "" Then
-            rGEW = New GEWERKE()
-            rGEW = rGEW.Read_GEWERKE(mGEWHST.GWHprojektnr, mGEWHST.GWHbaulos, mGEWHST.GWHgewgruppe2, mGEWHST.GWHgewerknr2)
-            If rGEW IsNot Nothing Then
-                rGEW.GEWks_netto = rGEW.GEWks_netto + mGEWHST.GWHbetrag
-                rGEW.GEWks_ust = Runden(rGEW.GEWks_netto * rGEW.GEWustproz / 100)
-                rGEW.GEWks_brutto = rGEW.GEWks_netto + rGEW.GEWks_ust
-                a = rGEW.Update_GEWERKE_KS(rGEW)
-                rGEW.Update_GEWERKE_PRA(rGEW)
-            End If
-        End If
+        ' korrektur in kostenstelle
+        Korr_KS(mGEWHST, -1D)
 
         Return True
 Loesch_Fehler:
@@ -107,7 +83,6 @@ Upd_Fehler:
     End Function
     Public Function Insert_GEWHST(ByVal mGEWHST As GEWHST) As Boolean
         Dim cmd As OleDb.OleDbCommand
-        Dim rGEW As GEWERKE
         Dim InsSql As String
         Dim a As Boolean
 
@@ -146,28 +121,7 @@ Upd_Fehler:
             Return False
         End If
         ' korrektur in kostenstelle
-        rGEW = New GEWERKE()
-        rGEW = rGEW.Read_GEWERKE(mGEWHST.GWHprojektnr, mGEWHST.GWHbaulos, mGEWHST.GWHgewgruppe, mGEWHST.GWHgewerknr)
-        If rGEW IsNot Nothing Then
-            rGEW.GEWks_netto = rGEW.GEWks_netto + mGEWHST.GWHbetrag
-            rGEW.GEWks_ust = Runden(rGEW.GEWks_netto * rGEW.GEWustproz / 100)
-            rGEW.GEWks_brutto = rGEW.GEWks_netto + rGEW.GEWks_ust
-            a = rGEW.Update_GEWERKE_KS(rGEW)
-            rGEW.Update_GEWERKE_PRA(rGEW)
-        End If
-
-        ' 2. GEWerk korr
-        If mGEWHST.GWHgewgruppe2 <> "" Then
-            rGEW = New GEWERKE()
-            rGEW = rGEW.Read_GEWERKE(mGEWHST.GWHprojektnr, mGEWHST.GWHbaulos, mGEWHST.GWHgewgruppe2, mGEWHST.GWHgewerknr2)
-            If rGEW IsNot Nothing Then
-                rGEW.GEWks_netto = rGEW.GEWks_netto - mGEWHST.GWHbetrag
-                rGEW.GEWks_ust = Runden(rGEW.GEWks_netto * rGEW.GEWustproz / 100)
-                rGEW.GEWks_brutto = rGEW.GEWks_netto + rGEW.GEWks_ust
-                a = rGEW.Update_GEWERKE_KS(rGEW)
-                rGEW.Update_GEWERKE_PRA(rGEW)
-            End If
-        End If
+        Korr_KS(mGEWHST, 1D)
         Return True
 Insert_Error:
         If DupKeyError(Err.Description) = True Then
