@@ -41,6 +41,7 @@ Public Class PROJEKTPLAN_VORLAGEListe
         Exit Sub
 
 ErrorHandler:
+        If Not drDBRead Is Nothing AndAlso Not drDBRead.IsClosed Then drDBRead.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKTPLAN_VORLAGE")
 
     End Sub
