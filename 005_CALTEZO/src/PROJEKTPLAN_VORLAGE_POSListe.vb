@@ -57,6 +57,7 @@ Public Class PROJEKTPLAN_VORLAGE_POSListe
 
     Exit Sub
 Fehler:
+    If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKTPLAN_VORLAGE_POS")
   End Sub
 
