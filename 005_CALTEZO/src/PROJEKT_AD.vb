@@ -311,8 +311,8 @@ Err_Insert_PROJEKT_AD:
 
 Err_Insert_PROJEKT_AD_WV:
         ' On a duplicate key the existing row is read back by the key of mPROJEKT_AD, given
-        ' PJAwvnr = xWvnr and written with Update_PROJEKT_AD. True is returned on this path
-        ' whatever the update returns. mPROJEKT_AD is ByVal, so reassigning it here leaves the
+        ' PJAwvnr = xWvnr and written with Update_PROJEKT_AD. The result of the update is
+        ' returned on this path. mPROJEKT_AD is ByVal, so reassigning it here leaves the
         ' caller's variable on the object it passed.
         If DupKeyError(Err.Description) Then
             With mPROJEKT_AD
@@ -321,12 +321,13 @@ Err_Insert_PROJEKT_AD_WV:
                                 mPROJEKT_AD.PJAwvnr, mPROJEKT_AD.PJAgewgruppe, _
                                 mPROJEKT_AD.PJAgewerknr)
                 mPROJEKT_AD.PJAwvnr = xWvnr
-                .Update_PROJEKT_AD(mPROJEKT_AD, mPROJEKT_AD.PJAprojektnr, mPROJEKT_AD.PJAadnr, _
+                ' .PJAwvnr is the passed object's contract number, which is the stored row's key.
+                Insert_PROJEKT_AD_WV = .Update_PROJEKT_AD(mPROJEKT_AD, mPROJEKT_AD.PJAprojektnr, mPROJEKT_AD.PJAadnr, _
                                     mPROJEKT_AD.PJAadnr2, mPROJEKT_AD.PJAarbeiten, _
-                                    mPROJEKT_AD.PJAwvnr, mPROJEKT_AD.PJAgewgruppe, _
+                                    .PJAwvnr, mPROJEKT_AD.PJAgewgruppe, _
                                     mPROJEKT_AD.PJAgewerknr)
             End With
-            Return True
+            Return Insert_PROJEKT_AD_WV
         Else
             MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, _
                     "Fehler in Insert PROJEKT_AD_WV")
@@ -416,12 +417,12 @@ Err_Insert_PROJEKT_AD_WV:
             mPROJEKT_AD = Nothing
         End If
 
-        ' The reader is closed only on this path; an error jumps past it.
         Rdr.Close()
 
         Return mPROJEKT_AD
 
 Err_Read_PROJEKT_AD:
+        If Rdr IsNot Nothing AndAlso Not Rdr.IsClosed Then Rdr.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, _
                 "Fehler in Read_PROJEKT_AD")
         Read_PROJEKT_AD = Nothing
@@ -485,6 +486,7 @@ Err_Read_PROJEKT_AD:
         Return mPROJEKT_AD
 
 Err_Read_PROJEKT_AD_WV:
+        If Rdr IsNot Nothing AndAlso Not Rdr.IsClosed Then Rdr.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, _
                 "Fehler in Read_PROJEKT_AD")
         Read_PROJEKT_AD_WV = Nothing
