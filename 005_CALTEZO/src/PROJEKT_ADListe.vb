@@ -107,6 +107,7 @@ Public Class PROJEKT_ADListe
 
 Fehler:
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKT_AD")
+		If Rds IsNot Nothing AndAlso Not Rds.IsClosed Then Rds.Close()
 
 	End Sub
 
