@@ -143,6 +143,7 @@ error_handler:
 		reader.Close()
 		Return currPROJEKT_EN
 error_handler:
+		If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_PROJEKT_EN")
 		Return Nothing
 	End Function
