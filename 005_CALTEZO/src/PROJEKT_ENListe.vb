@@ -49,6 +49,7 @@ Public Class PROJEKT_ENListe
 
 Err_Load_PROJEKT_EN_Liste:
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKT_EN")
+        If Not drgo Is Nothing AndAlso Not drgo.IsClosed Then drgo.Close()
 
     End Sub
 
