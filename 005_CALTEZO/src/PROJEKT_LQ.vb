@@ -232,6 +232,7 @@ Fehler:
 
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_PROJEKT_LQ")
+        If Not myOleDbReader Is Nothing AndAlso Not myOleDbReader.IsClosed Then myOleDbReader.Close()
         Return Nothing
 
     End Function
@@ -291,6 +292,7 @@ Fehler:
 
 Fehler:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_PROJEKT_LQ")
+        If Not myOleDbReader Is Nothing AndAlso Not myOleDbReader.IsClosed Then myOleDbReader.Close()
         Return Nothing
 
     End Function
