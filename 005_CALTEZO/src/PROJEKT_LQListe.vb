@@ -54,6 +54,7 @@ Public Class PROJEKT_LQListe
         rdr.Close()
         Exit Sub
 L0:
+        If rdr IsNot Nothing Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKT_LQ")
         Exit Sub
 
@@ -88,6 +89,7 @@ L0:
         rdr.Close()
         Exit Sub
 L0:
+        If rdr IsNot Nothing Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PROJEKT_LQ")
         Exit Sub
 
@@ -101,9 +103,9 @@ L0:
         Dim SQLstring As String
 
         ' Adds the planned and actual units. For example, planned 10 and 20 with actual 5
-        ' gives 35. If either column sums to NULL, as when no rows match, the whole expression
-        ' is NULL and goes through CheckDBNull.
-        SQLstring = "SELECT sum(PQplanEH)+sum(PQistEH) as Anzahl" &
+        ' gives 35. Each column sum goes through CheckDBNull on its own, so a NULL sum, as when
+        ' no rows match, counts as 0.
+        SQLstring = "SELECT sum(PQplanEH) as AnzahlPlan, sum(PQistEH) as AnzahlIst" &
                     " from PROJEKT_LQ" &
                     " where PQprojektnr = " & nProjektnr
 
@@ -111,7 +113,8 @@ L0:
 
         rdr = cmd.ExecuteReader()
         Do While rdr.Read()
-            nStueckzahl = CheckDBNull(rdr.Item("Anzahl"), enumObjectType.StrucTypeLong)
+            nStueckzahl = CLng(CheckDBNull(rdr.Item("AnzahlPlan"), enumObjectType.StrucTypeLong)) +
+                          CLng(CheckDBNull(rdr.Item("AnzahlIst"), enumObjectType.StrucTypeLong))
         Loop
         rdr.Close()
         SumEH_PROJEKT_LQ = nStueckzahl
@@ -119,6 +122,7 @@ L0:
         Exit Function
 ' On error the function returns 0, the default value of Long.
 L0:
+        If rdr IsNot Nothing Then rdr.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in SumEH_PROJEKT_LQ")
         Exit Function
 
