@@ -174,9 +174,9 @@ Err_Read_PROJEKT_USR:
         'Projektberechtigung für SUPERUSER einfügen
         strSQL = "DELETE PROJEKT_USR FROM PROJEKT INNER JOIN BENUTZER_BER " & _
             "on PROJEKT.PJbereich = BENUTZER_BER.USBbereich INNER JOIN PROJEKT_USR " & _
-            "on PROJEKT.PJprojektnr = PROJEKT_USR.PJUprojektnr WHERE PROJEKT.PJprojektnr = " & nProjektnr & " AND PJUberechtigung=''"
-        ' The statement above removes the project's rows with an empty right whenever the
-        ' project's area has any user in BENUTZER_BER. The user columns are not compared.
+            "on PROJEKT.PJprojektnr = PROJEKT_USR.PJUprojektnr AND PROJEKT_USR.PJUbenutzer = BENUTZER_BER.USBbenutzer WHERE PROJEKT.PJprojektnr = " & nProjektnr & " AND PJUberechtigung=''"
+        ' The statement above removes the project's rows with an empty right for those users
+        ' who are assigned to the project's area in BENUTZER_BER.
         cmdSQL = New OleDbCommand(strSQL, gCnn)
         If OleCommand(cmdSQL, "PROJEKT_USR") = False Then Return False
 
