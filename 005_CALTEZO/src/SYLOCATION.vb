@@ -127,6 +127,7 @@ Err_System:
         Exit Function
 
 Err_System:
+        If Not reader Is Nothing AndAlso Not reader.IsClosed Then reader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_SYLOCATION")
         Read_SYLOCATION = Nothing
         Exit Function
