@@ -46,6 +46,7 @@ Public Class SYLOCATIONListe
 
 Err_System:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_SYLOCATION")
+        If Not reader Is Nothing AndAlso Not reader.IsClosed Then reader.Close()
         Exit Sub
     End Sub
     ''' <summary>
