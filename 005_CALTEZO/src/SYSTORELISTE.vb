@@ -94,6 +94,7 @@ Public Class SYSTOREListe
         sysreader.Close()
         Exit Sub
 Fehler:
+        If sysreader IsNot Nothing AndAlso Not sysreader.IsClosed Then sysreader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_SYSTORE")
     End Sub
     Public Sub Load_SYSTORE_Liste_zusatz(nBereich As String, gSQLlimit As String, gSQLwhere As String)
@@ -111,7 +112,7 @@ Fehler:
             Case "KV"
                 stSQL = "SELECT KVKadnr, KVKadnr2, KVKadnr3, KVKvertragsnr, sySTORE.* from ((KVERTRAG inner join DOK_AD on (KVERTRAG.KVKadnr = DOK_AD.DADadnr or KVERTRAG.KVKadnr2 = DOK_AD.DADadnr or KVERTRAG.KVKadnr3 = DOK_AD.DADadnr))inner join sySTORE on DOK_AD.DADstoreid = sySTORE.STstoreid)" & gSQLwhere
             Case "MV"
-                stSQL = "SELECT MVKadnr, MVKadnr2, MVKadnr3, MVKvertragsnr, sySTORE.* from ((MVERTRAG inner join DOK_AD on (MVERTRAG.MVKadnr = DOK_AD.DADadnr or MVERTRAG.MVKadnr2 = DOK_AD.DADadnr or MVERTRAG.MVKadnr3 = DOK_AD.DADadnr or MVERTRAG.MVKadnr4 = DOK_AD.DADadnr))inner join sySTORE on DOK_AD.DADstoreid = sySTORE.STstoreid)" & gSQLwhere
+                stSQL = "SELECT MVKadnr, MVKadnr2, MVKadnr3, MVKadnr4, MVKvertragsnr, sySTORE.* from ((MVERTRAG inner join DOK_AD on (MVERTRAG.MVKadnr = DOK_AD.DADadnr or MVERTRAG.MVKadnr2 = DOK_AD.DADadnr or MVERTRAG.MVKadnr3 = DOK_AD.DADadnr or MVERTRAG.MVKadnr4 = DOK_AD.DADadnr))inner join sySTORE on DOK_AD.DADstoreid = sySTORE.STstoreid)" & gSQLwhere
             Case "WV"
                 stSQL = "SELECT WVadnr, WVwvnr, sySTORE.* from ((WVERTRAG inner join DOK_AD on WVERTRAG.WVadnr = DOK_AD.DADadnr)inner join sySTORE on DOK_AD.DADstoreid = sySTORE.STstoreid)" & gSQLwhere
         End Select
@@ -170,6 +171,7 @@ Fehler:
                     tmpSYSTORE._ADadnr = CheckDBNull(sysreader("MVKadnr"), enumObjectType.TypeLong)
                     If tmpSYSTORE._ADadnr = 0 Then tmpSYSTORE._ADadnr = CheckDBNull(sysreader("MVKadnr2"), enumObjectType.TypeLong)
                     If tmpSYSTORE._ADadnr = 0 Then tmpSYSTORE._ADadnr = CheckDBNull(sysreader("MVKadnr3"), enumObjectType.TypeLong)
+                    If tmpSYSTORE._ADadnr = 0 Then tmpSYSTORE._ADadnr = CheckDBNull(sysreader("MVKadnr4"), enumObjectType.TypeLong)
                     tmpSYSTORE._MVKvertragsnr = CheckDBNull(sysreader("MVKvertragsnr"), enumObjectType.TypeLong)
                 Case "WV"
                     tmpSYSTORE._ADadnr = CheckDBNull(sysreader("WVadnr"), enumObjectType.TypeLong)
@@ -180,6 +182,7 @@ Fehler:
         sysreader.Close()
         Exit Sub
 Fehler:
+        If sysreader IsNot Nothing AndAlso Not sysreader.IsClosed Then sysreader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_SYSTORE")
     End Sub
     Public Function Get_SYSTORE(mSTstoreid As Long) As SYSTORE
