@@ -196,6 +196,7 @@ Insert_TOPSNU_Error:
         Return mTOPSNU
 
 Read_TOPSNU_Error:
+        If oleReader IsNot Nothing Then oleReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_TOPSNU")
         Return Nothing
     End Function
@@ -249,6 +250,7 @@ Public Class TOPSNUListe
         Exit Sub
 
 Load_TOPSNU_Error:
+        If oleReader IsNot Nothing Then oleReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_TOPSNU")
     End Sub
 
@@ -404,7 +406,7 @@ Public Class TOPZST
 
         ' The date is concatenated as text, so the match depends on how the current culture
         ' formats the Date.
-        sqlDelete = "DELETE FROM TOPZST WHERE TZSprojektnr = " & mTOPZST.TZSprojektnr & " AND TZSeinheitennr = ? AND TZSart = ? AND TZSdatum =" & mTOPZST.TZSdatum
+        sqlDelete = "DELETE FROM TOPZST WHERE TZSprojektnr = " & mTOPZST.TZSprojektnr & " AND TZSeinheitennr = ? AND TZSart = ? AND TZSdatum =" & gAZ & mTOPZST.TZSdatum & gAZ
 
         oleDelete = New OleDb.OleDbCommand(sqlDelete, syKonstanten.gCnn)
         oleDelete.Parameters.AddWithValue("@TZSeinheitennr", If(mTOPZST.TZSeinheitennr, ""))
@@ -453,20 +455,20 @@ Delete_TOPZST_Error:
         Replace_Az(mTOPZST)
 
 
-        ' Dates and the Decimal TZSwert become text in the current culture's format. In a German
-        ' culture, for example, 12.5 becomes "12,5".
+        ' Dates become text in the current culture's format; the Decimal TZSwert goes through
+        ' StrFld, so 12.5 stays "12.5" in a German culture too.
         sqlUpdate = "UPDATE TOPZST set " _
             & "TZSprojektnr = " & gAZ & mTOPZST.TZSprojektnr & gAZ _
             & ", TZSeinheitennr = ?" _
             & ", TZSart = ?" _
             & ", TZSdatum = " & gAZ & mTOPZST.TZSdatum & gAZ _
-            & ", TZSwert = " & gAZ & mTOPZST.TZSwert & gAZ _
+            & ", TZSwert = " & gAZ & StrFld(mTOPZST.TZSwert) & gAZ _
             & ", TZSloek = ?" _
             & ", TZSaeda = " & gAZ & Now() & gAZ _
             & ", TZSaeuser = ?" _
             & ", TZSerda = " & gAZ & mTOPZST.TZSerda & gAZ _
             & ", TZSeruser = ?" _
-        & "  WHERE TZSprojektnr = " & mTOPZST.TZSprojektnr & " AND TZSeinheitennr = ? AND TZSart = ? AND TZSdatum =" & xTZSDatum
+        & "  WHERE TZSprojektnr = " & mTOPZST.TZSprojektnr & " AND TZSeinheitennr = ? AND TZSart = ? AND TZSdatum =" & gAZ & xTZSDatum & gAZ
 
         ' Seven parameters in placeholder order: unit, art, loek, aeuser, eruser, then WHERE unit
         ' and WHERE art.
@@ -510,7 +512,7 @@ Update_TOPZST_Error:
             & ", ?" _
             & ", ?" _
             & ", " & gAZ & mTOPZST.TZSdatum & gAZ _
-            & ", " & gAZ & mTOPZST.TZSwert & gAZ _
+            & ", " & gAZ & StrFld(mTOPZST.TZSwert) & gAZ _
             & ", ?" _
             & ", " & gAZ & Now() & gAZ _
             & ", ?" _
@@ -548,7 +550,7 @@ Insert_TOPZST_Error:
 
         On Error GoTo Read_TOPZST_Error
 
-        sqlRead = "SELECT * FROM TOPZST WHERE TZSprojektnr = " & nTZSprojektnr & " AND TZSeinheitennr = ? AND TZSart = ? AND TZSdatum =" & nTZSdatum
+        sqlRead = "SELECT * FROM TOPZST WHERE TZSprojektnr = " & nTZSprojektnr & " AND TZSeinheitennr = ? AND TZSart = ? AND TZSdatum =" & gAZ & nTZSdatum & gAZ
 
         oleRead = New OleDb.OleDbCommand(sqlRead, syKonstanten.gCnn)
         oleRead.Parameters.AddWithValue("@TZSeinheitennr", If(nTZSeinheitennr, ""))
@@ -578,6 +580,7 @@ Insert_TOPZST_Error:
         Return mTOPZST
 
 Read_TOPZST_Error:
+        If oleReader IsNot Nothing Then oleReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_TOPZST")
         Return Nothing
     End Function
