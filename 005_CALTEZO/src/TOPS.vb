@@ -545,8 +545,8 @@ ErrorHandler:
     ''' <param name="mTOP">Die zu ändernden TOPS-Daten</param>
     Function Update_TOPS_Wbf(ByVal mTOP As TOPS) As Boolean
 
-        ' Writes only TOPwbfauto. The value goes into the SQL text without StrFld and without gAZ,
-        ' unlike in the other update methods.
+        ' Writes only TOPwbfauto. The value goes into the SQL text with StrFld and gAZ, like in
+        ' the other update methods.
         Dim myCommand As OleDbCommand
         Dim mySQL As String
 
@@ -555,7 +555,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         mySQL = "UPDATE TOPS set " & _
-                "TOPwbfauto = " & mTOP.TOPwbfauto & " " & _
+                "TOPwbfauto = " & gAZ & StrFld(mTOP.TOPwbfauto) & gAZ & " " & _
                 " WHERE TOPprojektnr = " & mTOP.TOPprojektnr & " AND TOPeinheitennr = ?"
 
         myCommand = New OleDbCommand(mySQL, gCnn)
@@ -913,6 +913,7 @@ ErrorHandler:
 
         Return myTOP
 ErrorHandler:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_TOPS")
 
         Return Nothing
@@ -956,6 +957,7 @@ ErrorHandler:
         End If
 
 ErrorHandler:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Check_TOPS")
 
         Return False
