@@ -252,6 +252,7 @@ Public Class TOPSListe
         Exit Sub
 
 ERR_Renamed:
+        If tReader IsNot Nothing AndAlso Not tReader.IsClosed Then tReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_TOPS")
 
     End Sub
@@ -397,6 +398,7 @@ ERR_Renamed:
         Exit Sub
 
 ERR_Renamed:
+        If tReader IsNot Nothing AndAlso Not tReader.IsClosed Then tReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_TOPS")
 
     End Sub
