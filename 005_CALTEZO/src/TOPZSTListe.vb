@@ -36,6 +36,7 @@ Public Class TOPZSTListe
         Exit Sub
 
         DBErrorHandler:
+        If Not gDBRead Is Nothing Then gDBRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_TOPZST")
         Exit Sub
     End Sub
