@@ -214,6 +214,7 @@ Err_Insert_TOP_STATUS:
             oCmd.ExecuteNonQuery()
         Catch ex As Exception
             '*** bereits vorhanden
+            If Not syFunktionen.DupKeyError(ex.Message) Then Return False
         End Try
 
         Return True
@@ -257,6 +258,7 @@ Err_Insert_TOP_STATUS:
             oCmd.ExecuteNonQuery()
         Catch ex As Exception
             '*** bereits vorhanden
+            If Not syFunktionen.DupKeyError(ex.Message) Then Return False
         End Try
 
         Return True
@@ -310,6 +312,7 @@ Err_Insert_TOP_STATUS:
 
 Err_Read_TOP_STATUS:
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Read_TOP_STATUS")
+        If oDr IsNot Nothing Then oDr.Close()
         Return Nothing
     End Function
 
@@ -418,9 +421,11 @@ Err_Sum_OBJ_TOPstatus_Projekt:
 
         If gDBsql = "A" Then
 
-            cSQL = "SELECT count(*) as Anzahl from(SELECT count(*) FROM TOP_STATUS LEFT JOIN ADRESSE " &
-            "on TOP_STATUS.TSTadnr = ADRESSE.ADadnr " &
-            "WHERE TSTprojektnr = ? AND ADRESSE.ADquelle = ? AND TSTvkstatus='4' AND TSTerda >= " & nDatVon & " And TSTerda <= " & nDatBis & " GROUP BY TSTadnr)"
+            cSQL = "SELECT count(*) as Anzahl from(SELECT count(*) FROM ((TOP_STATUS LEFT JOIN ADRESSE " &
+            "on TOP_STATUS.TSTadnr = ADRESSE.ADadnr) " &
+            "LEFT JOIN TOPS on (TSTprojektnr = TOPprojektnr and TSTeinheitennr = TOPeinheitennr)) " &
+            "LEFT JOIN CODE_POS on CTPindex = TOPeinheitenart " &
+            "WHERE TSTprojektnr = ? AND ADRESSE.ADquelle = ? AND TSTvkstatus='4' AND CTPcodename = 'EINHEITENART' AND CTPtxt3 = '1' AND TSTerda >= " & nDatVon & " And TSTerda <= " & nDatBis & " GROUP BY TSTadnr)"
         Else
             cSQL = "SELECT count(DISTINCT TSTadnr) as Anzahl " &
             "FROM TOP_STATUS LEFT JOIN ADRESSE on TOP_STATUS.TSTadnr = ADRESSE.ADadnr " &
@@ -528,6 +533,7 @@ Err_SumTOPstatus:
 
 Err_Check_TOP_STATUS:
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Check_TOP_STATUS")
+        If oDr IsNot Nothing Then oDr.Close()
         Return Nothing
     End Function
 
