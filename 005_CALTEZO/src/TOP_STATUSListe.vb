@@ -116,6 +116,7 @@ Public Class TOP_STATUSListe
 
         Exit Sub
 FehlerTroub:
+        If aoleReader IsNot Nothing AndAlso Not aoleReader.IsClosed Then aoleReader.Close()
         MsgBox(Err.Number.ToString & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_TOP_STATUS")
     End Sub
     Public Function Get_TOP_STATUS(ByVal mTSTprojektnr As Long) As TOP_STATUS
