@@ -170,6 +170,7 @@ Meldung:
         Exit Function
 
 Meldung:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Read_VPI")
         Read_VPI = Nothing
     End Function
