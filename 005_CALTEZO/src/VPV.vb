@@ -74,7 +74,7 @@ FehlerdieserRoutine:
 
         End If
         'aktualisieren vpi in MVertrag
-        gSQL = "UPDATE MVERTRAG SET MVKvpiwert = " & gAZ & StrFld(mVPV.VPVwert) & gAZ & " WHERE MVKvpi = ? and MVKvpidatum = '" & mVPV.VPVdatum.ToShortDateString & "'"
+        gSQL = "UPDATE MVERTRAG SET MVKvpiwert = " & gAZ & StrFld(mVPV.VPVwert) & gAZ & " WHERE MVKvpi = ? and MVKvpidatum = " & todatum
         aoleCommand = New OleDb.OleDbCommand(gSQL, gCnn)
         aoleCommand.Parameters.AddWithValue("MVKvpi", If(mVPV.VPVguid, ""))
         If OleCommand(aoleCommand, "MVERTRAG") = False Then
@@ -102,7 +102,7 @@ FehlerdieserRoutine:
 
         End If
         'eintragen in MVertrag
-        gSQL = "UPDATE MVERTRAG SET MVKvpiwert = " & gAZ & StrFld(mVPV.VPVwert) & gAZ & " WHERE MVKvpi = ? and MVKvpidatum = '" & mVPV.VPVdatum.ToShortDateString & "'"
+        gSQL = "UPDATE MVERTRAG SET MVKvpiwert = " & gAZ & StrFld(mVPV.VPVwert) & gAZ & " WHERE MVKvpi = ? and MVKvpidatum = " & If(gDBsql = "S", "'" & mVPV.VPVdatum.ToShortDateString & "'", mVPV.VPVdatum.ToString("#MM/dd/yyyy#", Globalization.DateTimeFormatInfo.InvariantInfo))
         aoleCommand = New OleDb.OleDbCommand(gSQL, gCnn)
         aoleCommand.Parameters.AddWithValue("MVKvpi", If(mVPV.VPVguid, ""))
         If OleCommand(aoleCommand, "MVERTRAG") = False Then
@@ -169,6 +169,7 @@ FehlerdieserRoutine:
 
         Exit Function
 Fehler2:
+        If aoleReader IsNot Nothing AndAlso Not aoleReader.IsClosed Then aoleReader.Close()
         MsgBox(Err.Number.ToString & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_VPV")
         Return Nothing
 
@@ -216,6 +217,7 @@ Fehler2:
 
         Exit Function
 Fehler2:
+        If aoleReader IsNot Nothing AndAlso Not aoleReader.IsClosed Then aoleReader.Close()
         MsgBox(Err.Number.ToString & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_VPV_wert")
         Return Nothing
 
