@@ -38,6 +38,7 @@ Public Class WCODEListe
         Exit Sub
 
 Fehler:
+        If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Load_WCODE")
     End Sub
     Public Function Get_WCODE(ByVal mWCDwcode As Long) As WCODE
