@@ -37,7 +37,7 @@ Public Class WIEDERVORLAGEListe
               " LEFT JOIN BENUTZER on WIEDERVORLAGE.TMNbenutzer = BENUTZER.USRbenutzer " & gSQLwhere
 
             Dim SqlCmd As New OleDb.OleDbCommand(SQL, gCnn)
-            Dim Reader As OleDb.OleDbDataReader = SqlCmd.ExecuteReader
+            Using Reader As OleDb.OleDbDataReader = SqlCmd.ExecuteReader
             Dim iCount As Long
             While Reader.Read
                 iCount = iCount + 1
@@ -85,7 +85,7 @@ Public Class WIEDERVORLAGEListe
                 ' them would make the list throw when comparing.
                 lstWIEDERVORLAGE.Add(iCount, lWIEDERVORLAGE)
             End While
-            Reader.Close()
+            End Using
 
         Catch myException As Exception
             If Not xNoMsg Then
@@ -290,6 +290,7 @@ ErrorHandler:
         'Fehlerbehandlung
         '------------------------------------------------------------------------------
 ErrorHandler:
+        If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "Fehler in Read_WIEDERVORLAGE_SYNCH")
         Return Nothing
     End Function
@@ -378,7 +379,7 @@ Public Class WIEDERVORLAGE_SYNCHListe
             SQL = "SELECT " & gSQLlimit & " WIEDERVORLAGE_SYNCH.*, WIEDERVORLAGE.TMNentryid FROM WIEDERVORLAGE_SYNCH LEFT JOIN WIEDERVORLAGE on WIEDERVORLAGE_SYNCH.TMSid = WIEDERVORLAGE.TMNid " & gSQLwhere
 
             Dim SqlCmd As New OleDb.OleDbCommand(SQL, gCnn)
-            Dim Reader As OleDb.OleDbDataReader = SqlCmd.ExecuteReader
+            Using Reader As OleDb.OleDbDataReader = SqlCmd.ExecuteReader
             Dim iCount As Long
             While Reader.Read
                 iCount = iCount + 1
@@ -393,7 +394,7 @@ Public Class WIEDERVORLAGE_SYNCHListe
 
                 lstWIEDERVORLAGE_SYNCH.Add(iCount, lWIEDERVORLAGE_SYNCH)
             End While
-            Reader.Close()
+            End Using
 
 
         Catch myException As Exception
