@@ -106,8 +106,11 @@ Public Class WVERTRAGListe
             lstWVERTRAG.Add(i, aRec)
         End While
         rdr.Close()
+        cmd.Dispose()
         Exit Sub
 Err_:
+        If rdr IsNot Nothing Then rdr.Close()
+        If cmd IsNot Nothing Then cmd.Dispose()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_WVERTRAG")
     End Sub
     Function Get_WVERTRAG(mWVwvnr As Long) As WVERTRAG
