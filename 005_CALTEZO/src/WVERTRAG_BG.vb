@@ -289,6 +289,9 @@ errSub:
 
 errSub:
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_WVERTRAG_BG")
+        If Not myReader Is Nothing AndAlso Not myReader.IsClosed Then
+            myReader.Close()
+        End If
     End Function
 
     ''' <summary>
