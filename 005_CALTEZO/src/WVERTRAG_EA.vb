@@ -57,6 +57,11 @@ Err_Delete_WVERTRAG_EA:
 
         ': Prüfen, ob der Datensatz zwischenzeitlich verändert wurde
         mWVERTRAG_EA_alt = mWVERTRAG_EA_alt.Read_WVERTRAG_EA(mWVERTRAG_EA.WVEwvnr, mWVERTRAG_EA.WVEeanr)
+        If mWVERTRAG_EA_alt Is Nothing Then
+            MsgBox("Der Datensatz wurde zwischenzeitlich gelöscht", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Update WVERTRAG_EA")
+            Update_WVERTRAG_EA = False
+            Exit Function
+        End If
         If CheckAEDA(mWVERTRAG_EA_alt.WVEaeda, mWVERTRAG_EA.WVEaeda) = False Then
             Update_WVERTRAG_EA = False
             Exit Function
@@ -214,6 +219,7 @@ Err_Insert_WVERTRAG_EA:
         Exit Function
 
 Err_Read_WVERTRAG_EA:
+        If Not oReader Is Nothing AndAlso Not oReader.IsClosed Then oReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Fehler in Read_WVERTRAG_EA")
         Read_WVERTRAG_EA = Nothing
         Exit Function
