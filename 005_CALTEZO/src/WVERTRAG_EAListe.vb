@@ -50,6 +50,7 @@ Public Class WVERTRAG_EAListe
     Exit Sub
 
 Err_Load_WVERTRAG_EA:
+    If Not oReader Is Nothing AndAlso Not oReader.IsClosed Then oReader.Close()
     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Fehler in Load_WVERTRAG_EA")
     Exit Sub
 
