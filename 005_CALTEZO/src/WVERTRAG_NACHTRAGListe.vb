@@ -76,6 +76,7 @@ Public Class WVERTRAG_NACHTRAGListe
         RecWVERTRAG_NACHTRAG.Close()
         Exit Sub
 ErrorHandler:
+        If Not RecWVERTRAG_NACHTRAG Is Nothing AndAlso Not RecWVERTRAG_NACHTRAG.IsClosed Then RecWVERTRAG_NACHTRAG.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_WVERTRAG_NACHTRAG")
     End Sub
 
