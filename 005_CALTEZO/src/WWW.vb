@@ -205,7 +205,7 @@ Err_:
         Dim myoleDBCommand1 As New OleDb.OleDbCommand(mysql, gCnn)
         myoleDBCommand1.Parameters.AddWithValue("@WWart", If(nWWart, ""))
         myoleDBCommand1.Parameters.AddWithValue("@WWeinheitennr", If(nWWeinheitennr, ""))
-        Dim myoleDBReader1 As OleDb.OleDbDataReader
+        Dim myoleDBReader1 As OleDb.OleDbDataReader = Nothing
         myoleDBReader1 = myoleDBCommand1.ExecuteReader
         myoleDBReader1.Read()
 
@@ -250,6 +250,7 @@ Err_:
 
 Err_:
 
+        If myoleDBReader1 IsNot Nothing AndAlso Not myoleDBReader1.IsClosed Then myoleDBReader1.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_WWW")
         Return Nothing
 
@@ -266,7 +267,7 @@ Err_:
 
         Dim myoleDBCommand1 As New OleDb.OleDbCommand(mysql, gCnn)
         myoleDBCommand1.Parameters.AddWithValue("@WWguid", If(nWWguid, ""))
-        Dim myoleDBReader1 As OleDb.OleDbDataReader
+        Dim myoleDBReader1 As OleDb.OleDbDataReader = Nothing
         myoleDBReader1 = myoleDBCommand1.ExecuteReader
         myoleDBReader1.Read()
 
@@ -307,6 +308,7 @@ Err_:
 
 Err_:
 
+        If myoleDBReader1 IsNot Nothing AndAlso Not myoleDBReader1.IsClosed Then myoleDBReader1.Close()
         MsgBox(Err.Number & " " & Err.Description, vbCritical, "Fehler in Read_WWW")
         Return Nothing
 
