@@ -102,6 +102,7 @@ Public Class WWWListe
 
 ErrorHandler:
 
+        If wwworeader IsNot Nothing AndAlso Not wwworeader.IsClosed Then wwworeader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_WWW")
 
     End Sub
