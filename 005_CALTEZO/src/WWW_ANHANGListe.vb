@@ -20,11 +20,12 @@ Public Class WWW_ANHANGListe
 
         Dim myWWW_ANHANG As CALTEZO.WWW_ANHANG
         lstWWW_ANHANG.Clear()
+        Dim WWW_ANHANGDR As OleDbDataReader = Nothing
         Try
             Dim gSQL As String
             gSQL = "SELECT " + gSQLlimit + " * FROM (WWW_ANHANG INNER JOIN SYSTORE ON WWW_ANHANG.WAstoreid = SYSTORE.STstoreid) " + gSQLwhere
             Dim WWW_ANHANGCommand As New OleDbCommand(gSQL, gCnn)
-            Dim WWW_ANHANGDR As OleDbDataReader = WWW_ANHANGCommand.ExecuteReader
+            WWW_ANHANGDR = WWW_ANHANGCommand.ExecuteReader
             Dim myCount As Long
             Do While WWW_ANHANGDR.Read()
                 myWWW_ANHANG = New CALTEZO.WWW_ANHANG
@@ -62,6 +63,7 @@ Public Class WWW_ANHANGListe
             WWW_ANHANGDR.Close()
 
         Catch ex As Exception
+            If WWW_ANHANGDR IsNot Nothing AndAlso Not WWW_ANHANGDR.IsClosed Then WWW_ANHANGDR.Close()
             MsgBox(ex.ToString, MsgBoxStyle.Critical, "Fehler in Load_WWW_ANHANG")
         End Try
     End Sub
@@ -69,9 +71,9 @@ Public Class WWW_ANHANGListe
     Public Sub Shift_Bilder(ByVal Shiftcount As Long)
 
 
-        Dim Pos1 As Long = 1
-        Dim Pos2 As Long = 2
-        Dim Pos3 As Long = 3
+        Dim Pos1 As Long = 0
+        Dim Pos2 As Long = 1
+        Dim Pos3 As Long = 2
         Dim myBild As CALTEZO.WWW_ANHANG
 
         If lstWWW_ANHANG.Count < 3 Then
