@@ -48,6 +48,7 @@ Public Class ZAHLPLANListe
         Exit Sub
 
 ERR_Load_ZAHLPLAN:
+        If Not rs Is Nothing AndAlso Not rs.IsClosed Then rs.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ZAHLPLAN")
     End Sub
 
