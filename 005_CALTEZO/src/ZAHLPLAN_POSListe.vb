@@ -48,6 +48,7 @@ Public Class ZAHLPLAN_POSListe
 		Exit Sub
 		
 SQLerror: 
+		If Not mDR Is Nothing AndAlso Not mDR.IsClosed Then mDR.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ZAHLPLAN_POS")
 	End Sub
 	
