@@ -127,6 +127,7 @@ Err_Insert:
 		Return mobjZAHLUNG
 		
 ERR_Read: 
+		If Not mDR Is Nothing AndAlso Not mDR.IsClosed Then mDR.Close()
 		MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ZAHLUNG")
 		Return Nothing
 	End Function
