@@ -39,6 +39,7 @@ Public Class ZAHLUNGListe
         dr.Close()
         Exit Sub
 Fehler:
+        If Not dr Is Nothing Then dr.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ZAHLUNG")
     End Sub
 
