@@ -47,18 +47,18 @@ Public Class ZREPORT16
            ' Date.MinValue.
            cmdInsert.Parameters.AddWithValue("@DatumSort", CStr(mZREPORT16.DatumSort))
 
-           If syFunktionen.OleCommand(cmdInsert, "ZREPORT15") = False Then Return False
+           If syFunktionen.OleCommand(cmdInsert, "ZREPORT16") = False Then Return False
 
            Return True
 
 Insert_ZREPORT16_Error:
 
            If syFunktionen.DupKeyError(Err.Description) Then
-               MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", MsgBoxStyle.Critical, "Fehler in Insert ZREPORT15")
+               MsgBox("Satz mit diesem Schlüssel ist bereits vorhanden", MsgBoxStyle.Critical, "Fehler in Insert ZREPORT16")
                Return False
            End If
 
-           MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, "Fehler in Insert ZREPORT15")
+           MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, "Fehler in Insert ZREPORT16")
            Return False
 
        End Function
