@@ -248,8 +248,8 @@ Err_Handler:
     mCommand.ExecuteNonQuery()
 
     ' This column list has its own order, differing from Insert_ZREPORT18, and must stay paired
-    ' with the VALUES entries below it. DatumAktualisierung receives Now() converted to text, so
-    ' its format follows the current culture and the database has to accept that format.
+    ' with the VALUES entries below it. DatumAktualisierung receives Now() as a bound date
+    ' parameter, so no text format is involved.
     mSQLcmd = "INSERT INTO ZREPORT18aw (ReportUser, PJbereich, PJprojektnr, PJname, PJkurzzeichen, PJort, PJbauherr, PJstatus, " & _
              "PJwährung, PJfinanzierung, PJvksperre, PJbasvst, Uegabe, GSTflaeche, WFstk, WFges, GWstk, GWges, " & _
              "APges, NWges, WFvk, GWvk, APvk, NWvk, WFpr, GWpr, APpr, NWpr, Grundkosten, Errichtungskosten, " & _
@@ -330,9 +330,9 @@ Err_Handler:
              gAZ & StrFld(mZREPORT18.IstK) & gAZ & ", " & _
              "?, " & _
              "?, " & _
-             gAZ & Now() & gAZ & ")"
+             "?)"
 
-    ' The same positional rule applies: 15 "?" marks bound by these 15 calls in this order.
+    ' The same positional rule applies: 16 "?" marks bound by these 16 calls in this order.
     mCommand = New OleDb.OleDbCommand(mSQLcmd, gCnn)
     mCommand.Parameters.AddWithValue("@ReportUser", If(gWinUser, ""))
     mCommand.Parameters.AddWithValue("@PJbereich", If(mZREPORT18.PJbereich, ""))
@@ -349,6 +349,7 @@ Err_Handler:
     mCommand.Parameters.AddWithValue("@SORT", If(mZREPORT18.SORT, ""))
     mCommand.Parameters.AddWithValue("@Stand", If(mZREPORT18.Stand, ""))
     mCommand.Parameters.AddWithValue("@Stand2", If(mZREPORT18.Stand2, ""))
+    mCommand.Parameters.Add("@DatumAktualisierung", OleDb.OleDbType.Date).Value = Now()
     ' The statement runs directly rather than through OleCommand. The method reports True whenever
     ' no error is raised, whatever the number of affected rows.
     mCommand.ExecuteNonQuery()
