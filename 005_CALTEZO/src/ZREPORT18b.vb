@@ -236,6 +236,14 @@ Public Class ZREPORT18bListe
             mZR18b.WEanz = CheckDBNull(mRd.Item("WEanz"), enumObjectType.LngType)
             mZR18b.WEkum = CheckDBNull(mRd.Item("WEkum"), enumObjectType.DblType)
 
+            mZR18b.GSges = CheckDBNull(mRd.Item("GSges"), enumObjectType.LngType)
+            mZR18b.GSanz = CheckDBNull(mRd.Item("GSanz"), enumObjectType.LngType)
+            mZR18b.GSkum = CheckDBNull(mRd.Item("GSkum"), enumObjectType.DblType)
+
+            mZR18b.APges = CheckDBNull(mRd.Item("APges"), enumObjectType.LngType)
+            mZR18b.APanz = CheckDBNull(mRd.Item("APanz"), enumObjectType.LngType)
+            mZR18b.APkum = CheckDBNull(mRd.Item("APkum"), enumObjectType.DblType)
+
             mZR18b.Datum = CheckDBNull(mRd.Item("Datum"), enumObjectType.StrType)
             mZR18b.DatumSort = CheckDBNull(mRd.Item("DatumSort"), enumObjectType.StrType)
 
@@ -248,6 +256,7 @@ Public Class ZREPORT18bListe
         Exit Sub
 
 errHandler:
+        If mRd IsNot Nothing AndAlso Not mRd.IsClosed Then mRd.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ZREPORT18b")
 
     End Sub
