@@ -22,7 +22,7 @@ Public Class ZREPORT19
             mCmd = New OleDb.OleDbCommand(mSQLstr, gCnn)
             mCmd.Parameters.AddWithValue("?", CStr(Z19.TMPmngid))
             mCmd.Parameters.AddWithValue("?", Z19.TMPfile & "")
-            mCmd.ExecuteNonQuery()
+            If Not OleCommand(mCmd, "ZREPORT19") Then Return False
 
             Insert_ZREPORT19 = True
         Catch
