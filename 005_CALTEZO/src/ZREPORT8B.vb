@@ -121,6 +121,7 @@ L0:
         Else
             MsgBox("Fehler: " & Err.Number & " - " & Err.Description, MsgBoxStyle.Critical, "Fehler in Insert ZREPORT8B")
         End If
+        If sDr IsNot Nothing AndAlso Not sDr.IsClosed Then sDr.Close()
         Return False
 
     End Function
