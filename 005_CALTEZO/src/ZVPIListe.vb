@@ -43,6 +43,9 @@ Public Class ZVPIListe
         Exit Sub
 
 Meldung:
+        If Not myReader Is Nothing Then
+            If Not myReader.IsClosed Then myReader.Close()
+        End If
         MsgBox(Err().Number & " " & Err().Description, MsgBoxStyle.Critical, "Fehler in Load_ZVPI")
         Exit Sub
     End Sub
