@@ -55,6 +55,7 @@ Public Class PGMUPDATEListe
 
         Exit Sub
 errHNDL:
+        If Not rsACCESS Is Nothing Then rsACCESS.Close()
         Call MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PGMUPDATE")
     End Sub
     ''' <summary>
@@ -99,6 +100,7 @@ errHNDL:
 
         Exit Sub
 errHNDL:
+        If Not rsACCESS Is Nothing Then rsACCESS.Close()
         Call MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_PGMUPDATE")
     End Sub
     ''' <summary>
