@@ -48,6 +48,7 @@ Public Class GEWERK_VORLAGE_POSListe
       Exit Sub
 
 Err_load_GEWERK_VORLAGE_POS_Liste:
+      If Not gReader Is Nothing AndAlso Not gReader.IsClosed Then gReader.Close()
       MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GEWERK_VORLAGE_POS")
    End Sub
    Public Function Get_GEWERK_VORLAGE_POS(ByVal mGWPgwvorlage As Long) As GEWERK_VORLAGE_POS
@@ -102,6 +103,7 @@ Public Class GEWFSTListe
       Exit Sub
 
 Err_load_GEWFST_Liste:
+      If Not gReader Is Nothing AndAlso Not gReader.IsClosed Then gReader.Close()
       MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GEWFST")
    End Sub
    Public Function Get_GEWFST(ByVal mGFSprojektnr As Long) As GEWFST
