@@ -833,6 +833,7 @@ Public Class WVERTRAG
         End If
         Return True
 Err_WVERTRAG:
+        If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete_WVERTRAG")
         Return False
     End Function
@@ -972,6 +973,7 @@ Err_WVERTRAG:
         x = x & ", WVarbbeginn = " & TextParam(Command, mWVERTRAG.WVarbbeginn)
         x = x & ", WVfertigstellung = " & TextParam(Command, mWVERTRAG.WVfertigstellung)
         x = x & ", WVbauleiter = " & gAZ & mWVERTRAG.WVbauleiter & gAZ & ""
+        x = x & ", WVlaufzeitBG = " & gAZ & mWVERTRAG.WVlaufzeitBG & gAZ & ""
         x = x & ", WVhaftrl = " & gAZ & StrFld(mWVERTRAG.WVhaftrl) & gAZ & ""
         x = x & ", WVhaftrlbez = " & TextParam(Command, mWVERTRAG.WVhaftrlbez)
         x = x & ", WVintern = " & TextParam(Command, mWVERTRAG.WVintern)
@@ -1502,6 +1504,7 @@ Err_WVERTRAG:
         Reader.Close()
         Return mWVERTRAG
 Err_WVERTRAG:
+        If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_WVERTRAG")
         Return Nothing
     End Function
@@ -1574,6 +1577,7 @@ Err_WVERTRAG:
         Reader.Close()
         Return 0
 Err_WVERTRAG:
+        If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in GetF_WVadnr")
         Return 0
     End Function
