@@ -400,4 +400,21 @@ Public Class RegelTests
         Assert.Equal(84000D, Isteinnahme(xPJ, 4))
         Assert.Equal(0D, Isteinnahme(xPJ, 1))
     End Sub
+
+    <Fact>
+    Public Sub Projektdaten_Neuaufbau_der_Projektrechte_laesst_Rechte_fremder_Benutzer()
+        Dim xPJ = NeuesProjekt("Rechte")
+        Dim xBereich = "B" & A_BO.GetNewRecordID("USR")
+        Dim xFremd = "F" & A_BO.GetNewRecordID("USR")
+        Ausfuehren("INSERT INTO BENUTZER_BER (USBbenutzer, USBbereich) VALUES ('" & xBereich & "', '1')")
+        For Each xName In {xBereich, xFremd}
+            Dim xPJU As New PROJEKT_USR
+            xPJU.PJUprojektnr = xPJ.PJprojektnr
+            xPJU.PJUbenutzer = xName
+            Assert.True(xPJU.Insert_PROJEKT_USR(xPJU))
+        Next
+        Assert.True(PROJEKT_USR.Gen_PROJEKT_USR_PJ(xPJ.PJprojektnr))
+        Assert.Equal("*", Wert("SELECT PJUberechtigung FROM PROJEKT_USR WHERE PJUprojektnr = ? AND PJUbenutzer = ?", xPJ.PJprojektnr, xBereich))
+        Assert.Equal(1L, CLng(Wert("SELECT COUNT(*) FROM PROJEKT_USR WHERE PJUprojektnr = ? AND PJUbenutzer = ?", xPJ.PJprojektnr, xFremd)))
+    End Sub
 End Class
