@@ -417,4 +417,19 @@ Public Class RegelTests
         Assert.Equal("*", Wert("SELECT PJUberechtigung FROM PROJEKT_USR WHERE PJUprojektnr = ? AND PJUbenutzer = ?", xPJ.PJprojektnr, xBereich))
         Assert.Equal(1L, CLng(Wert("SELECT COUNT(*) FROM PROJEKT_USR WHERE PJUprojektnr = ? AND PJUbenutzer = ?", xPJ.PJprojektnr, xFremd)))
     End Sub
+
+    <Fact>
+    Public Sub Projektdaten_Einheitensumme_zaehlt_Planeinheiten_ohne_Isteinheiten()
+        Dim xPJ = NeuesProjekt("Einheiten")
+        For xLfd = 1 To 2
+            Dim xPQ As New PROJEKT_LQ
+            xPQ.PQprojektnr = xPJ.PJprojektnr
+            xPQ.PQlfd = xLfd
+            xPQ.PQquartal = New Date(Today.Year, 3 * xLfd - 2, 1)
+            xPQ.PQplanEH = 10 * xLfd
+            Assert.True(xPQ.Insert_PROJEKT_LQ(xPQ))
+        Next
+        Ausfuehren("UPDATE PROJEKT_LQ SET PQistEH = NULL WHERE PQprojektnr = " & xPJ.PJprojektnr)
+        Assert.Equal(30L, New PROJEKT_LQListe().SumEH_PROJEKT_LQ(xPJ.PJprojektnr))
+    End Sub
 End Class
