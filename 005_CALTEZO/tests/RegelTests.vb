@@ -432,4 +432,20 @@ Public Class RegelTests
         Ausfuehren("UPDATE PROJEKT_LQ SET PQistEH = NULL WHERE PQprojektnr = " & xPJ.PJprojektnr)
         Assert.Equal(30L, New PROJEKT_LQListe().SumEH_PROJEKT_LQ(xPJ.PJprojektnr))
     End Sub
+
+    <Fact>
+    Public Sub Projektdaten_Adresszuordnung_mit_vorhandenem_Schluessel_geht_auf_neuen_Werkvertrag()
+        Dim xPJ = NeuesProjekt("Zuordnung")
+        Dim xAlt = A_BO.GetNewRecordID("WV"), xNeu = A_BO.GetNewRecordID("WV")
+        Dim xPJA As New PROJEKT_AD
+        xPJA.PJAprojektnr = xPJ.PJprojektnr
+        xPJA.PJAadnr = NeueAdresse("Bauleiter").ADadnr
+        xPJA.PJAarbeiten = "0"
+        xPJA.PJAgewgruppe = ""
+        xPJA.PJAgewerknr = ""
+        xPJA.PJAwvnr = xAlt
+        Assert.True(xPJA.Insert_PROJEKT_AD(xPJA))
+        Assert.True(xPJA.Insert_PROJEKT_AD_WV(xPJA, xNeu))
+        Assert.Equal(xNeu, CLng(Wert("SELECT PJAwvnr FROM PROJEKT_AD WHERE PJAprojektnr = ?", xPJ.PJprojektnr)))
+    End Sub
 End Class
