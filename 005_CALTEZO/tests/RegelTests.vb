@@ -448,4 +448,22 @@ Public Class RegelTests
         Assert.True(xPJA.Insert_PROJEKT_AD_WV(xPJA, xNeu))
         Assert.Equal(xNeu, CLng(Wert("SELECT PJAwvnr FROM PROJEKT_AD WHERE PJAprojektnr = ?", xPJ.PJprojektnr)))
     End Sub
+
+    <Fact>
+    Public Sub Zeitstand_einer_Einheit_wird_geaendert_und_geloescht()
+        Dim xPJ = NeuesProjekt()
+        Dim xZ As New TOPZST
+        xZ.TZSprojektnr = xPJ.PJprojektnr
+        xZ.TZSeinheitennr = "Z1"
+        xZ.TZSart = "A"
+        xZ.TZSdatum = New Date(2024, 3, 15)
+        xZ.TZSwert = 10
+        Assert.True(xZ.Insert_TOPZST(xZ))
+        xZ = xZ.Read_TOPZST(xPJ.PJprojektnr, "Z1", "A", New Date(2024, 3, 15))
+        xZ.TZSwert = 12.5D
+        Assert.True(xZ.Update_TOPZST(xZ, xZ.TZSdatum))
+        Assert.Equal(12.5D, CDec(Wert("SELECT TZSwert FROM TOPZST WHERE TZSprojektnr = ?", xPJ.PJprojektnr)))
+        Assert.True(xZ.Delete_TOPZST(xZ))
+        Assert.Equal(0L, CLng(Wert("SELECT COUNT(*) FROM TOPZST WHERE TZSprojektnr = ?", xPJ.PJprojektnr)))
+    End Sub
 End Class
