@@ -466,4 +466,12 @@ Public Class RegelTests
         Assert.True(xZ.Delete_TOPZST(xZ))
         Assert.Equal(0L, CLng(Wert("SELECT COUNT(*) FROM TOPZST WHERE TZSprojektnr = ?", xPJ.PJprojektnr)))
     End Sub
+
+    <Fact>
+    Public Sub Automatische_WBF_mit_Cent_wird_gespeichert()
+        Dim xT = NeueEinheit(NeuesProjekt(), "W1")
+        xT.TOPwbfauto = 1234.5D
+        Assert.True(xT.Update_TOPS_Wbf(xT))
+        Assert.Equal(1234.5D, CDec(Wert("SELECT TOPwbfauto FROM TOPS WHERE TOPprojektnr = ?", xT.TOPprojektnr)))
+    End Sub
 End Class
