@@ -248,8 +248,8 @@ Err_:
          & "STfreiusr = ?  " _
          & "WHERE STstoreid = ?"
         myCmd = New OleDbCommand(strSQL, gCnn)
-        AddParam(myCmd, mSYSTORE.STfreidat)
-        AddParam(myCmd, mSYSTORE.STfreiusr)
+        AddParam(myCmd, Now)
+        AddParam(myCmd, gWinUser)
         AddParam(myCmd, mSYSTORE.STfreidat)
         AddParam(myCmd, mSYSTORE.STfreiusr)
         AddParam(myCmd, mSYSTORE.STstoreid)
@@ -511,6 +511,7 @@ Err_:
         Return result
 
 Err_:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_SYSTORE")
         Return Nothing
     End Function
@@ -878,6 +879,7 @@ Err_:
         myReader.Close()
         Return Nothing
 Err_:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_STtitel")
         Return Nothing
     End Function
@@ -901,6 +903,7 @@ Err_:
         myReader.Close()
         Return Nothing
 Err_:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_STdescription")
         Return Nothing
     End Function
@@ -924,6 +927,7 @@ Err_:
         myReader.Close()
         Return Nothing
 Err_:
+        If myReader IsNot Nothing AndAlso Not myReader.IsClosed Then myReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_STfilename")
         Return Nothing
     End Function
