@@ -474,4 +474,16 @@ Public Class RegelTests
         Assert.True(xT.Update_TOPS_Wbf(xT))
         Assert.Equal(1234.5D, CDec(Wert("SELECT TOPwbfauto FROM TOPS WHERE TOPprojektnr = ?", xT.TOPprojektnr)))
     End Sub
+
+    <Fact>
+    Public Sub Freigabe_eines_Dokuments_setzt_den_Aenderungsstempel()
+        Dim xST = New SYSTORE().Read_SYSTORE(NeueDatei(0, "Plan").STstoreid)
+        xST.STfreidat = New Date(2024, 1, 15)
+        xST.STfreiusr = "Pruefer"
+        Assert.True(xST.Update_SYSTORE_Freigabe(xST))
+        Dim xNeu = New SYSTORE().Read_SYSTORE(xST.STstoreid)
+        Assert.Equal("Pruefer", xNeu.STfreiusr)
+        Assert.Equal(gWinUser, xNeu.STaeuser)
+        Assert.Equal(Today, xNeu.STaeda.Date)
+    End Sub
 End Class
