@@ -504,6 +504,7 @@ L0:
         Return mWIEDERVORLAGErec
 
 L0:
+        If tmpReader IsNot Nothing AndAlso Not tmpReader.IsClosed Then tmpReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_WIEDERVORLAGE")
         Return Nothing
 
@@ -559,6 +560,7 @@ L0:
         Return mWIEDERVORLAGErec
 
 L0:
+        If tmpReader IsNot Nothing AndAlso Not tmpReader.IsClosed Then tmpReader.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_WIEDERVORLAGE")
         Return Nothing
 
