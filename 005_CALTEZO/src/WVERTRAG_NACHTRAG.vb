@@ -253,6 +253,7 @@ Err_Insert_WVERTRAG_NACHTRAG:
         Return mWVERTRAG_NACHTRAG
 
 Err_Read_WVERTRAG_NACHTRAG:
+        If Not mWVERTRAG_NACHTRAGrd Is Nothing AndAlso Not mWVERTRAG_NACHTRAGrd.IsClosed Then mWVERTRAG_NACHTRAGrd.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_WVERTRAG_NACHTRAG")
         Return Nothing
 
