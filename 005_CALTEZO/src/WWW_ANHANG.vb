@@ -191,6 +191,7 @@ Err_Insert:
         Return mWWW_ANHANG
 
 Err_Read:
+        If Not DataRead Is Nothing AndAlso Not DataRead.IsClosed Then DataRead.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_WWW_ANHANG")
         Return Nothing
     End Function
