@@ -218,6 +218,7 @@ Error_Handler:
         Return mZAHLPLAN
 
 Error_Handler:
+        If Not mReader Is Nothing AndAlso Not mReader.IsClosed Then mReader.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ZAHLPLAN")
         Return Nothing
 
@@ -424,6 +425,7 @@ Error_Handler:
         Exit Function
 
 Error_Handler:
+        If Not mReader Is Nothing AndAlso Not mReader.IsClosed Then mReader.Close()
         MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Get_ZPKbezeichnung")
         Return Nothing
 
