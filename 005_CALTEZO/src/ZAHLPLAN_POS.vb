@@ -335,6 +335,7 @@ L0:
         Ret.Close()
         Return mZAHLPLAN_POS
 L0:
+        If Not Ret Is Nothing AndAlso Not Ret.IsClosed Then Ret.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_ZAHLPLAN_POS")
         Return Nothing
 
