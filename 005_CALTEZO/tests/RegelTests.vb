@@ -486,4 +486,13 @@ Public Class RegelTests
         Assert.Equal(gWinUser, xNeu.STaeuser)
         Assert.Equal(Today, xNeu.STaeda.Date)
     End Sub
+
+    <Fact>
+    Public Sub Laufzeit_der_Bankgarantie_wird_beim_Aendern_des_Werkvertrags_gespeichert()
+        Dim xWV = NeuerWerkvertrag(NeuesProjekt(), NeueAdresse("Garant"), 5000)
+        xWV = New WVERTRAG().Read_WVERTRAG(xWV.WVwvnr)
+        xWV.WVlaufzeitBG = 36
+        Assert.True(xWV.Update_WVERTRAG(xWV))
+        Assert.Equal(36L, New WVERTRAG().Read_WVERTRAG(xWV.WVwvnr).WVlaufzeitBG)
+    End Sub
 End Class
