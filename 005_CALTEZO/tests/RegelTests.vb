@@ -495,4 +495,24 @@ Public Class RegelTests
         Assert.True(xWV.Update_WVERTRAG(xWV))
         Assert.Equal(36L, New WVERTRAG().Read_WVERTRAG(xWV.WVwvnr).WVlaufzeitBG)
     End Sub
+
+    <Fact>
+    Public Sub Die_drei_ersten_Bilder_eines_Projekts_werden_reihum_verschoben()
+        Dim xPJ = NeuesProjekt()
+        Dim xIds As New List(Of String)
+        For i = 1 To 3
+            Dim xWA As New WWW_ANHANG
+            xWA.WAprojektnr = xPJ.PJprojektnr
+            xWA.WAeinheitennr = ""
+            xWA.WAstoreid = CStr(NeueDatei(0, "Bild " & i).STstoreid)
+            xWA.WAbereich = "B"
+            xWA.WAsort = i
+            Assert.True(xWA.Insert_WWW_ANHANG(xWA))
+            xIds.Add(xWA.WAstoreid)
+        Next
+        Dim xListe As New WWW_ANHANGListe
+        xListe.Load_WWW_ANHANG_Liste("", "WHERE WAprojektnr = " & xPJ.PJprojektnr & " ORDER BY WAsort")
+        xListe.Shift_Bilder(2)
+        Assert.Equal({xIds(1), xIds(2), xIds(0)}, {0L, 1L, 2L}.Select(Function(k) CStr(xListe.Get_WWW_ANHANG(k).WAstoreid)))
+    End Sub
 End Class
