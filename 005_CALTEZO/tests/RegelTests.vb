@@ -515,4 +515,17 @@ Public Class RegelTests
         xListe.Shift_Bilder(2)
         Assert.Equal({xIds(1), xIds(2), xIds(0)}, {0L, 1L, 2L}.Select(Function(k) CStr(xListe.Get_WWW_ANHANG(k).WAstoreid)))
     End Sub
+
+    <Fact>
+    Public Sub Berichtszeile_18b_liest_Geschaefte_und_Abstellplaetze()
+        Dim xZ As New ZREPORT18b
+        xZ.PJprojektnr = NeuesProjekt().PJprojektnr
+        xZ.GSges = 4
+        xZ.APkum = 2.5
+        Assert.True(xZ.Insert_ZREPORT18b(xZ))
+        Dim xListe As New ZREPORT18bListe
+        xListe.Load_ZREPORT18b_Liste("", "WHERE PJprojektnr = " & xZ.PJprojektnr)
+        Assert.Equal(4L, xListe.Get_ZR18b(1).GSges)
+        Assert.Equal(2.5, xListe.Get_ZR18b(1).APkum)
+    End Sub
 End Class
