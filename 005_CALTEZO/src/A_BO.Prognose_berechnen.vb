@@ -33,19 +33,19 @@ Partial Public Class A_BO
         Dim lReturn(8) As Double
 
         ' Example: WVvs_netto 10000 and WVnt_netto 2000 at WVwkurs 1 give 12000.00 before Runden.
-        lWVSN = Runden(CDbl(GCON.syFunktionen.MathRound((WV.WVvs_netto + WV.WVnt_netto) * WV.WVwkurs, 2)))                          'Auftragswert netto Original
+        lWVSN = Runden(GCON.syFunktionen.MathRound((WV.WVvs_netto + WV.WVnt_netto) * WV.WVwkurs, 2))                          'Auftragswert netto Original
 
-        lWVST = Runden(CDbl(GCON.syFunktionen.MathRound((WV.WVvs_brutto + WV.WVnt_brutto) * WV.WVwkurs, 2)))                        'Auftragswert brutto Original
+        lWVST = Runden(GCON.syFunktionen.MathRound((WV.WVvs_brutto + WV.WVnt_brutto) * WV.WVwkurs, 2))                        'Auftragswert brutto Original
 
         lVergeber = 0
 
         lNachtrag = 0
         lNachtrag_Brutto = 0
 
-        lWVNSN = Runden(CDbl(GCON.syFunktionen.MathRound(WV.WVnt_netto * WV.WVwkurs, 2)))                                           'Auftragswert netto Nachtrag
+        lWVNSN = Runden(GCON.syFunktionen.MathRound(WV.WVnt_netto * WV.WVwkurs, 2))                                           'Auftragswert netto Nachtrag
         lVergeber_Verrechnung = 0
 
-        lWVNST = Runden(CDbl(GCON.syFunktionen.MathRound(WV.WVnt_brutto * WV.WVwkurs, 2)))                                          'Auftragswert brutto Nachtrag
+        lWVNST = Runden(GCON.syFunktionen.MathRound(WV.WVnt_brutto * WV.WVwkurs, 2))                                          'Auftragswert brutto Nachtrag
         lVergeber_Brutto = 0
         lVergeber_Verrechnung_Brutto = 0
 
@@ -86,30 +86,30 @@ Partial Public Class A_BO
                 ' Basis "1" always uses the undiminished order value, so the row order does not
                 ' matter for these rows.
                 If lWVEA.WVEberbassr = "1" Then
-                    lVergeber = lVergeber + Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2)))              'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original
-                    lVergeber_Brutto = lVergeber_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2))) 'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Original
+                    lVergeber = lVergeber + Runden(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2))              'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original
+                    lVergeber_Brutto = lVergeber_Brutto + Runden(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2)) 'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Original
 
-                    lVergeber_Verrechnung = lVergeber_Verrechnung + Runden(CDbl(GCON.syFunktionen.MathRound(lWVNSN * lWVEA.WVEprozent / 100, 2)))                 'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Nachtrag
-                    lVergeber_Verrechnung_Brutto = lVergeber_Verrechnung_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVNST * lWVEA.WVEprozent / 100, 2)))  'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Nachtrag
+                    lVergeber_Verrechnung = lVergeber_Verrechnung + Runden(GCON.syFunktionen.MathRound(lWVNSN * lWVEA.WVEprozent / 100, 2))                 'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Nachtrag
+                    lVergeber_Verrechnung_Brutto = lVergeber_Verrechnung_Brutto + Runden(GCON.syFunktionen.MathRound(lWVNST * lWVEA.WVEprozent / 100, 2))  'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Nachtrag
 
                 Else
                     ' Each of the four totals compounds only on itself, so net and gross stay
                     ' independent and can differ by rounding.
-                    lVergeber = lVergeber + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2)))                'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original minus bisheriger Vergebervertrag
-                    lVergeber_Brutto = lVergeber_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2)))   'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Original minus bisheriger Vergebervertrag
+                    lVergeber = lVergeber + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2))                'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original minus bisheriger Vergebervertrag
+                    lVergeber_Brutto = lVergeber_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2))   'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Original minus bisheriger Vergebervertrag
 
-                    lVergeber_Verrechnung = lVergeber_Verrechnung + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung) * lWVEA.WVEprozent / 100, 2)))                'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Nachtrag minus bisheriger Vergebervertrag
-                    lVergeber_Verrechnung_Brutto = lVergeber_Verrechnung_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto) * lWVEA.WVEprozent / 100, 2))) 'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Nachtrag minus bisheriger Vergebervertrag
+                    lVergeber_Verrechnung = lVergeber_Verrechnung + Runden(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung) * lWVEA.WVEprozent / 100, 2))                'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Nachtrag minus bisheriger Vergebervertrag
+                    lVergeber_Verrechnung_Brutto = lVergeber_Verrechnung_Brutto + Runden(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto) * lWVEA.WVEprozent / 100, 2)) 'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Nachtrag minus bisheriger Vergebervertrag
 
                 End If
             Else
                 ' A row with WVEprozent 0 is a lump sum in contract currency. It raises only the
                 ' Original totals; the Nachtrag-based totals lVergeber_Verrechnung and its gross
                 ' stay unchanged.
-                lVergeber = lVergeber + Runden(CDbl(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs, 2)))               'Vergebervertrag für Verrechnung Pauschalbetrag netto laut Original
+                lVergeber = lVergeber + Runden(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs, 2))               'Vergebervertrag für Verrechnung Pauschalbetrag netto laut Original
                 ' Example: 1000 at WVwkurs 1 and WVustproz 8.1 gives 1000 * 108.1 / 100 = 1081.00
                 ' gross.
-                lVergeber_Brutto = lVergeber_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs * ((WV.WVustproz + 100) / 100), 2))) 'Vergebervertrag für Verrechnung Pauschalbetrag brutto laut Original
+                lVergeber_Brutto = lVergeber_Brutto + Runden(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs * ((WV.WVustproz + 100) / 100), 2)) 'Vergebervertrag für Verrechnung Pauschalbetrag brutto laut Original
             End If
         Next
 
@@ -135,63 +135,63 @@ Partial Public Class A_BO
                 Select Case lWVEA.WVEberbassr                       'Bezugsgröße..
                     Case "1"
                         '% von Auftragswert netto laut Original
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2))
                         '% von Auftragswert brutto laut Original
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2))
 
                         '% von Auftragswert netto laut Nachtrag
-                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(CDbl(GCON.syFunktionen.MathRound(lWVNSN * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(GCON.syFunktionen.MathRound(lWVNSN * lWVEA.WVEprozent / 100, 2))
                         '% von Auftragswert brutto laut Nachtrag
-                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVNST * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(GCON.syFunktionen.MathRound(lWVNST * lWVEA.WVEprozent / 100, 2))
                     Case "3"
                         '% von Auftragswert abzgl. Vergebervertrag
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2)))
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2))
 
-                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung) * lWVEA.WVEprozent / 100, 2)))
-                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung) * lWVEA.WVEprozent / 100, 2))
+                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                     ' The Belassungs amounts are assigned, not added, so each "3a" row recomputes
                     ' them from WVskonto1 for its own use only.
                     Case "3a"
                         'Belassungsprozent  netto laut Original
-                        lBelassungsprozent = Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * CDbl(WV.WVskonto1) / 100, 2)))
+                        lBelassungsprozent = Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * CDbl(WV.WVskonto1) / 100, 2))
                         'Belassungsprozent  brutto laut Original
-                        lBelassungsprozent_Brutto = Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * CDbl(WV.WVskonto1) / 100, 2)))
+                        lBelassungsprozent_Brutto = Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * CDbl(WV.WVskonto1) / 100, 2))
                         'Vergabesumme netto laut Original minus Skontoabzug
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lBelassungsprozent) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lBelassungsprozent) * lWVEA.WVEprozent / 100, 2))
                         'Vergabesumme brutto laut Original minus Skontoabzug
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lBelassungsprozent_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lBelassungsprozent_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                         'Belassungsprozent netto laut Nachtrag
-                        lBelassungsprozent_Nachtrag = Runden(CDbl(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung) * CDbl(WV.WVskonto1) / 100, 2)))
+                        lBelassungsprozent_Nachtrag = Runden(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung) * CDbl(WV.WVskonto1) / 100, 2))
                         'Belassungsprozent brutto laut Nachtrag
-                        lBelassungsprozent_Nachtrag_Brutto = Runden(CDbl(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto) * CDbl(WV.WVskonto1) / 100, 2)))
+                        lBelassungsprozent_Nachtrag_Brutto = Runden(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto) * CDbl(WV.WVskonto1) / 100, 2))
 
                         'Vergabesumme netto laut Nachtrag minus Skontoabzug
-                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung - lBelassungsprozent_Nachtrag) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung - lBelassungsprozent_Nachtrag) * lWVEA.WVEprozent / 100, 2))
                         'Vergabesumme brutto laut Nachtrag minus Skontoabzug
-                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto - lBelassungsprozent_Nachtrag_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto - lBelassungsprozent_Nachtrag_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                     ' This case uses lNachtrag as summed by the earlier rows, so it must stay
                     ' after them in WVEeanr order.
                     Case "7"
                         '% von Vergabesumme netto laut Original minus Vergebervertrag und Nachtragssumme
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lNachtrag) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lNachtrag) * lWVEA.WVEprozent / 100, 2))
                         '% von Vergabesumme brutto laut Original minus Vergebervertrag und Nachtragssumme
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lNachtrag_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lNachtrag_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                         '% von Vergabesumme netto laut Nachtrag minus Vergebervertrag und Nachtragssumme
-                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung - lNachtrag_Skontosumme) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme = lNachtrag_Skontosumme + Runden(GCON.syFunktionen.MathRound((lWVNSN - lVergeber_Verrechnung - lNachtrag_Skontosumme) * lWVEA.WVEprozent / 100, 2))
                         '% von Vergabesumme brutto laut Nachtrag minus Vergebervertrag und Nachtragssumme
-                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto - lNachtrag_Skontosumme_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Skontosumme_Brutto = lNachtrag_Skontosumme_Brutto + Runden(GCON.syFunktionen.MathRound((lWVNST - lVergeber_Verrechnung_Brutto - lNachtrag_Skontosumme_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                 End Select
             Else
                 ' A lump sum here also reaches only the Original totals, not
                 ' lNachtrag_Skontosumme.
-                lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs, 2)))
-                lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs * ((WV.WVustproz + 100) / 100), 2)))
+                lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs, 2))
+                lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound(lWVEA.WVEbetrag * WV.WVwkurs * ((WV.WVustproz + 100) / 100), 2))
             End If
         Next
 
@@ -212,35 +212,35 @@ Partial Public Class A_BO
                 ' Nachtrag deductions. Example: 10000 - 500 - 200 = 9300, minus 2% of 9300 (186)
                 ' gives 9114.
                 lWVSN = lWVSN - lVergeber - lNachtrag                                           'Auftragswert netto
-                lWVSN = lWVSN - Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2))) 'Auftragswert -  Belassungsbetrag netto laut Original
+                lWVSN = lWVSN - Runden(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2)) 'Auftragswert -  Belassungsbetrag netto laut Original
 
                 lWVST = lWVST - lVergeber_Brutto - lNachtrag_Brutto                                           'Auftragswert brutto
-                lWVST = lWVST - Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2))) 'Auftragswert -  Belassungsbetrag brutto laut Original
+                lWVST = lWVST - Runden(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2)) 'Auftragswert -  Belassungsbetrag brutto laut Original
 
 
                 lWVNSN = lWVNSN - lVergeber_Verrechnung - lNachtrag_Skontosumme                                           'Auftragswert netto
-                lWVNSN = lWVNSN - Runden(CDbl(GCON.syFunktionen.MathRound(lWVNSN * CDbl(WV.WVskonto1) / 100, 2))) 'Auftragswert -  Belassungsbetrag netto laut Nachtrag
+                lWVNSN = lWVNSN - Runden(GCON.syFunktionen.MathRound(lWVNSN * CDbl(WV.WVskonto1) / 100, 2)) 'Auftragswert -  Belassungsbetrag netto laut Nachtrag
 
                 lWVNST = lWVNST - lVergeber_Verrechnung_Brutto - lNachtrag_Skontosumme_Brutto                                           'Auftragswert brutto
-                lWVNST = lWVNST - Runden(CDbl(GCON.syFunktionen.MathRound(lWVNST * CDbl(WV.WVskonto1) / 100, 2))) 'Auftragswert -  Belassungsbetrag brutto laut Nachtrag
+                lWVNST = lWVNST - Runden(GCON.syFunktionen.MathRound(lWVNST * CDbl(WV.WVskonto1) / 100, 2)) 'Auftragswert -  Belassungsbetrag brutto laut Nachtrag
 
             Else
                 ' Here skonto1 is taken before lNachtrag is subtracted. With the numbers above:
                 ' 9500 - 190 - 200 = 9110, which is 4 less than in the other branch.
                 lWVSN = lWVSN - lVergeber                                                    'Auftragswert netto
-                lWVSN = lWVSN - Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2)))   'Auftragswert -  Belassungsbetrag netto laut Original
+                lWVSN = lWVSN - Runden(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2))   'Auftragswert -  Belassungsbetrag netto laut Original
                 lWVSN = lWVSN - lNachtrag                                                                        'Auftragswert -  Belassungsbetrag - Nachtrag netto laut Original
 
                 lWVST = lWVST - lVergeber_Brutto                                                    'Auftragswert brutto
-                lWVST = lWVST - Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2)))   'Auftragswert brutto -  Belassungsbetrag  brutto laut Original
+                lWVST = lWVST - Runden(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2))   'Auftragswert brutto -  Belassungsbetrag  brutto laut Original
                 lWVST = lWVST - lNachtrag_Brutto                                                                        'Auftragswert brutto -  Belassungsbetrag - Nachtrag brutto laut Original
 
                 lWVNSN = lWVNSN - lVergeber_Verrechnung                                                    'Auftragswert netto
-                lWVNSN = lWVNSN - Runden(CDbl(GCON.syFunktionen.MathRound(lWVNSN * CDbl(WV.WVskonto1) / 100, 2)))   'Auftragswert netto -  Belassungsbetrag netto laut Nachtrag
+                lWVNSN = lWVNSN - Runden(GCON.syFunktionen.MathRound(lWVNSN * CDbl(WV.WVskonto1) / 100, 2))   'Auftragswert netto -  Belassungsbetrag netto laut Nachtrag
                 lWVNSN = lWVNSN - lNachtrag_Skontosumme                                                                        'Auftragswert netto -  Belassungsbetrag - Nachtrag netto laut Nachtrag
 
                 lWVNST = lWVNST - lVergeber_Verrechnung_Brutto                                                    'Auftragswert brutto
-                lWVNST = lWVNST - Runden(CDbl(GCON.syFunktionen.MathRound(lWVNST * CDbl(WV.WVskonto1) / 100, 2)))   'Auftragswert brutto -  Belassungsbetrag brutto laut Nachtrag
+                lWVNST = lWVNST - Runden(GCON.syFunktionen.MathRound(lWVNST * CDbl(WV.WVskonto1) / 100, 2))   'Auftragswert brutto -  Belassungsbetrag brutto laut Nachtrag
                 lWVNST = lWVNST - lNachtrag_Skontosumme_Brutto                                                                        'Auftragswert brutto -  Belassungsbetrag - Nachtrag brutto laut Nachtrag
 
             End If
@@ -261,11 +261,11 @@ Partial Public Class A_BO
         ' Gross results are rebuilt from the final net plus WVustproz, rounded to 2 places and
         ' then passed through Runden. Example: 9114 * 8.1% = 738.234, rounded to 738.23, or 738.25
         ' in CHF, giving 9852.25.
-        lWVST = lWVSN + Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVustproz) / 100, 2)))  'Auftragswert brutto -  Verrechnungssumme netto + USt.
-        lWVVST = lWVVSN + Runden(CDbl(GCON.syFunktionen.MathRound(lWVVSN * CDbl(WV.WVustproz) / 100, 2)))  'Auftragswert brutto -  Verrechnungssumme netto + USt.
+        lWVST = lWVSN + Runden(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVustproz) / 100, 2))  'Auftragswert brutto -  Verrechnungssumme netto + USt.
+        lWVVST = lWVVSN + Runden(GCON.syFunktionen.MathRound(lWVVSN * CDbl(WV.WVustproz) / 100, 2))  'Auftragswert brutto -  Verrechnungssumme netto + USt.
 
-        lWVNST = lWVNSN + Runden(CDbl(GCON.syFunktionen.MathRound(lWVNSN * CDbl(WV.WVustproz) / 100, 2)))  'Auftragswert brutto laut Nachtrag + USt.
-        lWVVSST = lWVVSSN + Runden(CDbl(GCON.syFunktionen.MathRound(lWVVSSN * CDbl(WV.WVustproz) / 100, 2)))  'Prognose brutto laut Nachtrag + USt.
+        lWVNST = lWVNSN + Runden(GCON.syFunktionen.MathRound(lWVNSN * CDbl(WV.WVustproz) / 100, 2))  'Auftragswert brutto laut Nachtrag + USt.
+        lWVVSST = lWVVSSN + Runden(GCON.syFunktionen.MathRound(lWVVSSN * CDbl(WV.WVustproz) / 100, 2))  'Prognose brutto laut Nachtrag + USt.
 
         ' With nUpdate False, WV is left as it was and only the array is returned.
         If nUpdate = True Then
@@ -329,8 +329,8 @@ Partial Public Class A_BO
         Dim lNT As New Werkvertrag_Nachträge(WV.WVwvnr, False, 0, True)
 
         ' The Nachtrag amounts are converted with the contract's WVwkurs before rounding.
-        lWVSN = Runden(CDbl(GCON.syFunktionen.MathRound(lNT.nt_netto * WV.WVwkurs, 2)))                          'Auftragswert netto
-        lWVST = Runden(CDbl(GCON.syFunktionen.MathRound(lNT.nt_brutto * WV.WVwkurs, 2)))                        'Auftragswert brutto
+        lWVSN = Runden(GCON.syFunktionen.MathRound(lNT.nt_netto * WV.WVwkurs, 2))                          'Auftragswert netto
+        lWVST = Runden(GCON.syFunktionen.MathRound(lNT.nt_brutto * WV.WVwkurs, 2))                        'Auftragswert brutto
 
         lVergeber = 0
         lVergeber_Brutto = 0
@@ -363,11 +363,11 @@ Partial Public Class A_BO
             lWVEA = lWVEAL.Get_WVERTRAG_EA(lCount)
             If lWVEA.WVEprozent <> 0 Then
                 If lWVEA.WVEberbassr = "1" Then
-                    lVergeber = lVergeber + Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2)))              'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original
-                    lVergeber_Brutto = lVergeber_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2)))
+                    lVergeber = lVergeber + Runden(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2))              'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original
+                    lVergeber_Brutto = lVergeber_Brutto + Runden(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2))
                 Else
-                    lVergeber = lVergeber + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2)))                'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original minus bisheriger Vergebervertrag
-                    lVergeber_Brutto = lVergeber_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2)))   'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Original minus bisheriger Vergebervertrag
+                    lVergeber = lVergeber + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2))                'Vergebervertrag für Verrechnung % vom Auftragswert netto laut Original minus bisheriger Vergebervertrag
+                    lVergeber_Brutto = lVergeber_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2))   'Vergebervertrag für Verrechnung % vom Auftragswert brutto laut Original minus bisheriger Vergebervertrag
                 End If
 
             End If
@@ -388,27 +388,27 @@ Partial Public Class A_BO
                 Select Case lWVEA.WVEberbassr                       'Bezugsgröße..
                     Case "1"
                         '% von Auftragswert netto laut Original
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2)))
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound(lWVSN * lWVEA.WVEprozent / 100, 2))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound(lWVST * lWVEA.WVEprozent / 100, 2))
                     Case "3"
                         '% von Auftragswert abzgl. Vergebervertrag
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2)))
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * lWVEA.WVEprozent / 100, 2))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                     Case "3a"
                         'Belassungsprozent  netto laut Original
-                        lBelassungsprozent = Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * CDbl(WV.WVskonto1) / 100, 2)))
+                        lBelassungsprozent = Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber) * CDbl(WV.WVskonto1) / 100, 2))
                         'Belassungsprozent  brutto laut Original
-                        lBelassungsprozent_Brutto = Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * CDbl(WV.WVskonto1) / 100, 2)))
+                        lBelassungsprozent_Brutto = Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto) * CDbl(WV.WVskonto1) / 100, 2))
                         'Vergabesumme netto laut Original minus Skontoabzug
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lBelassungsprozent) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lBelassungsprozent) * lWVEA.WVEprozent / 100, 2))
                         'Vergabesumme brutto laut Original minus Skontoabzug
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lBelassungsprozent_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lBelassungsprozent_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                     Case "7"
                         '% von Vergabesumme laut Original minus Vergebervertrag und Nachtragssumme
-                        lNachtrag = lNachtrag + Runden(CDbl(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lNachtrag) * lWVEA.WVEprozent / 100, 2)))
-                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(CDbl(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lNachtrag_Brutto) * lWVEA.WVEprozent / 100, 2)))
+                        lNachtrag = lNachtrag + Runden(GCON.syFunktionen.MathRound((lWVSN - lVergeber - lNachtrag) * lWVEA.WVEprozent / 100, 2))
+                        lNachtrag_Brutto = lNachtrag_Brutto + Runden(GCON.syFunktionen.MathRound((lWVST - lVergeber_Brutto - lNachtrag_Brutto) * lWVEA.WVEprozent / 100, 2))
 
                 End Select
             End If
@@ -422,18 +422,18 @@ Partial Public Class A_BO
         If Programmoptionen.PARKM4.x5 <> "N" Then
             If lWVS > "3" Then
                 lWVSN = lWVSN - lVergeber - lNachtrag                                           'Auftragswert netto
-                lWVSN = lWVSN - Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2))) 'Auftragswert -  Belassungsbetrag netto laut Original
+                lWVSN = lWVSN - Runden(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2)) 'Auftragswert -  Belassungsbetrag netto laut Original
 
                 lWVST = lWVST - lVergeber_Brutto - lNachtrag_Brutto                                           'Auftragswert brutto
-                lWVST = lWVST - Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2))) 'Auftragswert -  Belassungsbetrag brutto laut Original
+                lWVST = lWVST - Runden(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2)) 'Auftragswert -  Belassungsbetrag brutto laut Original
 
             Else
                 lWVSN = lWVSN - lVergeber                                                    'Auftragswert netto
-                lWVSN = lWVSN - Runden(CDbl(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2)))   'Auftragswert -  Belassungsbetrag netto laut Original
+                lWVSN = lWVSN - Runden(GCON.syFunktionen.MathRound(lWVSN * CDbl(WV.WVskonto1) / 100, 2))   'Auftragswert -  Belassungsbetrag netto laut Original
                 lWVSN = lWVSN - lNachtrag                                                                        'Auftragswert -  Belassungsbetrag - Nachtrag netto laut Original
 
                 lWVST = lWVST - lVergeber_Brutto                                                    'Auftragswert brutto
-                lWVST = lWVST - Runden(CDbl(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2)))   'Auftragswert -  Belassungsbetrag brutto laut Original
+                lWVST = lWVST - Runden(GCON.syFunktionen.MathRound(lWVST * CDbl(WV.WVskonto1) / 100, 2))   'Auftragswert -  Belassungsbetrag brutto laut Original
                 lWVST = lWVST - lNachtrag_Brutto                                                                        'Auftragswert -  Belassungsbetrag - Nachtrag brutto laut Original
             End If
         Else
@@ -514,7 +514,7 @@ Partial Public Class A_BO
                         ' extracted. Example: 1081 / 108.1 * 100 = 1000.00 net, leaving 81.00 VAT.
                         If lER.ERrevCharge <> "J" Then
                             If lER.ERnavs = 0 Then
-                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(CDbl(GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER.ERustfikt) * 100, 2)) * lER.ERwkurs)                             'abzüglich Ausgangswertsteuer
+                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER.ERustfikt) * 100, 2) * lER.ERwkurs)                             'abzüglich Ausgangswertsteuer
                                 rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl((lER.ERzahlbetrag - GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER.ERustfikt) * 100, 2)) * lER.ERwkurs))               'abzüglich Ausgangswertsteuer
                             Else
                                 ' When ERnavs is not 0, the stored ERust4 is taken as the VAT and

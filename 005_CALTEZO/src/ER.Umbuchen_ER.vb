@@ -105,8 +105,8 @@ Partial Public Class ER
                 End If
                 nGewerk = nGewerk.Read_GEWERKE(nProjektnr, nBaulos, nGewgruppe, nGewerknr)
                 If mER.ERrechnungsart <> "HR" Then
-                    nGewerk.GEWre_netto = CDbl(nGewerk.GEWre_netto) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2)))
-                    nGewerk.GEWre_ust = CDbl(nGewerk.GEWre_ust) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2)))
+                    nGewerk.GEWre_netto = CDbl(nGewerk.GEWre_netto) + Runden(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2))
+                    nGewerk.GEWre_ust = CDbl(nGewerk.GEWre_ust) + Runden(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2))
                     nGewerk.GEWre_brutto = nGewerk.GEWre_netto + nGewerk.GEWre_ust
                 End If
 
@@ -116,26 +116,26 @@ Partial Public Class ER
                         ' ERust4 and ERustproz instead of reusing the values derived from
                         ' ERustfikt. Old and new totals move by the same amount only when these
                         ' agree.
-                        nGewerk.GEWza_netto = CDbl(nGewerk.GEWza_netto) + Runden(CDbl(GCON.syFunktionen.MathRound(((mER.ERzahlbetrag / (100 + mER.ERustproz)) * 100) * mER.ERwkurs, 2)))
-                        nGewerk.GEWza_ust = CDbl(nGewerk.GEWza_ust) + Runden(CDbl(GCON.syFunktionen.MathRound((mER.ERzahlbetrag - syFunktionen.MathRound(((mER.ERzahlbetrag / (100 + mER.ERustproz)) * 100), 2)) * mER.ERwkurs, 2)))
+                        nGewerk.GEWza_netto = CDbl(nGewerk.GEWza_netto) + Runden(GCON.syFunktionen.MathRound(((mER.ERzahlbetrag / (100 + mER.ERustproz)) * 100) * mER.ERwkurs, 2))
+                        nGewerk.GEWza_ust = CDbl(nGewerk.GEWza_ust) + Runden(GCON.syFunktionen.MathRound((mER.ERzahlbetrag - syFunktionen.MathRound(((mER.ERzahlbetrag / (100 + mER.ERustproz)) * 100), 2)) * mER.ERwkurs, 2))
                         nGewerk.GEWza_brutto = nGewerk.GEWza_netto + nGewerk.GEWza_ust
                     Else
-                        nGewerk.GEWza_netto = CDbl(nGewerk.GEWza_netto) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERzahlbetrag * mER.ERwkurs, 2)))
-                        nGewerk.GEWza_ust = CDbl(nGewerk.GEWza_ust) + Runden(CDbl(GCON.syFunktionen.MathRound(((mER.ERzahlbetrag * mER.ERustproz) / 100) * mER.ERwkurs, 2)))
+                        nGewerk.GEWza_netto = CDbl(nGewerk.GEWza_netto) + Runden(GCON.syFunktionen.MathRound(mER.ERzahlbetrag * mER.ERwkurs, 2))
+                        nGewerk.GEWza_ust = CDbl(nGewerk.GEWza_ust) + Runden(GCON.syFunktionen.MathRound(((mER.ERzahlbetrag * mER.ERustproz) / 100) * mER.ERwkurs, 2))
                         nGewerk.GEWza_brutto = nGewerk.GEWza_netto + nGewerk.GEWza_ust
                     End If
                 End If
 
-                nGewerk.GEWvs_netto = CDbl(nGewerk.GEWvs_netto) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2)))
-                nGewerk.GEWvs_ust = CDbl(nGewerk.GEWvs_ust) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2)))
+                nGewerk.GEWvs_netto = CDbl(nGewerk.GEWvs_netto) + Runden(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2))
+                nGewerk.GEWvs_ust = CDbl(nGewerk.GEWvs_ust) + Runden(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2))
                 nGewerk.GEWvs_brutto = nGewerk.GEWvs_netto + nGewerk.GEWvs_ust
 
-                nGewerk.GEWvp_netto = CDbl(nGewerk.GEWvp_netto) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2)))
-                nGewerk.GEWvp_ust = CDbl(nGewerk.GEWvp_ust) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2)))
+                nGewerk.GEWvp_netto = CDbl(nGewerk.GEWvp_netto) + Runden(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2))
+                nGewerk.GEWvp_ust = CDbl(nGewerk.GEWvp_ust) + Runden(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2))
                 nGewerk.GEWvp_brutto = nGewerk.GEWvp_netto + nGewerk.GEWvp_ust
 
-                nGewerk.GEWpr_netto = CDbl(nGewerk.GEWpr_netto) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2)))
-                nGewerk.GEWpr_ust = CDbl(nGewerk.GEWpr_ust) + Runden(CDbl(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2)))
+                nGewerk.GEWpr_netto = CDbl(nGewerk.GEWpr_netto) + Runden(GCON.syFunktionen.MathRound(mER.ERnetto4 * mER.ERwkurs, 2))
+                nGewerk.GEWpr_ust = CDbl(nGewerk.GEWpr_ust) + Runden(GCON.syFunktionen.MathRound(mER.ERust4 * mER.ERwkurs, 2))
                 nGewerk.GEWpr_brutto = nGewerk.GEWpr_netto + nGewerk.GEWpr_ust
 
                 ' The old trade's reduced totals are already saved at this point. Returning here
