@@ -178,7 +178,7 @@ Partial Public Class ER
         SQL = SQL & ", ERhrBrutto = " & gAZ & StrFld(mER.ERhrBrutto) & gAZ
         SQL = SQL & ", ERarknr = " & gAZ & StrFld(mER.ERarknr) & gAZ
         SQL = SQL & ", ERloek = " & gAZ & mER.ERloek & gAZ
-        SQL = SQL & ", ERaeda = " & gAZ & CDate(Now()) & gAZ
+        SQL = SQL & ", ERaeda = " & gAZ & Now() & gAZ
         SQL = SQL & ", ERaeuser = " & gAZ & gWinUser & gAZ
         SQL = SQL & ", ERerda = " & gAZ & mER.ERerda & gAZ
         SQL = SQL & ", EReruser = " & gAZ & mER.EReruser & gAZ
