@@ -60,7 +60,7 @@ Public Class ER_EINBEHALTEListe
 errLoadER_EINBEHALTE:
         If Not rst Is Nothing AndAlso Not rst.IsClosed Then rst.Close()
 
-        MsgBox(CStr(Err.Number & " " & Err.Description), MsgBoxStyle.Critical, "Fehler in Load_ER_EINBEHALTE")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_ER_EINBEHALTE")
 
     End Sub
 
