@@ -515,11 +515,11 @@ Partial Public Class A_BO
                         If lER.ERrevCharge <> "J" Then
                             If lER.ERnavs = 0 Then
                                 rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER.ERustfikt) * 100, 2) * lER.ERwkurs)                             'abzüglich Ausgangswertsteuer
-                                rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl((lER.ERzahlbetrag - GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER.ERustfikt) * 100, 2)) * lER.ERwkurs))               'abzüglich Ausgangswertsteuer
+                                rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden((lER.ERzahlbetrag - GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER.ERustfikt) * 100, 2)) * lER.ERwkurs)               'abzüglich Ausgangswertsteuer
                             Else
                                 ' When ERnavs is not 0, the stored ERust4 is taken as the VAT and
                                 ' the net is the payment minus ERust4.
-                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(CDbl(GCON.syFunktionen.MathRound(lER.ERzahlbetrag - lER.ERust4, 2) * lER.ERwkurs))                             'abzüglich Ausgangswertsteuer
+                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(GCON.syFunktionen.MathRound(lER.ERzahlbetrag - lER.ERust4, 2) * lER.ERwkurs)                             'abzüglich Ausgangswertsteuer
                                 rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl(lER.ERust4 * lER.ERwkurs))                                                                              'abzüglich Ausgangswertsteuer
                             End If
 
@@ -527,21 +527,21 @@ Partial Public Class A_BO
                             ' Under reverse charge, ERzahlbetrag is already net and the VAT is
                             ' computed on top, so it is not included in the payment.
                             rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(CDbl(lER.ERzahlbetrag * lER.ERwkurs))
-                            rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl(GCON.syFunktionen.MathRound(lER.ERzahlbetrag * CDbl(lER.ERustfikt) / 100, 2) * lER.ERwkurs))
+                            rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(GCON.syFunktionen.MathRound(lER.ERzahlbetrag * lER.ERustfikt / 100, 2) * lER.ERwkurs)
                         End If
 
                     Else
                         If lER.ERrevCharge <> "J" Then
                             If lER.ERnavs = 0 Then
-                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(CDbl(GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER._WVustproz) * 100, 2) * lER.ERwkurs))
-                                rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl(((lER.ERzahlbetrag - GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER._WVustproz) * 100, 2)) * lER.ERwkurs)))
+                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER._WVustproz) * 100, 2) * lER.ERwkurs)
+                                rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(((lER.ERzahlbetrag - GCON.syFunktionen.MathRound(lER.ERzahlbetrag / (100 + lER._WVustproz) * 100, 2)) * lER.ERwkurs))
                             Else
-                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(CDbl(GCON.syFunktionen.MathRound(lER.ERzahlbetrag - lER.ERust4, 2) * lER.ERwkurs))
+                                rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(GCON.syFunktionen.MathRound(lER.ERzahlbetrag - lER.ERust4, 2) * lER.ERwkurs)
                                 rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl(lER.ERust4 * lER.ERwkurs))
                             End If
                         Else
                             rGEW.GEWfb_netto = rGEW.GEWfb_netto + Runden(CDbl(lER.ERzahlbetrag * lER.ERwkurs))
-                            rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden(CDbl((GCON.syFunktionen.MathRound(lER.ERzahlbetrag * lER._WVustproz / 100, 2) * lER.ERwkurs)))                'abzüglich Ausgangswertsteuer
+                            rGEW.GEWfb_ust = rGEW.GEWfb_ust + Runden((GCON.syFunktionen.MathRound(lER.ERzahlbetrag * lER._WVustproz / 100, 2) * lER.ERwkurs))                'abzüglich Ausgangswertsteuer
                         End If
 
                     End If
