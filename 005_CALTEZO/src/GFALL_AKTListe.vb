@@ -42,9 +42,7 @@ Public Class GFALL_AKTListe
     Exit Sub
 Err_Load_GFALL_AKT_Liste:
     If Not idr Is Nothing AndAlso Not idr.IsClosed Then idr.Close()
-    Dim Msg As String
-    Msg = CStr(Err.Number) & " " & Err.Description
-    MsgBox(Msg, MsgBoxStyle.Critical, "Fehler in Load_GFALL_AKT")
+    MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Load_GFALL_AKT")
   End Sub
   Public Function Get_GFALL_AKT(ByVal mGFAgfnummer As Long) As GFALL_AKT
     Try

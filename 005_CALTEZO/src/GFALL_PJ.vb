@@ -16,9 +16,7 @@ Public Class GFALL_PJ
     End If
     Return True
 Err_Delete_GFALL_PJ:
-    Dim Msg As String
-    Msg = CStr(Err.Number) & " " & Err.Description
-    MsgBox(Msg, MsgBoxStyle.Critical, "Fehler in Delete_GFALL_PJ")
+    MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete_GFALL_PJ")
     Return False
   End Function
 
@@ -36,9 +34,7 @@ Err_Delete_GFALL_PJ:
     End If
     Return True
 Err_Update_GFALL_PJ:
-    Dim Msg As String
-    Msg = CStr(Err.Number) & " " & Err.Description
-    MsgBox(Msg, MsgBoxStyle.Critical, "Fehler in Update GFALL_PJ")
+    MsgBox(CStr(Err.Number) & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update GFALL_PJ")
     Return False
 
   End Function
