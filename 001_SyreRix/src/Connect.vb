@@ -235,7 +235,7 @@ Partial Public Class Connect
                     ' on shutdown.
                     Pelvetor = ApplicationObject.ActiveExplorer.CommandBars("Standard").Controls.Add(Office.MsoControlType.msoControlButton, , 891, , False)
 
-                    With CType(Pelvetor, Office.CommandBarButton)
+                    With Pelvetor
                         .BeginGroup = True
                         .Caption = "Pelvetor"
                         .DescriptionText = ""
@@ -254,7 +254,7 @@ Partial Public Class Connect
                     PrintLog("Start", "... Button existiert schon")
                     ' The existing button keeps the picture and mask it was saved with; only text,
                     ' tag and state are reapplied.
-                    With CType(Pelvetor, Office.CommandBarButton)
+                    With Pelvetor
                         .BeginGroup = True
                         .Caption = "Pelvetor"
                         .DescriptionText = ""
