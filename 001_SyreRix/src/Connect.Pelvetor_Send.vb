@@ -18,7 +18,7 @@ Partial Public Class Connect
     Private Sub Pelvetor_Send(ByVal Item As Object)
         Dim maileml() As String
         Dim Kategorie, Vertraulich, Klasse, Verknuepfung, filename As String
-        Dim FirmaNr, GFnummer, ProjektNr, MangelId, adnr, storeid As Long
+        Dim FirmaNr, GFnummer, ProjektNr, MangelId, storeid As Long
         Dim Filepath, MailArchiv As String
         Dim GFx As New GFALL
         Dim GFAx As New GFALL_AKT
@@ -139,11 +139,10 @@ Partial Public Class Connect
             'DB-Verbindung auf Mailempfänger anpassen:
             Try
                 Try
-                    adnr = FirmaNr
                     PrintLog("MailOut", ".. Switch DB-Connections")
                     ' The connection is switched to the database of the firm in field 0. If the
                     ' switch fails, the mail is marked processed without being filed.
-                    If SwitchPelvetorDB(adnr) Then
+                    If SwitchPelvetorDB(FirmaNr) Then
                     Else
                         PrintLog("MailOut", "-- Exit: DB-Switch failed")
                         GoTo MailIn
