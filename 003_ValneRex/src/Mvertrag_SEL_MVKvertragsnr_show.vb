@@ -8,26 +8,26 @@ Public Class Mvertrag_SEL_MVKvertragsnr_show
     Public ErgButton As String
 
     Sub New(ByVal nAnfang As Long, ByVal nSUBE As String)
-        Dim MyF As New FormWindow
-        Dim MyX As New Mvertrag_SEL_MVKvertragsnr
-        MyX.Mvertrag_SEL_MVKvertragsnr_show(nAnfang, nSUBE)
-        MyF.Controls.Add(MyX)
+        Dim xForm As New FormWindow
+        Dim xMV As New Mvertrag_SEL_MVKvertragsnr
+        xMV.Mvertrag_SEL_MVKvertragsnr_show(nAnfang, nSUBE)
+        xForm.Controls.Add(xMV)
 
-        GCON.syFunktionen.CalcWindowPos(MyF.Height, MyF.Width)
+        GCON.syFunktionen.CalcWindowPos(xForm.Height, xForm.Width)
         ' Without Manual, ShowDialog ignores the Top and Left set below.
-        MyF.StartPosition = FormStartPosition.Manual
-        MyF.Top = GCON.syKonstanten.gMousePosY
-        MyF.Left = GCON.syKonstanten.gMousePosX
+        xForm.StartPosition = FormStartPosition.Manual
+        xForm.Top = GCON.syKonstanten.gMousePosY
+        xForm.Left = GCON.syKonstanten.gMousePosX
 
 
-        MyF.Text = "  Mietvertrag auswählen"
-        MyF.ShowDialog()
-        MyF.Dispose()
+        xForm.Text = "  Mietvertrag auswählen"
+        xForm.ShowDialog()
+        xForm.Dispose()
 
         ' Copied after ShowDialog returns, so these hold the user's final choice.
-        ErgMVKprojektnr = MyX.ErgMVKprojektnr
-        ErgMVKvertragsnr = MyX.ErgMVKvertragsnr
-        ErgXXXMieter = MyX.ErgXXXMieter
-        ErgButton = MyX.ErgButton
+        ErgMVKprojektnr = xMV.ErgMVKprojektnr
+        ErgMVKvertragsnr = xMV.ErgMVKvertragsnr
+        ErgXXXMieter = xMV.ErgXXXMieter
+        ErgButton = xMV.ErgButton
     End Sub
 End Class
