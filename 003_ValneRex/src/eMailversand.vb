@@ -94,8 +94,7 @@ Public Class eMailversand
     Private Sub cmdAdresse_Click(sender As Object, e As EventArgs) Handles cmdAdresse.Click
         Dim lAD As New Adresse_SEL_ADemail_show("", "")
         If lAD.ErgADadnr = 0 Then Exit Sub
-        Dim lNeu As New ArrayList From {lAD.ErgADadnr}
-        txtTO.Text = If(txtTO.Text = "", "", txtTO.Text & "; ") & Adressen(lNeu)
+        txtTO.Text = If(txtTO.Text = "", "", txtTO.Text & "; ") & Adressen(New ArrayList From {lAD.ErgADadnr})
     End Sub
 
     Private Sub cmdSenden_Click(sender As Object, e As EventArgs) Handles cmdSenden.Click
