@@ -619,9 +619,8 @@ Partial Public Class Connect
             ' address; without a pick it is empty. Failures here do not change the return value.
             If gMangelMailTo <> "" Then
 
-                Dim noFileatt As New ArrayList
                 SendEmail(0, 0, gMangelMailTo, "", "", "Pelvetor: Neuer Mangel zugewiesen ...", _
-                           gMangelMailBody, noFileatt, 0, "", "N", "", "", False, "0")
+                           gMangelMailBody, New ArrayList, 0, "", "N", "", "", False, "0")
             End If
         Catch e As System.Exception
             MsgBox(e.ToString, MsgBoxStyle.Exclamation, "Error: Sendmail (Mangel)")
