@@ -19,15 +19,15 @@ Public Module syFunktionen
     Public Function CheckDBNull(ByVal nWert As Object, Optional ByVal nTyp As enumObjectType = enumObjectType.StrType) As Object
         If nWert IsNot Nothing AndAlso Not IsDBNull(nWert) Then Return nWert
         Select Case CInt(nTyp)
-            Case 1
+            Case enumObjectType.LngType
                 Return 0L
-            Case 2
+            Case enumObjectType.TYPEint
                 Return 0
-            Case 3
+            Case enumObjectType.DecType
                 Return 0D
-            Case 4
+            Case enumObjectType.DatType
                 Return Nothing
-            Case 5
+            Case enumObjectType.BoolType
                 Return False
             Case Else
                 Return ""
