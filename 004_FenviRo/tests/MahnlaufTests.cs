@@ -70,7 +70,7 @@ namespace FenviRo.Tests {
             Assert.True(mvt.Insert_MVERTRAG_TOP(mvt));
             foreach (var p in posten) {
                 MVERTRAG_VS vs = new MVERTRAG_VS { MVVvertragsnr = mv.MVKvertragsnr, MVVmonat = DateTime.Today.AddDays(-p.tage), MVVbruttoG = p.brutto, MVVbrutto1 = p.brutto, MVVbezahlt = p.bezahlt, MVVmahnkz = p.mahnkz };
-                Assert.Equal("True", Convert.ToString(vs.Insert_MVERTRAG_VS(vs)));
+                Assert.Equal("True", vs.Insert_MVERTRAG_VS(vs));
             }
             return mv.MVKvertragsnr;
         }
