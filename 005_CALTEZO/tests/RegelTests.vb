@@ -319,7 +319,7 @@ Public Class RegelTests
 
     <Fact>
     Public Sub Waehrungskurs_ist_der_neueste_bis_zum_Stichtag()
-        ' The job test C07 keeps a CHF rate of its own; this test works on its own CHF rows only.
+        ' The job test Eingangsrechnung_Eingangsbuch_Aufteilung_ELO_Kurs_PDF keeps a CHF rate of its own; this test works on its own CHF rows only.
         Ausfuehren("DELETE FROM WCODE WHERE WCDwcode = 'CHF'")
         Try
             For Each xKurs In {({-10, 0.94D, 1.0638D}), ({-3, 0.935D, 1.0695D}), ({5, 0.5D, 2D})}
