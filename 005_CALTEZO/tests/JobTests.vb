@@ -88,8 +88,7 @@ Public Class JobTests
         xVS.MVVmahnkz = 1
         xVS.Update_MVERTRAG_VS_mahnkz(xVS)
         Assert.Equal(1L, CLng(Wert("SELECT MVVmahnkz FROM MVERTRAG_VS WHERE MVVvertragsnr = ?", xMV.MVKvertragsnr)))
-        Dim xLeser = New MVERTRAG().Read_MVERTRAG(xMV.MVKvertragsnr)
-        Assert.Equal(xPJ.PJprojektnr, xLeser.MVKprojektnr)
+        Assert.Equal(xPJ.PJprojektnr, New MVERTRAG().Read_MVERTRAG(xMV.MVKvertragsnr).MVKprojektnr)
         Assert.Equal("M1", New MVERTRAG_TOP().Read_MVERTRAG_TOP(xMV.MVKvertragsnr, "M1").MVTeinheitennr)
     End Sub
 
