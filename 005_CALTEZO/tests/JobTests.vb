@@ -379,7 +379,7 @@ Public Class JobTests
     <Fact>
     Public Sub Benutzer_Gruppe_Rechte_Anmeldung()
         Dim xName = "U" & A_BO.GetNewRecordID("USR")
-        Dim xU = NeuerBenutzer(xName, "geheim")
+        NeuerBenutzer(xName, "geheim")
         Assert.Equal("0", A_BO.ChkPassword(xName, "geheim"))
         Assert.Equal("2", A_BO.ChkPassword(xName, "falsch"))
         Assert.Equal("1", A_BO.ChkPassword(xName & "x", "geheim"))
