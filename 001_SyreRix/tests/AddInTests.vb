@@ -48,7 +48,7 @@ Public Class AddInTests
 
     <Fact>
     Public Sub Knopf_legt_empfangene_Mail_als_Geschaeftsfall_ab()
-        Dim lMail = Mail("J1 Anfrage " & Now.Ticks, "karla@kunde.test", "office@firma.test")
+        Dim lMail = Mail("Anfrage " & Now.Ticks, "karla@kunde.test", "office@firma.test")
         lMail.ReceivedByName = "Test"
         lMail.ReceivedTime = Now
         lMail.Move(Ordner(Outlook.OlDefaultFolders.olFolderInbox))
@@ -86,8 +86,8 @@ Public Class AddInTests
 
     <Fact>
     Public Sub Knopf_legt_Termin_einmal_ab()
-        Dim lTermin = Termin("J2 HS Begehung Keller " & Now.Ticks)
-        Dim lTitel = "J2 HS Kellerbegehung Nord " & Now.Ticks
+        Dim lTermin = Termin("HS Begehung Keller " & Now.Ticks)
+        Dim lTitel = "HS Kellerbegehung Nord " & Now.Ticks
         Bedienen(Drücken("OK"),
                  Sub(f)
                      Alle(f).OfType(Of TextBox).First.Text = lTitel
@@ -135,7 +135,7 @@ Public Class AddInTests
 
     <Fact>
     Public Sub Weiterleiten_bereitet_Pelvetor_Mail_vor()
-        Dim lMail = Mail("J4 Rechnung " & Now.Ticks, "karla@kunde.test", "office@firma.test")
+        Dim lMail = Mail("Rechnung " & Now.Ticks, "karla@kunde.test", "office@firma.test")
         lMail.ReceivedByName = "Test"
         lMail.Move(Ordner(Outlook.OlDefaultFolders.olFolderInbox))
         Bedienen(Drücken("OK"), Drücken("OK", "Weiterleiten"),
@@ -163,7 +163,7 @@ Public Class AddInTests
         SQL("Pelvetor", "DELETE FROM MAENGEL WHERE MNGid = ?", 940301)
         SQL("Pelvetor", "INSERT INTO MAENGEL (MNGid, MNGprojektnr, MNGbeschreibung, MNGzustaendig, MNGloek) VALUES (?, ?, ?, ?, ?)",
             940301, 0, "Riss im Putz", "maengel", " ")
-        Dim lMail = Mail("J5 Mangel " & Now.Ticks, "karla@kunde.test", "office@firma.test")
+        Dim lMail = Mail("Mangel " & Now.Ticks, "karla@kunde.test", "office@firma.test")
         lMail.ReceivedByName = "Test"
         lMail.Move(Ordner(Outlook.OlDefaultFolders.olFolderInbox))
         Bedienen(Drücken("OK"),
@@ -178,7 +178,7 @@ Public Class AddInTests
         Ablegen(lMail)
         ' A filing without a picked defect sends no notice.
         Bedienen(Drücken("OK"), Drücken("OK"))
-        Ablegen(Termin("J5 ohne Mangel " & Now.Ticks))
+        Ablegen(Termin("ohne Mangel " & Now.Ticks))
 
         Dim lNeu As Outlook.MailItem = Ordner(Outlook.OlDefaultFolders.olFolderDrafts).Items.Cast(Of Outlook.MailItem).Single
         Assert.Equal({"Pelvetor: Neuer Mangel zugewiesen ...", "mangel@firma.test", "*Pelvetor*", "940301  Riss im Putz"}, {lNeu.Subject, lNeu.To, lNeu.BillingInformation, lNeu.HTMLBody})
@@ -200,7 +200,7 @@ Public Class AddInTests
 
     <Fact>
     Public Sub gesendete_Pelvetor_Mail_wird_abgelegt()
-        Dim lMail = Gesendet("J6 Angebot " & Now.Ticks, 940101)
+        Dim lMail = Gesendet("Angebot " & Now.Ticks, 940101)
 
         Dim lFall = Zeilen("SELECT * FROM GFALL WHERE GFgfnummer = ?", 940101).Single
         Assert.Equal(-3L, CLng(lFall("GFgfvorlagenr")))
@@ -213,7 +213,7 @@ Public Class AddInTests
 
     <Fact>
     Public Sub andere_gesendete_Mail_nach_Rueckfrage_abgelegt()
-        Dim lMail = Mail("J7 Frage " & Now.Ticks, "office@firma.test", "bernd@berater.test")
+        Dim lMail = Mail("Frage " & Now.Ticks, "office@firma.test", "bernd@berater.test")
         Bedienen(Drücken("Yes"), Drücken("OK"))
         lMail.Send()
         Warten(Function() lMail.Subject.EndsWith(ChrW(&HA0)))
@@ -231,7 +231,7 @@ Public Class AddInTests
     Public Sub abgelegte_Mail_wird_markiert_und_geloescht()
         GCON.syKonstanten.gDeleteMailOut = True
         Try
-            Dim lMail = Gesendet("J8 Auftrag " & Now.Ticks, 940102)
+            Dim lMail = Gesendet("Auftrag " & Now.Ticks, 940102)
             Warten(Function() lMail.Parent IsNot Ordner(Outlook.OlDefaultFolders.olFolderSentMail))
             Assert.Same(Ordner(Outlook.OlDefaultFolders.olFolderDeletedItems), lMail.Parent)
             Assert.EndsWith(ChrW(&HA0), lMail.Subject)
@@ -245,7 +245,7 @@ Public Class AddInTests
     <Fact>
     Public Sub neuer_Pelvetor_Termin_wird_Geschaeftsfall()
         Dim lTermin As Outlook.AppointmentItem = App.CreateItem(Outlook.OlItemType.olAppointmentItem)
-        lTermin.Subject = "J9 Übergabe " & Now.Ticks
+        lTermin.Subject = "Übergabe " & Now.Ticks
         lTermin.Start = Today.AddDays(5).AddHours(14)
         lTermin.BillingInformation = "94|940003|0"
         Bedienen(Drücken("OK"))
@@ -261,10 +261,10 @@ Public Class AddInTests
 
     <Fact>
     Public Sub geaenderter_Termin_aendert_den_Geschaeftsfall()
-        Dim lTermin = Termin("J10 Termin " & Now.Ticks, "94|940003|0")
+        Dim lTermin = Termin("Termin " & Now.Ticks, "94|940003|0")
         Dim lNummer = Fall(lTermin.Subject)("GFgfnummer")
 
-        lTermin.Subject = "J10 verschoben " & Now.Ticks
+        lTermin.Subject = "verschoben " & Now.Ticks
         lTermin.Start = lTermin.Start.AddDays(1)
         lTermin.Save()
         App.Ereignisse_ausliefern()
@@ -307,9 +307,9 @@ Public Class AddInTests
 
     <Fact>
     Public Sub geloeschter_Termin_und_Aufgabe_loeschen_Fall_und_Wiedervorlage()
-        Dim lTermin = Termin("J12 Termin " & Now.Ticks, "94|940003|0")
+        Dim lTermin = Termin("Termin " & Now.Ticks, "94|940003|0")
         Dim lNummer = Fall(lTermin.Subject)("GFgfnummer")
-        Dim lAbgelegt = Termin("J12 abgelegt " & Now.Ticks)
+        Dim lAbgelegt = Termin("abgelegt " & Now.Ticks)
         Bedienen(Drücken("OK"), Drücken("OK"))
         Ablegen(lAbgelegt)
         Dim lAbgelegtNummer = Fall(lAbgelegt.Subject)("GFgfnummer")
