@@ -271,16 +271,16 @@ Public Class ER_LIEFListe
         While mOleReader.Read
             mlngRowCount = mlngRowCount + 1
             mER_LIEF = New ER_LIEF
-            mER_LIEF.ERLprojektnr = CheckDBNull(mOleReader.Item("ERLprojektnr"), 1)
-            mER_LIEF.ERLadnr = CheckDBNull(mOleReader.Item("ERLadnr"), 1)
-            mER_LIEF.ERLeavorlagenr = CheckDBNull(mOleReader.Item("ERLeavorlagenr"), 0)
-            mER_LIEF.ERLwcd = CheckDBNull(mOleReader.Item("ERLwcd"), 0)
-            mER_LIEF.ERLustproz = CheckDBNull(mOleReader.Item("ERLustproz"), 3)
-            mER_LIEF.ERLprfrist = CheckDBNull(mOleReader.Item("ERLprfrist"), 1)
-            mER_LIEF.ERLskontoproz = CheckDBNull(mOleReader.Item("ERLskontoproz"), 3)
-            mER_LIEF.ERLskontotage = CheckDBNull(mOleReader.Item("ERLskontotage"), 1)
-            mER_LIEF.ERLnettotage = CheckDBNull(mOleReader.Item("ERLnettotage"), 1)
-            mER_LIEF._ADsubeU = CheckDBNull(mOleReader.Item("ADsube"), 0)
+            mER_LIEF.ERLprojektnr = CheckDBNull(mOleReader.Item("ERLprojektnr"), enumObjectType.LngType)
+            mER_LIEF.ERLadnr = CheckDBNull(mOleReader.Item("ERLadnr"), enumObjectType.LngType)
+            mER_LIEF.ERLeavorlagenr = CheckDBNull(mOleReader.Item("ERLeavorlagenr"), enumObjectType.StrType)
+            mER_LIEF.ERLwcd = CheckDBNull(mOleReader.Item("ERLwcd"), enumObjectType.StrType)
+            mER_LIEF.ERLustproz = CheckDBNull(mOleReader.Item("ERLustproz"), enumObjectType.CurType)
+            mER_LIEF.ERLprfrist = CheckDBNull(mOleReader.Item("ERLprfrist"), enumObjectType.LngType)
+            mER_LIEF.ERLskontoproz = CheckDBNull(mOleReader.Item("ERLskontoproz"), enumObjectType.CurType)
+            mER_LIEF.ERLskontotage = CheckDBNull(mOleReader.Item("ERLskontotage"), enumObjectType.LngType)
+            mER_LIEF.ERLnettotage = CheckDBNull(mOleReader.Item("ERLnettotage"), enumObjectType.LngType)
+            mER_LIEF._ADsubeU = CheckDBNull(mOleReader.Item("ADsube"), enumObjectType.StrType)
             ' Keys are Long row counters 1..n in read order, not column values. A second load
             ' restarts at 1.
             lstER_LIEF.Add(mlngRowCount, mER_LIEF)
@@ -478,9 +478,9 @@ Public Class GFALL_MGListe
         While mOleReader.Read
             mlngRowCount = mlngRowCount + 1
             mGFALL_MG = New GFALL_MG
-            mGFALL_MG.GFMgfnummer = CheckDBNull(mOleReader.Item("GFMgfnummer"), 1)
-            mGFALL_MG.GFMart = CheckDBNull(mOleReader.Item("GFMart"), 0)
-            mGFALL_MG.GFMmangelid = CheckDBNull(mOleReader.Item("GFMmangelid"), 1)
+            mGFALL_MG.GFMgfnummer = CheckDBNull(mOleReader.Item("GFMgfnummer"), enumObjectType.LngType)
+            mGFALL_MG.GFMart = CheckDBNull(mOleReader.Item("GFMart"), enumObjectType.StrType)
+            mGFALL_MG.GFMmangelid = CheckDBNull(mOleReader.Item("GFMmangelid"), enumObjectType.LngType)
             ' Keys are Long row counters 1..n in read order.
             lstGFALL_MG.Add(mlngRowCount, mGFALL_MG)
         End While
@@ -537,9 +537,9 @@ Public Class AD_INTListe
         While mOleReader.Read
             mlngRowCount = mlngRowCount + 1
             mAD_INT = New AD_INT
-            mAD_INT.ADIadnr = CheckDBNull(mOleReader.Item("ADIadnr"), 1)
-            mAD_INT.ADIart = CheckDBNull(mOleReader.Item("ADIart"), 0)
-            mAD_INT.ADIbem = CheckDBNull(mOleReader.Item("ADIbem"), 0)
+            mAD_INT.ADIadnr = CheckDBNull(mOleReader.Item("ADIadnr"), enumObjectType.LngType)
+            mAD_INT.ADIart = CheckDBNull(mOleReader.Item("ADIart"), enumObjectType.StrType)
+            mAD_INT.ADIbem = CheckDBNull(mOleReader.Item("ADIbem"), enumObjectType.StrType)
             If mAD_INT.ADIf03 = "" Then mAD_INT.ADIf03 = "0"
             ' Keys are Long row counters 1..n in read order.
             lstAD_INT.Add(mlngRowCount, mAD_INT)
