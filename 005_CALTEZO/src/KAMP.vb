@@ -111,7 +111,7 @@ L0:     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler
         cmd.Parameters.AddWithValue("@KPaeuser", If(gWinUser, ""))
         ' The creation stamp and user come from the object, so an update keeps the values from the
         ' original insert.
-        cmd.Parameters.AddWithValue("@KPerda", CStr(CDate(mKAMP.KPerda)))
+        cmd.Parameters.AddWithValue("@KPerda", CStr(mKAMP.KPerda))
         cmd.Parameters.AddWithValue("@KPeruser", If(mKAMP.KPeruser, ""))
         cmd.Parameters.AddWithValue("@KPkidWhere", mKAMP.KPkid)
         If Not OleCommand(cmd, "KAMP") Then Return False
@@ -153,8 +153,8 @@ L0:     MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler
         cmd.Parameters.AddWithValue("@KPtel", If(mKAMP.KPtel, ""))
         cmd.Parameters.AddWithValue("@KPmail", If(mKAMP.KPmail, ""))
         cmd.Parameters.AddWithValue("@KPkennwort", If(mKAMP.KPkennwort, ""))
-        cmd.Parameters.AddWithValue("@KPdatvon", CStr(CDate(mKAMP.KPdatvon)))
-        cmd.Parameters.AddWithValue("@KPdatbis", CStr(CDate(mKAMP.KPdatbis)))
+        cmd.Parameters.AddWithValue("@KPdatvon", CStr(mKAMP.KPdatvon))
+        cmd.Parameters.AddWithValue("@KPdatbis", CStr(mKAMP.KPdatbis))
         cmd.Parameters.AddWithValue("@KPaktiv", mKAMP.KPaktiv)
         cmd.Parameters.AddWithValue("@KPinout", If(mKAMP.KPinout, ""))
         cmd.Parameters.AddWithValue("@KPaeda", CStr(Now))
