@@ -206,11 +206,11 @@ Err_Update_PROJEKT_AD:
                         gAZ & mPROJEKT_AD.PJAadnr2 & gAZ & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAarbeiten, gAZ) & gAZ & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAarbeitenText, gAZ) & gAZ & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzdruck) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzmail) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzvtl2) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzvtl3) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzqrc) & ", " & _
+                        mPROJEKT_AD.PJAkzdruck & ", " & _
+                        mPROJEKT_AD.PJAkzmail & ", " & _
+                        mPROJEKT_AD.PJAkzvtl2 & ", " & _
+                        mPROJEKT_AD.PJAkzvtl3 & ", " & _
+                        mPROJEKT_AD.PJAkzqrc & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAbemerkungen, gAZ) & gAZ & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAzusatz, gAZ) & gAZ & ", " &
                         gAZ & mPROJEKT_AD.PJAwvnr & gAZ & ", " & _
@@ -283,11 +283,11 @@ Err_Insert_PROJEKT_AD:
                         gAZ & mPROJEKT_AD.PJAadnr2 & gAZ & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAarbeiten, gAZ) & gAZ & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAarbeitenText, gAZ) & gAZ & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzdruck) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzmail) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzvtl2) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzvtl3) & ", " & _
-                        CInt(mPROJEKT_AD.PJAkzqrc) & ", " & _
+                        mPROJEKT_AD.PJAkzdruck & ", " & _
+                        mPROJEKT_AD.PJAkzmail & ", " & _
+                        mPROJEKT_AD.PJAkzvtl2 & ", " & _
+                        mPROJEKT_AD.PJAkzvtl3 & ", " & _
+                        mPROJEKT_AD.PJAkzqrc & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAbemerkungen, gAZ) & gAZ & ", " & _
                         gAZ & SqlText(mPROJEKT_AD.PJAzusatz, gAZ) & gAZ & ", " &
                         gAZ & mPROJEKT_AD.PJAwvnr & gAZ & ", " & _
