@@ -24,16 +24,16 @@ Public Class GRUPPE
     ''' </summary>
     Public Function Delete_GRUPPE(ByVal mGRUPPE) As Boolean
         On Error GoTo ErrorHandler
-        Dim lCnn As OleDb.OleDbCommand
+        Dim lCmd As OleDb.OleDbCommand
 
         Dim lSql As String = "DELETE FROM GRUPPE " & _
         "WHERE GRPhgruppe = ? AND GRPprojektnr = " & mGRUPPE.GRPprojektnr & _
         " AND GRPgruppe = ?"
-        lCnn = New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd = New OleDb.OleDbCommand(lSql, gCnn)
         ' First "?" is GRPhgruppe, second is GRPgruppe, in WHERE order.
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
-        If Not OleCommand(lCnn, "GRUPPE") Then Return False
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
+        If Not OleCommand(lCmd, "GRUPPE") Then Return False
 
         ' newsletter
         If mGRUPPE.GRPauto <> "" Then
@@ -92,36 +92,36 @@ ErrorHandler:
         ' OleDb binds "?" by position only. Eight SET values come first, then the old xHgruppe and
         ' GRPgruppe for the WHERE. A new column needs its parameter added at the matching
         ' position.
-        Dim lCnn As New OleDb.OleDbCommand(lSql, gCnn)
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPart, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPbezeichnung, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPauto, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPloek, ""))
-        lCnn.Parameters.AddWithValue("?", If(gWinUser, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPeruser, ""))
-        lCnn.Parameters.AddWithValue("?", If(xHgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
-        If Not OleCommand(lCnn, "GRUPPE") Then Return False
+        Dim lCmd As New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPart, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPbezeichnung, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPauto, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPloek, ""))
+        lCmd.Parameters.AddWithValue("?", If(gWinUser, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPeruser, ""))
+        lCmd.Parameters.AddWithValue("?", If(xHgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
+        If Not OleCommand(lCmd, "GRUPPE") Then Return False
 
         ' Member and user assignment rows follow a renamed GRPhgruppe. They are matched by the old
         ' value and only moved after the GRUPPE row itself was updated.
         If xHgruppe <> mGRUPPE.GRPhgruppe Then
             lSql = "UPDATE GRUPPE_MBR set GRMhgruppe = ? WHERE GRMprojektnr = " & mGRUPPE.GRPprojektnr & _
             " AND GRMgruppe = ? AND GRMhgruppe = ?"
-            lCnn = New OleDb.OleDbCommand(lSql, gCnn)
-            lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
-            lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
-            lCnn.Parameters.AddWithValue("?", If(xHgruppe, ""))
-            If Not OleCommand(lCnn, "GRUPPE_MBR") Then Return False
+            lCmd = New OleDb.OleDbCommand(lSql, gCnn)
+            lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
+            lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
+            lCmd.Parameters.AddWithValue("?", If(xHgruppe, ""))
+            If Not OleCommand(lCmd, "GRUPPE_MBR") Then Return False
             lSql = "UPDATE BENUTZER_GRP set USGhgruppe = ? WHERE USGprojektnr = " & mGRUPPE.GRPprojektnr & _
             " AND USGgruppe = ? AND USGhgruppe = ?"
-            lCnn = New OleDb.OleDbCommand(lSql, gCnn)
-            lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
-            lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
-            lCnn.Parameters.AddWithValue("?", If(xHgruppe, ""))
-            If Not OleCommand(lCnn, "BENUTZER_GRP") Then Return False
+            lCmd = New OleDb.OleDbCommand(lSql, gCnn)
+            lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
+            lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
+            lCmd.Parameters.AddWithValue("?", If(xHgruppe, ""))
+            If Not OleCommand(lCmd, "BENUTZER_GRP") Then Return False
         End If
 
         ' newsletter
@@ -167,16 +167,16 @@ ErrorHandler:
         "?, ?, ?, " & _
         "?, " & gAZ & Now & gAZ & ", ?, " & gAZ & Now & gAZ & ", ?)"
 
-        Dim lCnn As New OleDb.OleDbCommand(lSql, gCnn)
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPart, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPbezeichnung, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPauto, ""))
-        lCnn.Parameters.AddWithValue("?", If(mGRUPPE.GRPloek, ""))
-        lCnn.Parameters.AddWithValue("?", If(gWinUser, ""))
-        lCnn.Parameters.AddWithValue("?", If(gWinUser, ""))
-        If Not OleCommand(lCnn, "GRUPPE") Then Return False
+        Dim lCmd As New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPhgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPart, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPbezeichnung, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPauto, ""))
+        lCmd.Parameters.AddWithValue("?", If(mGRUPPE.GRPloek, ""))
+        lCmd.Parameters.AddWithValue("?", If(gWinUser, ""))
+        lCmd.Parameters.AddWithValue("?", If(gWinUser, ""))
+        If Not OleCommand(lCmd, "GRUPPE") Then Return False
 
         Return True
 ErrorHandler:
@@ -197,16 +197,16 @@ ErrorHandler:
     Public Function Read_GRUPPE(ByVal nGRPhgruppe As String, ByVal nGRPprojektnr As Long, ByVal nGRPgruppe As String) As GRUPPE
         Dim mGRUPPE As New GRUPPE
         Dim lDataReader As OleDb.OleDbDataReader
-        Dim lCnn As OleDb.OleDbCommand
+        Dim lCmd As OleDb.OleDbCommand
         On Error GoTo ErrorHandler
 
         Dim lSql As String = "SELECT * FROM GRUPPE WHERE " & _
         "GRPhgruppe = ? AND GRPprojektnr = " & nGRPprojektnr & " AND GRPgruppe = ?"
 
-        lCnn = New OleDb.OleDbCommand(lSql, gCnn)
-        lCnn.Parameters.AddWithValue("?", If(nGRPhgruppe, ""))
-        lCnn.Parameters.AddWithValue("?", If(nGRPgruppe, ""))
-        lDataReader = lCnn.ExecuteReader()
+        lCmd = New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd.Parameters.AddWithValue("?", If(nGRPhgruppe, ""))
+        lCmd.Parameters.AddWithValue("?", If(nGRPgruppe, ""))
+        lDataReader = lCmd.ExecuteReader()
 
         ' Only the first row is read, since the full key selects at most one.
         lDataReader.Read()
@@ -240,14 +240,14 @@ ErrorHandler:
     Public Function Read_GRUPPE_auto(ByVal nGRPauto As String) As GRUPPE
         Dim mGRUPPE As New GRUPPE
         Dim lDataReader As OleDb.OleDbDataReader
-        Dim lCnn As OleDb.OleDbCommand
+        Dim lCmd As OleDb.OleDbCommand
         On Error GoTo ErrorHandler
 
         Dim lSql As String = "SELECT * FROM GRUPPE WHERE GRPauto = ?"
 
-        lCnn = New OleDb.OleDbCommand(lSql, gCnn)
-        lCnn.Parameters.AddWithValue("?", If(nGRPauto, ""))
-        lDataReader = lCnn.ExecuteReader()
+        lCmd = New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd.Parameters.AddWithValue("?", If(nGRPauto, ""))
+        lDataReader = lCmd.ExecuteReader()
 
         lDataReader.Read()
         If lDataReader.HasRows() = True Then
@@ -423,7 +423,7 @@ ErrorHandler:
     ''' Liefert GRPbezeichnung aus nGRPgruppe in Call by value
     ''' </summary>
     Public Shared Function GetF_GRPbezeichnung(ByVal nGRPgruppe As String) As String
-        Dim lCnn As OleDb.OleDbCommand
+        Dim lCmd As OleDb.OleDbCommand
         Dim lDataReader As OleDb.OleDbDataReader
         ' Empty input returns Nothing without querying.
         If nGRPgruppe = "" Then Exit Function
@@ -431,9 +431,9 @@ ErrorHandler:
         ' Only GRPgruppe is matched, so the first row across all projects and GRPhgruppe values
         ' wins.
         Dim lSql As String = "Select * from GRUPPE WHERE GRPgruppe = ?;"
-        lCnn = New OleDb.OleDbCommand(lSql, gCnn)
-        lCnn.Parameters.AddWithValue("?", nGRPgruppe)
-        lDataReader = lCnn.ExecuteReader()
+        lCmd = New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd.Parameters.AddWithValue("?", nGRPgruppe)
+        lDataReader = lCmd.ExecuteReader()
         ' A loop used as a single read. The first row returns at once, and no row returns Nothing.
         While lDataReader.Read()
             GetF_GRPbezeichnung = lDataReader.Item("GRPbezeichnung")
@@ -452,7 +452,7 @@ ErrorHandler:
     ''' Liefert GRPgruppe aus nGRPbezeichnung in Call by value
     ''' </summary>
     Public Shared Function GetF_GRPgruppe(ByVal nGRPbezeichnung As String) As String
-        Dim lCnn As OleDb.OleDbCommand
+        Dim lCmd As OleDb.OleDbCommand
         Dim lDataReader As OleDb.OleDbDataReader
         ' Empty input returns Nothing without querying.
         If nGRPbezeichnung = "" Then Exit Function
@@ -460,9 +460,9 @@ ErrorHandler:
         ' GRPbezeichnung is matched across all projects, so with equal names the first row
         ' returned wins.
         Dim lSql As String = "Select * from GRUPPE WHERE GRPbezeichnung = ?"
-        lCnn = New OleDb.OleDbCommand(lSql, gCnn)
-        lCnn.Parameters.AddWithValue("?", nGRPbezeichnung)
-        lDataReader = lCnn.ExecuteReader()
+        lCmd = New OleDb.OleDbCommand(lSql, gCnn)
+        lCmd.Parameters.AddWithValue("?", nGRPbezeichnung)
+        lDataReader = lCmd.ExecuteReader()
         While lDataReader.Read()
             GetF_GRPgruppe = lDataReader.Item("GRPgruppe")
             lDataReader.Close()
