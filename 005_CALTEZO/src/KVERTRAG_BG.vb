@@ -70,7 +70,7 @@ Public Class KVERTRAG_BG
 Exit_:
         Exit Function
 Err_:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Delete_KVERTRAG_BG")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Delete_KVERTRAG_BG")
         Resume Exit_
     End Function
 
@@ -122,7 +122,7 @@ Err_:
 Exit_:
         Exit Function
 Err_:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update KVERTRAG_BG")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update KVERTRAG_BG")
 
         Resume Exit_
     End Function
@@ -143,7 +143,7 @@ Err_:
 Exit_:
         Exit Function
 Err_:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Update KVERTRAG_BG_doc")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Update KVERTRAG_BG_doc")
 
         Resume Exit_
     End Function
@@ -288,7 +288,7 @@ Exit_:
         Exit Function
 ' After the message the function ends without a value, so the caller receives Nothing.
 Err_:
-        MsgBox(Err.Number & " " & Err.Description, 16, "Fehler in Read_KVERTRAG_BG")
+        MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_KVERTRAG_BG")
 
     End Function
 
