@@ -4,7 +4,7 @@ Public Class GFALL_VORLAGEListe
     Public Sub Load_GFALL_VORLAGE_Liste(ByVal gSQLlimit As String, ByVal gSQLwhere As String)
         Dim lCounter As Long
 		lstGFALL_VORLAGE.Clear()
-        Dim gCn As OleDb.OleDbCommand
+        Dim gCmd As OleDb.OleDbCommand
 		Dim aGFALL_VORLAGE As GFALL_VORLAGE
 		Dim gDataReader As OleDb.OleDbDataReader
 		Dim SQL As String
@@ -14,8 +14,8 @@ Public Class GFALL_VORLAGEListe
         SQL &= "FROM GFALL_VORLAGE LEFT JOIN GFALL_VORLAGE_AKT on GFALL_VORLAGE.GVLgfvorlagenr = GFALL_VORLAGE_AKT.GVAgfvorlagenr "
         SQL &= String.Format("LEFT JOIN PROJEKT on GFALL_VORLAGE.GVLprojektnr = PROJEKT.PJprojektnr {0}", gSQLwhere)
 
-		gCn = New OleDb.OleDbCommand(SQL, GCON.syKonstanten.gCnn)
-		gDataReader = gCn.ExecuteReader()
+		gCmd = New OleDb.OleDbCommand(SQL, GCON.syKonstanten.gCnn)
+		gDataReader = gCmd.ExecuteReader()
         While gDataReader.Read()
 			lCounter += 1
 			aGFALL_VORLAGE = New GFALL_VORLAGE()
