@@ -11,7 +11,7 @@ Public Class ZAHLPLANListe
     Public Sub Load_ZAHLPLAN_Liste(ByVal gSQLlimit As String, ByVal gSQLwhere As String)
         Dim i As Long
         Dim Record As ZAHLPLAN
-        Dim rsData As OleDb.OleDbCommand
+        Dim cmd As OleDb.OleDbCommand
         Dim rs As OleDb.OleDbDataReader
         Dim SQL As String
 
@@ -20,8 +20,8 @@ Public Class ZAHLPLANListe
         On Error GoTo ERR_Load_ZAHLPLAN
 
         SQL = "SELECT " & gSQLlimit & " * FROM ZAHLPLAN " & gSQLwhere
-        rsData = New OleDb.OleDbCommand(SQL, gCnn)
-        rs = rsData.ExecuteReader
+        cmd = New OleDb.OleDbCommand(SQL, gCnn)
+        rs = cmd.ExecuteReader
 
         While rs.Read
             'Variablen füllen
