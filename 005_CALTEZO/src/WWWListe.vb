@@ -145,7 +145,7 @@ Public Class WWW_Summen
         'Achtung, diese Routine liefert automatisch nach der Bereinigung der www, nicht den Vorher-stand 
         'leider läuft hier immer das Sicherheitskonzept mit
 
-        Dim mrec As OleDb.OleDbCommand
+        Dim mCmd As OleDb.OleDbCommand
         Dim rs_rec As OleDb.OleDbDataReader
         Dim sqlstring As String
 
@@ -175,8 +175,8 @@ Public Class WWW_Summen
                 from WWW left join TOPS on WWW.WWprojektnr = TOPS.TOPprojektnr and WWW.WWeinheitennr = TOPS.TOPeinheitennr left join PROJEKT on WWW.WWprojektnr = PROJEKT.PJprojektnr WHERE TOPS.TOPweb <> 0 and PROJEKT.PJweb <> 0"
 
         Try
-            mrec = New OleDb.OleDbCommand(sqlstring, gCnn)
-            rs_rec = mrec.ExecuteReader()
+            mCmd = New OleDb.OleDbCommand(sqlstring, gCnn)
+            rs_rec = mCmd.ExecuteReader()
         Catch ex As OleDb.OleDbException
             ' On a database error, nAnz keeps its previous values, which are zeros on the first
             ' call.
