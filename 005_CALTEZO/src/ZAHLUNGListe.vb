@@ -15,26 +15,26 @@ Public Class ZAHLUNGListe
 
         While dr.Read
             l = l + 1
-            Dim Dummy As New ZAHLUNG
+            Dim mZAHLUNG As New ZAHLUNG
 
-            Dummy.ZLGzahlungsnr = CheckDBNull(dr("ZLGzahlungsnr"), enumObjectType.LngType)
-            Dummy.ZLGarechnungsnr = CheckDBNull(dr("ZLGarechnungsnr"), enumObjectType.LngType)
-            Dummy.ZLGvertragsnr = CheckDBNull(dr("ZLGvertragsnr"), enumObjectType.LngType)
-            Dummy.ZLGprojektnr = CheckDBNull(dr("ZLGprojektnr"), enumObjectType.LngType)
-            Dummy.ZLGadnr = CheckDBNull(dr("ZLGadnr"), enumObjectType.LngType)
-            Dummy.ZLGadnr2 = CheckDBNull(dr("ZLGadnr2"), enumObjectType.LngType)
-            Dummy.ZLGdatum = CheckDBNull(dr("ZLGdatum"), enumObjectType.DatTimType)
-            Dummy.ZLGtext = CheckDBNull(dr("ZLGtext"), enumObjectType.StrType)
-            Dummy.ZLGbetrag = CheckDBNull(dr("ZLGbetrag"), enumObjectType.CurType)
-            Dummy.ZLGart = CheckDBNull(dr("ZLGart"), enumObjectType.StrType)
-            Dummy.ZLGloek = CheckDBNull(dr("ZLGloek"), enumObjectType.StrType)
-            Dummy.ZLGaeda = CheckDBNull(dr("ZLGaeda"), enumObjectType.DatTimType)
-            Dummy.ZLGaeuser = CheckDBNull(dr("ZLGaeuser"), enumObjectType.StrType)
-            Dummy.ZLGerda = CheckDBNull(dr("ZLGerda"), enumObjectType.DatTimType)
-            Dummy.ZLGeruser = CheckDBNull(dr("ZLGeruser"), enumObjectType.StrType)
-            Dummy._KTAibanDbt = CheckDBNull(dr("KTAibanDbt"), enumObjectType.StrType)
+            mZAHLUNG.ZLGzahlungsnr = CheckDBNull(dr("ZLGzahlungsnr"), enumObjectType.LngType)
+            mZAHLUNG.ZLGarechnungsnr = CheckDBNull(dr("ZLGarechnungsnr"), enumObjectType.LngType)
+            mZAHLUNG.ZLGvertragsnr = CheckDBNull(dr("ZLGvertragsnr"), enumObjectType.LngType)
+            mZAHLUNG.ZLGprojektnr = CheckDBNull(dr("ZLGprojektnr"), enumObjectType.LngType)
+            mZAHLUNG.ZLGadnr = CheckDBNull(dr("ZLGadnr"), enumObjectType.LngType)
+            mZAHLUNG.ZLGadnr2 = CheckDBNull(dr("ZLGadnr2"), enumObjectType.LngType)
+            mZAHLUNG.ZLGdatum = CheckDBNull(dr("ZLGdatum"), enumObjectType.DatTimType)
+            mZAHLUNG.ZLGtext = CheckDBNull(dr("ZLGtext"), enumObjectType.StrType)
+            mZAHLUNG.ZLGbetrag = CheckDBNull(dr("ZLGbetrag"), enumObjectType.CurType)
+            mZAHLUNG.ZLGart = CheckDBNull(dr("ZLGart"), enumObjectType.StrType)
+            mZAHLUNG.ZLGloek = CheckDBNull(dr("ZLGloek"), enumObjectType.StrType)
+            mZAHLUNG.ZLGaeda = CheckDBNull(dr("ZLGaeda"), enumObjectType.DatTimType)
+            mZAHLUNG.ZLGaeuser = CheckDBNull(dr("ZLGaeuser"), enumObjectType.StrType)
+            mZAHLUNG.ZLGerda = CheckDBNull(dr("ZLGerda"), enumObjectType.DatTimType)
+            mZAHLUNG.ZLGeruser = CheckDBNull(dr("ZLGeruser"), enumObjectType.StrType)
+            mZAHLUNG._KTAibanDbt = CheckDBNull(dr("KTAibanDbt"), enumObjectType.StrType)
 
-            lstZAHLUNG.Add(l, Dummy)
+            lstZAHLUNG.Add(l, mZAHLUNG)
         End While
         dr.Close()
         Exit Sub
