@@ -18,7 +18,7 @@ Public Module syFunktionen
     ''' </summary>
     Public Function CheckDBNull(ByVal nWert As Object, Optional ByVal nTyp As enumObjectType = enumObjectType.StrType) As Object
         If nWert IsNot Nothing AndAlso Not IsDBNull(nWert) Then Return nWert
-        Select Case CInt(nTyp)
+        Select Case nTyp
             Case enumObjectType.LngType
                 Return 0L
             Case enumObjectType.TYPEint
