@@ -92,8 +92,9 @@ Partial Public Class ER
                     nGewerk.GEWpr_brutto = nGewerk.GEWpr_netto + nGewerk.GEWpr_ust
 
                     ' Nothing has been saved yet, so leaving here returns False with both trades
-                    ' unchanged.
-                    If Not nGewerk.Update_GEWERKE(nGewerk) Then
+                    ' unchanged. A missing target trade leaves here too, before the reduced totals
+                    ' are saved.
+                    If nGewerk.Read_GEWERKE(nProjektnr, nBaulos, nGewgruppe, nGewerknr) Is Nothing OrElse Not nGewerk.Update_GEWERKE(nGewerk) Then
                         Exit Function
                     End If
                 End If

@@ -380,6 +380,20 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Eingangsrechnung_umbuchen_auf_fehlendes_Gewerk_laesst_das_alte_Gewerk_unveraendert()
+        Dim xWV = NeuerWerkvertrag(NeuesProjekt(), NeueAdresse("Umbuchung"), 5000)
+        Dim xER = New ER().Read_ER(xWV.WVwvnr, NeueEingangsrechnung(xWV, 1200).ERposnr)
+        xER.ERwkurs = 1
+        Dim xSql = "SELECT GEWvs_netto FROM GEWERKE WHERE GEWprojektnr = ? AND GEWgewerknr = ?"
+        Dim xVorher = Wert(xSql, xWV.WVprojektnr, xWV.WVgewerknr)
+        Assert.False(xER.Umbuchen_ER("Umbuchen", xER, xWV.WVprojektnr, xWV.WVbaulos, xWV.WVgewgruppe, "fehlt"))
+        Assert.Equal(xVorher, Wert(xSql, xWV.WVprojektnr, xWV.WVgewerknr))
+        NeuesGewerk(New PROJEKT().Read_PROJEKT(xWV.WVprojektnr), xWV.WVgewgruppe, "ziel")
+        Assert.True(xER.Umbuchen_ER("Umbuchen", xER, xWV.WVprojektnr, xWV.WVbaulos, xWV.WVgewgruppe, "ziel"))
+        Assert.Equal(1000D, CDec(Wert(xSql, xWV.WVprojektnr, "ziel")))
+    End Sub
+
+    <Fact>
     Public Sub Eingangsrechnung_ELO_Kurzbezeichnung_wird_geaendert()
         Dim xELO As New ER_ELO
         xELO.ELOid = "KURZ-" & A_BO.GetNewRecordID("ELO")
