@@ -417,13 +417,13 @@ ErrorHandler:
         mER = mER.Read_ER(mERB.ERBwvnr, mERB.ERBposnr)
         If mER Is Nothing Then Return False
 
-        ' Any business case already linked is deleted before the new file is linked.
-        If mER.ERgfnummer2 > 0 Then Geschäftsfall_löschen(mER.ERgfnummer2, 0)
-
         vEXT = CleanFileName("Eingangsrechnung_" & mERB.ERBwvnr & "-" & mERB.ERBposnr & "_" & mERB.ERBsube & "_" & mER.ERprojektnr)
         vID = GetNewRecordID("ST")
 
         If Datei_laden(mER.ERprojektnr, "ER", vID, "", vEXT, mERB.ERBfile) = True Then
+            ' Any business case already linked is deleted only once the new file is loaded, so a
+            ' file that fails to load leaves the invoice with its old link.
+            If mER.ERgfnummer2 > 0 Then Geschäftsfall_löschen(mER.ERgfnummer2, 0)
             mGF = New GFALL_verlinken_ER("ER", mER.ERprojektnr, mER.ERadnr, mER.ERwvnr, mER.ERposnr, vID, vEXT, mER.ERerechnungsnr)
             mER.ERgfnummer2 = mGF.aaGfnummer
             mER.ERgfnrpos2 = mGF.aaGfnrpos
@@ -457,15 +457,15 @@ ErrorHandler:
         Dim FIBU As FIBU
         Dim defFIBU As FIBU
 
-        ' The previously stored file is removed before the new one is stored.
-        If mERB.ERBstoreid > 0 Then syStore_löschen(mERB.ERBstoreid)
-        mERB.ERBstoreid = 0
-
         ' Month and day are zero-padded, so month 3 becomes "03" and the name sorts by date.
         Dim vEXT = CleanFileName("Eingangsrechnung_" & mERB.ERBdatum.Year & Format(mERB.ERBdatum.Month, "00") & Format(mERB.ERBdatum.Day, "00") & "_" & mERB.ERBbarcode & "-" & mERB.ERBid)
         Dim vID = GetNewRecordID("ST")
 
         If Datei_laden(0, "ER", vID, "", vEXT, mERB.ERBfile) = True Then
+            ' The previously stored file is removed only once the new one is stored, so a file
+            ' that fails to load leaves the record with its old file.
+            If mERB.ERBstoreid > 0 Then syStore_löschen(mERB.ERBstoreid)
+            mERB.ERBstoreid = 0
             nERB.ERBstoreid = vID
             nERB.Update_ER_BUCH(nERB)
         Else

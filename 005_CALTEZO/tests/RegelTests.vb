@@ -394,6 +394,34 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Eingangsbuch_Datei_die_nicht_geladen_wird_laesst_alte_Datei_und_alten_Geschaeftsfall()
+        Dim xWV = NeuerWerkvertrag(NeuesProjekt(), NeueAdresse("Ablage"), 5000)
+        Dim xER = NeueEingangsrechnung(xWV, 1200)
+        Dim xGF = NeuerGeschäftsfall(xWV.WVprojektnr, "Alte Rechnung")
+        Ausfuehren("UPDATE ER SET ERgfnummer2 = " & xGF.GFgfnummer & " WHERE ERwvnr = " & xWV.WVwvnr & " AND ERposnr = " & xER.ERposnr)
+        Dim xERB As New ER_BUCH
+        xERB.ERBid = A_BO.GetNewRecordID("ERB")
+        xERB.ERBwvnr = xWV.WVwvnr
+        xERB.ERBposnr = xER.ERposnr
+        xERB.ERBdatum = Today
+        xERB.ERBstoreid = NeueDatei(0, "alt").STstoreid
+        Assert.True(xERB.Insert_ER_BUCH(xERB))
+        Dim xAlt = xERB.ERBstoreid
+        ' A file name without an extension is not loaded.
+        xERB.ERBfile = Path.Combine(Path.GetTempPath(), "rechnung-ohne-endung")
+        Assert.False(A_BO.ERB_FIBU_zuordnen(xERB))
+        Assert.NotNull(New SYSTORE().Read_SYSTORE(CLng(Wert("SELECT ERBstoreid FROM ER_BUCH WHERE ERBid = ?", xERB.ERBid))))
+        Assert.False(A_BO.ERB_ER_zuordnen(xERB))
+        Assert.NotNull(New GFALL().Read_GFALL(CLng(Wert("SELECT ERgfnummer2 FROM ER WHERE ERwvnr = ? AND ERposnr = ?", xWV.WVwvnr, xER.ERposnr))))
+
+        xERB.ERBfile = EinePdfSeite("Eingangsrechnung")
+        Assert.True(A_BO.ERB_FIBU_zuordnen(xERB))
+        Assert.Null(New SYSTORE().Read_SYSTORE(xAlt))
+        Assert.True(A_BO.ERB_ER_zuordnen(xERB))
+        Assert.Null(New GFALL().Read_GFALL(xGF.GFgfnummer))
+    End Sub
+
+    <Fact>
     Public Sub Eingangsrechnung_ELO_Kurzbezeichnung_wird_geaendert()
         Dim xELO As New ER_ELO
         xELO.ELOid = "KURZ-" & A_BO.GetNewRecordID("ELO")
