@@ -308,21 +308,26 @@ Partial Public Class Connect
 
             ItemDelete.Clear()
 
-            For k = 1 To applicationObject.ActiveExplorer.Selection.count
+            Try
+                For k = 1 To applicationObject.ActiveExplorer.Selection.count
 
-                ' A True result means the item failed. The remaining items are skipped and the
-                ' queued deletions are dropped.
-                If Pelvetor_store(applicationObject.ActiveExplorer.Selection.Item(k)) Then
-                    GoTo ERRtes
-                End If
+                    ' A True result means the item failed. The remaining items are skipped and the
+                    ' queued deletions are dropped.
+                    If Pelvetor_store(applicationObject.ActiveExplorer.Selection.Item(k)) Then
+                        GoTo ERRtes
+                    End If
 
-            Next
-            'Wenn gewünscht Mails löschen
-            Do While ItemDelete.Count > 0
-                With ItemDelete.Dequeue
-                    .Delete()
-                End With
-            Loop
+                Next
+                'Wenn gewünscht Mails löschen
+                Do While ItemDelete.Count > 0
+                    With ItemDelete.Dequeue
+                        .Delete()
+                    End With
+                Loop
+            Catch ex As Exception
+                MsgBox(ex.ToString, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Error: MailIn ...")
+                PrintLog("MailIn", "-Except: MailIn - " & ex.ToString)
+            End Try
 
 ' Reached both after success and on every abort. Cleanup here closes the database and releases the
 ' MailIn lock.

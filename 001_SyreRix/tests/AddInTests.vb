@@ -70,6 +70,19 @@ Public Class AddInTests
         Assert.Empty(Unerwartet)
     End Sub
 
+    <Fact>
+    Public Sub Fehler_beim_Ablegen_gibt_Sperre_und_Verbindung_frei()
+        ' A draft without recipients counts as sent: reading its recipient 1 throws.
+        Dim lEntwurf = Mail("Entwurf " & Now.Ticks, "office@firma.test", "")
+        lEntwurf.Save()
+        Bedienen(Drücken("OK"))
+        Ablegen(lEntwurf)
+
+        Assert.False(IO.File.Exists(Programm & "OutlookAddIn_" & Environment.MachineName & ".MailIn"))
+        Assert.NotEqual(ConnectionState.Open, GCON.syKonstanten.gCnn.State)
+        Assert.StartsWith("Error: MailIn ...: ", Fenster.Single)
+    End Sub
+
     ''' <summary>An appointment saved in the calendar; one created with a tag "switch|adnr|0" is filed by
     ''' CalItems_ItemAdd (its dialog answered OK) and re-tagged "switch|case".</summary>
     Private Function Termin(ByVal nBetreff As String, Optional ByVal nTag As String = "") As Outlook.AppointmentItem
