@@ -108,10 +108,10 @@ MyErrorHandler:
         AddTextParameter(mOCMD, mGFALL_VTL.GFVeinheitenTST)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVerstdat)
         AddTextParameter(mOCMD, mGFALL_VTL.GFVloek)
-        ' The new change date is written straight from Now() and the object's own GFVaeda is not
-        ' set to it, so after a successful update the caller's copy no longer carries the stored
-        ' date.
-        AddTextParameter(mOCMD, Now())
+        ' The new change date is taken from Now() once and, after a successful update, set on the
+        ' object too, so the caller's copy carries the stored date for a further update.
+        Dim mAeda As Date = Now()
+        AddTextParameter(mOCMD, mAeda)
         AddTextParameter(mOCMD, GCON.syKonstanten.gWinUser)
         ' Creation date and user are written back from the object as it stands, so they keep their
         ' stored values only if the caller kept them from Read.
@@ -121,6 +121,7 @@ MyErrorHandler:
         mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVgfnummer)
         mOCMD.Parameters.AddWithValue("?", mGFALL_VTL.GFVadnr)
         If GCON.syfunktionen.OleCommand(mOCMD, "GFALL_VTL") = False Then Return False
+        mGFALL_VTL.GFVaeda = mAeda
 
         Return True
 

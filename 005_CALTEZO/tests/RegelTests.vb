@@ -21,6 +21,21 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Zweite_Aenderung_am_selben_Objekt_wird_angenommen()
+        Dim xVTL As New GFALL_VTL
+        xVTL.GFVgfnummer = NeuerGeschäftsfall(NeuesProjekt().PJprojektnr, "Verteiler").GFgfnummer
+        xVTL.GFVadnr = NeueAdresse("Verteiler").ADadnr
+        Assert.True(xVTL.Insert_GFALL_VTL(xVTL))
+        xVTL = xVTL.Read_GFALL_VTL(xVTL.GFVgfnummer, xVTL.GFVadnr)
+        Thread.Sleep(1100)
+        xVTL.GFVsort = "Erste"
+        Assert.True(xVTL.Update_GFALL_VTL(xVTL))
+        xVTL.GFVsort = "Zweite"
+        Assert.True(xVTL.Update_GFALL_VTL(xVTL))
+        Assert.Equal("Zweite", Wert("SELECT GFVsort FROM GFALL_VTL WHERE GFVgfnummer = ? AND GFVadnr = ?", xVTL.GFVgfnummer, xVTL.GFVadnr))
+    End Sub
+
+    <Fact>
     Public Sub Doppelter_Schluessel_wird_nicht_geschrieben()
         Dim xAD = NeueAdresse("Erstling")
         Dim xDoppel As New ADRESSE
