@@ -47,7 +47,7 @@ Error_Handler:
         Dim mMVERTRAG_TOPMalt As New MVERTRAG_TOPM
         On Error GoTo Error_Handler
 
-        mMVERTRAG_TOPMalt = mMVERTRAG_TOPMalt.Read_MVERTRAG_TOPM(mMVERTRAG_TOPM.MVTvertragsnr, mMVERTRAG_TOPM.MVTprojektnr, mMVERTRAG_TOPM.MVTeinheitennr, mMVERTRAG_TOPM.MVTdatum)
+        mMVERTRAG_TOPMalt = mMVERTRAG_TOPMalt.Read_MVERTRAG_TOPM(mMVERTRAG_TOPM.MVTvertragsnr, mMVERTRAG_TOPM.MVTprojektnr, mMVERTRAG_TOPM.MVTeinheitennr, xMVTdatum)
         If CheckAEDA(mMVERTRAG_TOPMalt.mMVTaeda, mMVERTRAG_TOPM.MVTaeda) = False Then
             Return False
         End If

@@ -158,6 +158,21 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Mietzins_mit_geaendertem_Datum_wird_umgeschrieben()
+        Dim xM As New MVERTRAG_TOPM
+        xM.MVTvertragsnr = A_BO.GetNewRecordID("MV")
+        xM.MVTprojektnr = NeuesProjekt().PJprojektnr
+        xM.MVTeinheitennr = "M1"
+        xM.MVTdatum = #1/1/2024#
+        xM.MVTnetto = 800
+        Assert.True(xM.Insert_MVERTRAG_TOPM(xM))
+        xM = xM.Read_MVERTRAG_TOPM(xM.MVTvertragsnr, xM.MVTprojektnr, "M1", #1/1/2024#)
+        xM.MVTdatum = #7/1/2024#
+        Assert.True(xM.Update_MVERTRAG_TOPM(xM, #1/1/2024#))
+        Assert.Equal(#7/1/2024#, CDate(Wert("SELECT MVTdatum FROM MVERTRAG_TOPM WHERE MVTvertragsnr = ?", xM.MVTvertragsnr)))
+    End Sub
+
+    <Fact>
     Public Sub Belegnummernkreise_zaehlen_je_Jahr_und_Storno_gibt_die_Nummer_des_Rechnungsjahres_zurueck()
         Dim xKreis = "K"
         Code("RENRKREIS", xKreis, "R" & xKreis)
