@@ -100,7 +100,7 @@ Fehlerbehandlung:
         Dim nEMLlog As New EMLlog
         On Error GoTo Fehlerbehandlung
         Dim cmd_String As String
-        Dim rs As OleDbDataReader
+        Dim rs As OleDbDataReader = Nothing
         Dim cmd As OleDbCommand
 
         cmd_String = "SELECT * FROM EMLlog LEFT JOIN BENUTZER_FLR on EMLfolder = USFfolder WHERE EMLid = ?"
@@ -129,6 +129,7 @@ Fehlerbehandlung:
         Exit Function
 
 Fehlerbehandlung:
+        If rs IsNot Nothing AndAlso Not rs.IsClosed Then rs.Close()
         MsgBox(Err.Number & " " & Err.Description, MsgBoxStyle.Critical, "Fehler in Read_EMLlog")
         Read_EMLlog = Nothing
         Exit Function
