@@ -128,7 +128,7 @@ L0:
 
     End Function
     ''' <summary>
-    ''' Keys come from the load counter or from Set_PROJEKT_LQ. An unknown key returns Nothing.
+    ''' Keys are the load counter 1..n. An unknown key returns Nothing.
     ''' </summary>
     Public Function Get_PROJEKT_LQ(mPQlfd As Long) As PROJEKT_LQ
         Try
@@ -139,12 +139,19 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Stores the entry under its PQlfd, adding a new entry if that key is absent. Errors are
-    ''' swallowed, so the caller gets no sign of failure.
+    ''' Replaces the entry with the same PQlfd in its place, under its load counter; with no such
+    ''' entry, adds it under the next counter. Errors are swallowed, so the caller gets no sign
+    ''' of failure.
     ''' </summary>
     Public Sub Set_PROJEKT_LQ(mPQneu As PROJEKT_LQ)
         Try
-            lstPROJEKT_LQ.Item(mPQneu.PQlfd) = mPQneu
+            For i As Integer = 0 To lstPROJEKT_LQ.Count - 1
+                If lstPROJEKT_LQ.GetByIndex(i).PQlfd = mPQneu.PQlfd Then
+                    lstPROJEKT_LQ.SetByIndex(i, mPQneu)
+                    Exit Sub
+                End If
+            Next
+            lstPROJEKT_LQ.Add(CLng(lstPROJEKT_LQ.Count + 1), mPQneu)
         Catch
 
         End Try

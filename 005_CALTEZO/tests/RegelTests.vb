@@ -506,6 +506,21 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Projektdaten_Quartal_wird_in_der_Liste_an_seiner_Stelle_ersetzt()
+        Dim xPJ = NeuesProjekt("Quartale")
+        Ausfuehren("INSERT INTO PROJEKT_LQ (PQprojektnr, PQlfd) VALUES (" & xPJ.PJprojektnr & ", 1), (" & xPJ.PJprojektnr & ", 2)")
+        Dim xListe As New PROJEKT_LQListe
+        xListe.Load_PROJEKT_LQ_Liste("", "WHERE PQprojektnr = " & xPJ.PJprojektnr & " ORDER BY PQlfd DESC")
+        Dim xNeu As New PROJEKT_LQ
+        xNeu.PQlfd = 1
+        xNeu.PQplanEH = 99
+        xListe.Set_PROJEKT_LQ(xNeu)
+        Assert.Equal(2L, xListe.Count_PROJEKT_LQ)
+        Assert.Equal(2L, xListe.Get_PROJEKT_LQ(1).PQlfd)
+        Assert.Equal(99L, xListe.Get_PROJEKT_LQ(2).PQplanEH)
+    End Sub
+
+    <Fact>
     Public Sub Projektdaten_Adresszuordnung_mit_vorhandenem_Schluessel_geht_auf_neuen_Werkvertrag()
         Dim xPJ = NeuesProjekt("Zuordnung")
         Dim xAlt = A_BO.GetNewRecordID("WV"), xNeu = A_BO.GetNewRecordID("WV")
