@@ -50,7 +50,7 @@ L_ERR:
         On Error GoTo L_ERR
         Dim xIndex As String = "0"
         Dim xRows() As DataRow
-        xRows = gDTcodepos.Select("CodeName = '" & nCode & "' and CodeText = '" & nText & "'")
+        xRows = gDTcodepos.Select("CodeName = '" & nCode & "' and CodeText = '" & Replace(nText, "'", "''") & "'")
         ' When several rows match, the last one wins. The result is "0" when nothing matches and
         ' "" on error.
         For Each xRow As DataRow In xRows
@@ -66,7 +66,7 @@ L_ERR:
         Dim rObj As New CODE_POS
         On Error GoTo L_ERR
         Dim xRows() As DataRow
-        xRows = gDTcodepos.Select("CodeName = '" & nCode & "' and CodeText = '" & nText & "'")
+        xRows = gDTcodepos.Select("CodeName = '" & nCode & "' and CodeText = '" & Replace(nText, "'", "''") & "'")
         ' With no match the new, unread CODE_POS is returned, not Nothing. Nothing is returned
         ' only on error.
         For Each xRow As DataRow In xRows

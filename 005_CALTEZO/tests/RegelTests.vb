@@ -203,6 +203,13 @@ Public Class RegelTests
     End Sub
 
     <Fact>
+    Public Sub Code_mit_Apostroph_im_Text_wird_gefunden()
+        Code("TESTAPO", "1", "Rudi's Eck")
+        Assert.Equal("1", A_BO.CODE_POS_GetIndexByText("TESTAPO", "Rudi's Eck"))
+        Assert.Equal("1", A_BO.CODE_POS_GetObjectByText("TESTAPO", "Rudi's Eck").CTPindex)
+    End Sub
+
+    <Fact>
     Public Sub Zeile_mit_NULL_Spalten_wird_mit_Leerwerten_gelesen()
         Dim xNr = A_BO.GetNewRecordID("AD")
         Ausfuehren("INSERT INTO ADRESSE (ADadnr) VALUES (" & xNr & ")")
