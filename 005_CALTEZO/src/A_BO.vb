@@ -412,23 +412,51 @@ ErrorHandler:
                 xCPx.CTPindex = nREkreis & nJahr.Substring(2, 2)
                 xCPx.CTPsort = 999
                 xCPx.CTPcodeart = "S"
-                ' The first invoice of a new year in this range gets counter 1.
+                ' The first invoice of a new year in this range gets counter 1. When another user
+                ' has created the row in the meantime, the number is drawn from it instead.
                 xCPx.CTPnum1 = 1
-                xCPx.Insert_CODE_POS(xCPx)
+                If Not xCPx.Insert_CODE_POS_quiet(xCPx) Then xCPx.CTPnum1 = GetARBelegnummerRKRzaehlen(xCPx.CTPindex)
             Else
-                xCPx.CTPnum1 += 1
-                xCPx.Update_CODE_POS(xCPx)
+                xCPx.CTPnum1 = GetARBelegnummerRKRzaehlen(xCPx.CTPindex)
             End If
             xCP.CTPnum1 = xCPx.CTPnum1
         Else
             ' Longer range codes use the base row's own counter, which continues across years.
-            xCP.CTPnum1 += 1
-            xCP.Update_CODE_POS(xCP)
+            xCP.CTPnum1 = GetARBelegnummerRKRzaehlen(nREkreis)
         End If
 
 
         Return xCP
 
+    End Function
+
+    ' Steps the counter of one RENRKREIS row and returns the new value.
+    Private Shared Function GetARBelegnummerRKRzaehlen(ByVal nIndex As String) As Decimal
+        Return GetNextZaehler("UPDATE CODE_POS set CTPnum1 = CTPnum1 + 1, CTPaeuser = ?, CTPaeda = ? WHERE CTPcodename = 'RENRKREIS' and CTPindex = ?",
+                              "SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'RENRKREIS' and CTPindex = ?", "" & GCON.syKonstanten.gWinUser, "" & Now, If(nIndex, ""))
+    End Function
+
+    ' Steps a stored counter in the database and returns its new value: nUpdate adds one to it,
+    ' with nWerte for its ? markers, and nSelect reads it back with the last of them (the key).
+    ' The UPDATE holds the row until Commit, so users asking at the same moment each get their
+    ' own number.
+    Private Shared Function GetNextZaehler(ByVal nUpdate As String, ByVal nSelect As String, ByVal ParamArray nWerte() As Object) As Decimal
+        Dim gCMDSYS As OleDbCommand
+        Dim TRX As OleDbTransaction = GCON.syKonstanten.gCnn.BeginTransaction
+        Try
+            gCMDSYS = New OleDbCommand(nUpdate, GCON.syKonstanten.gCnn, TRX)
+            For Each xWert In nWerte
+                gCMDSYS.Parameters.AddWithValue("@p", xWert)
+            Next
+            gCMDSYS.ExecuteNonQuery()
+            gCMDSYS = New OleDbCommand(nSelect, GCON.syKonstanten.gCnn, TRX)
+            gCMDSYS.Parameters.AddWithValue("@p", nWerte(nWerte.Length - 1))
+            GetNextZaehler = CDec(gCMDSYS.ExecuteScalar)
+            TRX.Commit()
+        Catch
+            TRX.Rollback()
+            Throw
+        End Try
     End Function
 
 

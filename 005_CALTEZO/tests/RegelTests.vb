@@ -202,6 +202,39 @@ Public Class RegelTests
         Assert.Equal(CDec(xNr - 1), CDec(Wert("SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'NUMBERS' AND CTPindex = 'R28'")))
     End Sub
 
+    <Theory>
+    <InlineData("GL", "UPDATE CODE_POS SET CTPnum1 = CTPnum1 + 1 WHERE CTPcodename = 'RENRKREIS' AND CTPindex = 'GL'")>
+    <InlineData("H", "INSERT INTO CODE_POS (CTPcodename, CTPindex, CTPnum1) VALUES ('RENRKREIS', 'H29', 1)")>
+    Public Sub Belegnummernkreis_gibt_bei_gleichzeitiger_Anforderung_eine_eigene_Nummer(ByVal nKreis As String, ByVal nAndererBenutzer As String)
+        Code("RENRKREIS", nKreis, nKreis)
+        Dim xNr As Long
+        Assert.Equal(nKreis & "290002", Gleichzeitig_gezogen(nAndererBenutzer, Function() A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, nKreis, "2029")))
+    End Sub
+
+    ''' <summary>
+    ''' Draws a number while another user's request, nAndererBenutzer, has drawn number 1 and not
+    ''' yet committed; commits it once the draw waits for the row.
+    ''' </summary>
+    Private Function Gleichzeitig_gezogen(ByVal nAndererBenutzer As String, ByVal nZiehen As Func(Of String)) As String
+        Using xCnn As New OleDbConnection(gCnn.ConnectionString)
+            xCnn.Open()
+            Dim xTrx = xCnn.BeginTransaction()
+            Using xCmd As New OleDbCommand(nAndererBenutzer, xCnn, xTrx)
+                xCmd.ExecuteNonQuery()
+            End Using
+            Dim xBeleg = Task.Run(nZiehen)
+            Using xCmd As New OleDbCommand("SELECT COUNT(*) FROM pg_stat_activity WHERE datname = current_database() AND wait_event_type = 'Lock'", xCnn, xTrx)
+                For i = 1 To 100
+                    If CLng(xCmd.ExecuteScalar()) > 0 Then Exit For
+                    Thread.Sleep(100)
+                Next
+            End Using
+            xTrx.Commit()
+            Assert.True(xBeleg.Wait(10000))
+            Return xBeleg.Result
+        End Using
+    End Function
+
     <Fact>
     Public Sub Code_mit_Apostroph_im_Text_wird_gefunden()
         Code("TESTAPO", "1", "Rudi's Eck")
