@@ -273,11 +273,9 @@ ErrorHandler:
                 Dim xPJ As New PROJEKT
                 xPJ = xPJ.Read_PROJEKT(nProjektnr)
                 If Not xPJ Is Nothing Then
-                    Dim pjnr As Long = xPJ.PJletztrenr + 1
+                    Dim pjnr As Long = GetARBelegnummerPJzaehlen(xPJ.PJprojektnr)
                     ' For example, prefix "RE", project "P7" and counter 5 give "REP7-0005".
                     xBelegnr = nPrefix & xPJ.PJprojektnr & "-" & Format(pjnr, "0000")
-                    xPJ.PJletztrenr = pjnr
-                    xPJ.Update_PROJEKT_lfdnr(xPJ)
                 End If
 
             End If
@@ -374,7 +372,7 @@ ErrorHandler:
                     Dim xPJ As New PROJEKT
                     xPJ = xPJ.Read_PROJEKT(nProjektnr)
                     If Not xPJ Is Nothing Then
-                        Dim pjnr As Long = xPJ.PJletztrenr + 1
+                        Dim pjnr As Long = GetARBelegnummerPJzaehlen(xPJ.PJprojektnr)
                         If nParam = "6" Then
                             xBelegnr = nPrefix & xPJ.PJprojektnr & "-" & Format(pjnr, "0000")
                         End If
@@ -383,9 +381,6 @@ ErrorHandler:
                             ' give "RE0005-P7".
                             xBelegnr = nPrefix & Format(pjnr, "0000") & "-" & xPJ.PJprojektnr
                         End If
-
-                        xPJ.PJletztrenr = pjnr
-                        xPJ.Update_PROJEKT_lfdnr(xPJ)
                     End If
                 End If
 
@@ -434,6 +429,11 @@ ErrorHandler:
     Private Shared Function GetARBelegnummerRKRzaehlen(ByVal nIndex As String) As Decimal
         Return GetNextZaehler("UPDATE CODE_POS set CTPnum1 = CTPnum1 + 1, CTPaeuser = ?, CTPaeda = ? WHERE CTPcodename = 'RENRKREIS' and CTPindex = ?",
                               "SELECT CTPnum1 FROM CODE_POS WHERE CTPcodename = 'RENRKREIS' and CTPindex = ?", "" & GCON.syKonstanten.gWinUser, "" & Now, If(nIndex, ""))
+    End Function
+
+    ' Steps the invoice counter of a project and returns the new value.
+    Private Shared Function GetARBelegnummerPJzaehlen(ByVal nProjektnr As Long) As Long
+        Return GetNextZaehler("UPDATE PROJEKT set PJletztrenr = PJletztrenr + 1 WHERE PJprojektnr = ?", "SELECT PJletztrenr FROM PROJEKT WHERE PJprojektnr = ?", nProjektnr)
     End Function
 
     ' Steps a stored counter in the database and returns its new value: nUpdate adds one to it,

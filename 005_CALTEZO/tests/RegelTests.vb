@@ -211,6 +211,14 @@ Public Class RegelTests
         Assert.Equal(nKreis & "290002", Gleichzeitig_gezogen(nAndererBenutzer, Function() A_BO.GetARBelegnummer("1", "", 0, "AR", xNr, nKreis, "2029")))
     End Sub
 
+    <Fact>
+    Public Sub Projektbelegnummer_gibt_bei_gleichzeitiger_Anforderung_eine_eigene_Nummer()
+        Dim xPJ = NeuesProjekt()
+        Dim xNr As Long
+        Assert.Equal("RE" & xPJ.PJprojektnr & "-0002", Gleichzeitig_gezogen("UPDATE PROJEKT SET PJletztrenr = PJletztrenr + 1 WHERE PJprojektnr = " & xPJ.PJprojektnr,
+                                                                      Function() A_BO.GetARBelegnummer("6", "RE", xPJ.PJprojektnr, "AR", xNr, "", "2029")))
+    End Sub
+
     ''' <summary>
     ''' Draws a number while another user's request, nAndererBenutzer, has drawn number 1 and not
     ''' yet committed; commits it once the draw waits for the row.
