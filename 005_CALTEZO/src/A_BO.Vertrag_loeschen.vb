@@ -166,11 +166,13 @@ Partial Public Class A_BO
                                             ' "J" adds tax on top of net: 100 net at 20 % gives
                                             ' 120. "N" (below) treats tax as part of gross: 80 /
                                             ' (100 - 20) * 100 = 100. Any other option value
-                                            ' leaves the IST gross as read.
-                                            mps.TOPvkISTbrutto = CDec(MathRound(CDbl(mps.TOPvkISTnetto * (100 + mPjb.PJustproz) / 100) + mPARdiff, mPARundungsmethode))
+                                            ' leaves the IST gross as read. The offset is sized
+                                            ' for an amount divided by 100 (as in the net path
+                                            ' below), so it is divided by 100 for the gross here.
+                                            mps.TOPvkISTbrutto = CDec(MathRound(CDbl(mps.TOPvkISTnetto * (100 + mPjb.PJustproz) / 100) + mPARdiff / 100.0, mPARundungsmethode))
                                         End If
                                         If mPArech = "N" Then
-                                            mps.TOPvkISTbrutto = CDec(MathRound(CDbl(mps.TOPvkISTnetto / (100 - mPjb.PJustproz) * 100) + mPARdiff, mPARundungsmethode))
+                                            mps.TOPvkISTbrutto = CDec(MathRound(CDbl(mps.TOPvkISTnetto / (100 - mPjb.PJustproz) * 100) + mPARdiff / 100.0, mPARundungsmethode))
                                         End If
                                     Else
                                         mps.TOPvkISTbrutto = mps.TOPvkISTnetto
