@@ -140,9 +140,10 @@ Public Class Einheiten_Summen
 
         Dim ustr As Double
         Dim ustp As Integer = Programmoptionen.PARVK3.z2
-        ' Two-digit option values become an offset added before rounding (ustr) and a number
-        ' of decimals (ustp). For example 12 adds 0.5 and rounds to 2 decimals, and 20
-        ' subtracts 50 and rounds to 0 decimals. Every other value adds nothing and is used
+        ' Two-digit option values become an offset (ustr) and a number of decimals (ustp). The
+        ' offset is sized for an amount divided by 100, so the gross-up below adds one hundredth of
+        ' it, half a step at ustp decimals. For example 12 adds 0.005 and rounds to 2 decimals, and
+        ' 20 subtracts 0.5 and rounds to 0 decimals. Every other value adds nothing and is used
         ' unchanged as the number of decimals.
         Select Case ustp
             Case 0, 1, 2, 4
@@ -405,12 +406,12 @@ Public Class Einheiten_Summen
                     If TOPS._KVKsteuertyp = "2" Then
                         If PROJBEZ.PJustproz <> 0 Then
                             ' Gross-up on the net, e.g. net 100000 at 20 %: 100000 * 120 / 100
-                            ' = 120000, plus the offset ustr, rounded to ustp decimals. If
+                            ' = 120000, plus one hundredth of ustr, rounded to ustp decimals. If
                             ' xxUst is neither "J" nor "N", the stored gross stays.
-                            If xxUst = "J" Then TOPS.TOPvkISTbrutto = syFunktionen.MathRound(TOPS.TOPvkISTnetto * (100 + PROJBEZ.PJustproz) / 100 + ustr, ustp)
+                            If xxUst = "J" Then TOPS.TOPvkISTbrutto = syFunktionen.MathRound(TOPS.TOPvkISTnetto * (100 + PROJBEZ.PJustproz) / 100 + ustr / 100.0, ustp)
                             ' Here the VAT is taken as a share of the gross, e.g. net 100000
                             ' at 20 %: 100000 / 80 * 100 = 125000.
-                            If xxUst = "N" Then TOPS.TOPvkISTbrutto = syFunktionen.MathRound(TOPS.TOPvkISTnetto / (100 - PROJBEZ.PJustproz) * 100 + ustr, ustp)
+                            If xxUst = "N" Then TOPS.TOPvkISTbrutto = syFunktionen.MathRound(TOPS.TOPvkISTnetto / (100 - PROJBEZ.PJustproz) * 100 + ustr / 100.0, ustp)
                         Else
                             TOPS.TOPvkISTbrutto = TOPS.TOPvkISTnetto
                         End If

@@ -373,23 +373,27 @@ Public Class RegelTests
     End Sub
 
     <Fact>
-    Public Sub Kaufvertrag_loeschen_rundet_den_IST_Bruttopreis_ohne_Aufschlag()
+    Public Sub Kaufvertrag_IST_Bruttopreis_wird_ohne_Aufschlag_gerundet()
         Dim xKV = NeuerKaufvertrag(120000)
         Ausfuehren("UPDATE KVERTRAG SET KVKsteuertyp = '2' WHERE KVKvertragsnr = " & xKV.KVKvertragsnr)
         Ausfuehren("UPDATE KVERTRAG_TOP SET KVTnetto = 100010.10 WHERE KVTvertragsnr = " & xKV.KVKvertragsnr)
         Ausfuehren("UPDATE TOPS SET TOPvkISTnetto = 100010.10 WHERE TOPprojektnr = " & xKV.KVKprojektnr)
-        Dim xAlt = gCustOpt11, xAltRundung = Programmoptionen.PARVK3.z2
+        Dim xAlt = gCustOpt11, xAltRundung = Programmoptionen.PARVK3.z2, xAltWege = Programmoptionen.PARSY7.x3
         Try
-            ' Rounding code 10 (rounding up to 0 decimals); the question whether to take the list
-            ' price is not answered with yes (the box is closed).
+            ' Rounding code 10 (rounding up to 0 decimals); "U" counts the unsigned contract with
+            ' its gross price in the unit sums. 100010.10 net + 20 % = 120012.12
             Parameterwert("VK3", "CTPnum2", 10)
+            Parameterwert("SY7", "CTPtxt3", "U")
+            Assert.Equal(120013.0, New Einheiten_Summen(xKV.KVKprojektnr).xxErlös)
+            ' The question whether to take the list price is not answered with yes (the box is
+            ' closed).
             gCustOpt11 = "N"
             Assert.True(A_BO.Kaufvertrag_löschen(xKV.KVKvertragsnr))
         Finally
             gCustOpt11 = xAlt
             Parameterwert("VK3", "CTPnum2", xAltRundung)
+            Parameterwert("SY7", "CTPtxt3", xAltWege)
         End Try
-        ' 100010.10 net + 20 % = 120012.12
         Assert.Equal(120013D, CDec(Wert("SELECT TOPvkISTbrutto FROM TOPS WHERE TOPprojektnr = ?", xKV.KVKprojektnr)))
     End Sub
 
