@@ -465,7 +465,6 @@ ErrorHandler:
             ' The previously stored file is removed only once the new one is stored, so a file
             ' that fails to load leaves the record with its old file.
             If mERB.ERBstoreid > 0 Then syStore_löschen(mERB.ERBstoreid)
-            mERB.ERBstoreid = 0
             nERB.ERBstoreid = vID
             nERB.Update_ER_BUCH(nERB)
         Else
