@@ -284,14 +284,17 @@ Partial Public Class A_BO
         If mR.ARKgfnummer > 0 Then
             Dim m As New GFALL
             m = m.Read_GFALL(mR.ARKgfnummer)
-            Try
-                ' Text after the first "|" is dropped, so a repeated cancellation does not stack
-                ' markers. E.g. "Case 17|x" becomes "Case 17| *storniert* ABC". gUSR must be set.
-                m.GFbezeichnung = String.Format("{0}| *storniert* {1}", m.GFbezeichnung.Split("|")(0), gUSR.USRkurzz)
-            Catch ex As Exception
-                m.GFbezeichnung = String.Format("{0} | *storniert* {1}", m.GFbezeichnung, gUSR.USRkurzz)
-            End Try
-            m.Update_GFALL(m)
+            ' A case that was deleted already is skipped, and the cleanup below still runs.
+            If m IsNot Nothing Then
+                Try
+                    ' Text after the first "|" is dropped, so a repeated cancellation does not stack
+                    ' markers. E.g. "Case 17|x" becomes "Case 17| *storniert* ABC". gUSR must be set.
+                    m.GFbezeichnung = String.Format("{0}| *storniert* {1}", m.GFbezeichnung.Split("|")(0), gUSR.USRkurzz)
+                Catch ex As Exception
+                    m.GFbezeichnung = String.Format("{0} | *storniert* {1}", m.GFbezeichnung, gUSR.USRkurzz)
+                End Try
+                m.Update_GFALL(m)
+            End If
         End If
 
         '----------------------------------------------------------

@@ -688,4 +688,16 @@ Public Class RegelTests
         Assert.Equal(4L, xListe.Get_ZR18b(1).GSges)
         Assert.Equal(2.5, xListe.Get_ZR18b(1).APkum)
     End Sub
+
+    <Fact>
+    Public Sub Ausgangsrechnung_zu_geloeschtem_Geschaeftsfall_wird_ganz_geloescht()
+        Dim xGF = NeuerGeschäftsfall(0, "Rechnung")
+        Dim xAR = NeueAusgangsrechnung(NeuesProjekt(), NeueAdresse("Fallweg"), 100)
+        A_BO.Geschäftsfall_löschen(xGF.GFgfnummer)
+        xAR.ARKgfnummer = xGF.GFgfnummer
+        xAR.ARKstoreid2 = NeueDatei(0, "Rechnung").STstoreid
+        Assert.True(xAR.Update_AR_GF(xAR))
+        A_BO.Ausgangsrechnung_löschen(xAR.ARKarechnungsnr)
+        Assert.Null(New SYSTORE().Read_SYSTORE(xAR.ARKstoreid2))
+    End Sub
 End Class
