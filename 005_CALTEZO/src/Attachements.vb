@@ -76,7 +76,7 @@ End Class
 ''' </summary>
 Public Class ELO
     ''' <summary>
-    ''' Writes the attachment spool XML (and a PDF for Word check sheets), optionally the approval
+    ''' Writes a PDF of a Word check sheet with its attachment spool XML, optionally the approval
     ''' update files, and then marks the stored record as approved.
     ''' </summary>
     Public Shared Function ERtoELOapprove(nER As ER, nELO As ER_ELO, AllData As Boolean) As Boolean
@@ -98,6 +98,7 @@ Public Class ELO
         Dim pdfFilename As String = $"Attachment_{attGuid}_{timeStamp}.pdf"
 
         Dim pdfPath As String
+        Dim pdfCreated As Boolean = False
         Dim outPath As String = $"{Programmoptionen.PARELO.x1}\"
         If nELO.ELOtest = "J" Then
             ' Test records write to the TEST_ folder only when the configured path contains
@@ -154,6 +155,7 @@ Public Class ELO
                         ' The PDF lands directly in the spool folder under the same GUID and time
                         ' stamp as the attachment XML.
                         myword.ExportAsFixedFormat(outPath & pdfFilename, Microsoft.Office.Interop.Word.WdExportFormat.wdExportFormatPDF, False, , , , , , , , , , , True)
+                        pdfCreated = True
                         myword.Close(False)
                         myword = Nothing
                         wordApplication.Quit
@@ -179,59 +181,62 @@ Public Class ELO
                 End If
             End If
 
-            'Spool-XML für ELO-Archivieren erstellen
-            Dim f_Attachment As String = $"{outPath}{ELOattachment}"
-            Using writer As XmlWriter = XmlWriter.Create(f_Attachment, settings)
-                writer.WriteStartDocument()
-                writer.WriteStartElement("eloobjlist")
-                writer.WriteAttributeString("ver", "1.0")
+            ' The attachment names the PDF, so it is written only once the PDF exists.
+            If pdfCreated Then
+                'Spool-XML für ELO-Archivieren erstellen
+                Dim f_Attachment As String = $"{outPath}{ELOattachment}"
+                Using writer As XmlWriter = XmlWriter.Create(f_Attachment, settings)
+                    writer.WriteStartDocument()
+                    writer.WriteStartElement("eloobjlist")
+                    writer.WriteAttributeString("ver", "1.0")
 
-                writer.WriteStartElement("obj")
-                writer.WriteAttributeString("mode", "")
-                writer.WriteAttributeString("dub", "")
-                writer.WriteAttributeString("guid", $"{attGuid}")
+                    writer.WriteStartElement("obj")
+                    writer.WriteAttributeString("mode", "")
+                    writer.WriteAttributeString("dub", "")
+                    writer.WriteAttributeString("guid", $"{attGuid}")
 
-                writer.WriteStartElement("desc")
-                writer.WriteAttributeString("value", $"Prüfblatt {Now.ToString("dd.MM.yyyy HH:mm")} {gWinUser}")
-                writer.WriteEndElement()
+                    writer.WriteStartElement("desc")
+                    writer.WriteAttributeString("value", $"Prüfblatt {Now.ToString("dd.MM.yyyy HH:mm")} {gWinUser}")
+                    writer.WriteEndElement()
 
-                writer.WriteStartElement("type")
-                writer.WriteAttributeString("value", $"SpAttachment")
-                writer.WriteEndElement()
+                    writer.WriteStartElement("type")
+                    writer.WriteAttributeString("value", $"SpAttachment")
+                    writer.WriteEndElement()
 
-                writer.WriteStartElement("indexlist")
-                ' Barcodes above 9000000 are sent with the offset removed and a "DE" prefix, so
-                ' 9001234 becomes "DE1234". Smaller values are sent unchanged.
-                WriteELOindex(writer, "S_PARENT_BARCODE", If(nELO.ELObarcode > 9000000, $"DE{nELO.ELObarcode - 9000000}", $"{nELO.ELObarcode}"))
-                WriteELOindex(writer, "S_PARENT_ID", $"{nELO.ELOid}")
-                WriteELOindex(writer, "S_GUID", attGuid)
-                WriteELOindex(writer, "S_ATT_STATUS", "12")
-                writer.WriteEndElement()
+                    writer.WriteStartElement("indexlist")
+                    ' Barcodes above 9000000 are sent with the offset removed and a "DE" prefix, so
+                    ' 9001234 becomes "DE1234". Smaller values are sent unchanged.
+                    WriteELOindex(writer, "S_PARENT_BARCODE", If(nELO.ELObarcode > 9000000, $"DE{nELO.ELObarcode - 9000000}", $"{nELO.ELObarcode}"))
+                    WriteELOindex(writer, "S_PARENT_ID", $"{nELO.ELOid}")
+                    WriteELOindex(writer, "S_GUID", attGuid)
+                    WriteELOindex(writer, "S_ATT_STATUS", "12")
+                    writer.WriteEndElement()
 
-                writer.WriteStartElement("destlist")
-                writer.WriteStartElement("destination")
-                writer.WriteAttributeString("type", "Ordner")
-                ' attGuid carries the braces, so index 0 is "(" and Substring(10, 2) and
-                ' Substring(12, 2) are the two halves of the second GUID group. For example,
-                ' "(0A1B2C3D-4E5F-...)" gives the folder "¶4E¶5F", which spreads attachments over
-                ' two folder levels.
-                writer.WriteAttributeString("value", $"[¶Attachments Tree¶{attGuid.Substring(10, 2)}¶{attGuid.Substring(12, 2)}]")
-                writer.WriteEndElement()
-                writer.WriteEndElement()
+                    writer.WriteStartElement("destlist")
+                    writer.WriteStartElement("destination")
+                    writer.WriteAttributeString("type", "Ordner")
+                    ' attGuid carries the braces, so index 0 is "(" and Substring(10, 2) and
+                    ' Substring(12, 2) are the two halves of the second GUID group. For example,
+                    ' "(0A1B2C3D-4E5F-...)" gives the folder "¶4E¶5F", which spreads attachments over
+                    ' two folder levels.
+                    writer.WriteAttributeString("value", $"[¶Attachments Tree¶{attGuid.Substring(10, 2)}¶{attGuid.Substring(12, 2)}]")
+                    writer.WriteEndElement()
+                    writer.WriteEndElement()
 
-                writer.WriteStartElement("versioncomment")
-                writer.WriteString($"{nER.ERfbUser2} | {nER.ERgeprueftam.ToLongDateString}")
-                writer.WriteEndElement()
+                    writer.WriteStartElement("versioncomment")
+                    writer.WriteString($"{nER.ERfbUser2} | {nER.ERgeprueftam.ToLongDateString}")
+                    writer.WriteEndElement()
 
-                writer.WriteStartElement("docfile")
-                writer.WriteAttributeString("name", $"{pdfFilename}")
-                writer.WriteEndElement()
-                writer.WriteEndElement()
+                    writer.WriteStartElement("docfile")
+                    writer.WriteAttributeString("name", $"{pdfFilename}")
+                    writer.WriteEndElement()
+                    writer.WriteEndElement()
 
-                writer.WriteEndElement()
+                    writer.WriteEndElement()
 
-                writer.WriteEndDocument()
-            End Using
+                    writer.WriteEndDocument()
+                End Using
+            End If
         End If
         ' The update file is written only when AllData is set and the stored status is exactly
         ' "not approved". Otherwise only the attachment and the record update happen.

@@ -700,4 +700,29 @@ Public Class RegelTests
         A_BO.Ausgangsrechnung_löschen(xAR.ARKarechnungsnr)
         Assert.Null(New SYSTORE().Read_SYSTORE(xAR.ARKstoreid2))
     End Sub
+
+    <Fact>
+    Public Sub Freigabe_schreibt_den_Anhang_nur_mit_dem_PDF_des_Pruefblatts()
+        Dim xOrdner = Path.Combine(Path.GetTempPath(), "elo-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(xOrdner)
+        Parameterwert("ELO", "CTPtxt1", xOrdner)
+        Dim xER = NeueEingangsrechnung(NeuerWerkvertrag(NeuesProjekt(), NeueAdresse("Prüfer"), 1000), 1200)
+        Dim xELO As New ER_ELO
+        xELO.ELOid = "FRG-" & A_BO.GetNewRecordID("ELO")
+        Assert.True(xELO.Insert_ER_ELO(xELO))
+
+        ' A store record that is missing gives no PDF, so no attachment is spooled.
+        xER.ERstoreid = A_BO.GetNewRecordID("ST")
+        Assert.True(ELO.ERtoELOapprove(xER, xELO, False))
+        Assert.Empty(Directory.GetFiles(xOrdner))
+
+        ' A Word check sheet gives the PDF and the attachment that names it.
+        Dim xST = New SYSTORE().Read_SYSTORE(NeueDatei(0, "Prüfblatt").STstoreid)
+        xST.STfiletype = "docx"
+        Assert.True(xST.Update_SYSTORE(xST))
+        xER.ERstoreid = xST.STstoreid
+        Assert.True(ELO.ERtoELOapprove(xER, xELO, False))
+        Dim xPdf = Path.GetFileName(Directory.GetFiles(xOrdner, "*.pdf").Single())
+        Assert.Contains("name=""" & xPdf & """", File.ReadAllText(Directory.GetFiles(xOrdner, "*.xml").Single()))
+    End Sub
 End Class
